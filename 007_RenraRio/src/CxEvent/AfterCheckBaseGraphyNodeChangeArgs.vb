@@ -1,0 +1,11 @@
+Namespace CxEvent
+
+    ''' <summary>
+    ''' Carries no data; raising the event is the whole signal.
+    ''' </summary>
+    Public Class AfterCheckBaseGraphyNodeChangeArgs
+        Inherits CxEventArgs
+
+    End Class
+
+End Namespace

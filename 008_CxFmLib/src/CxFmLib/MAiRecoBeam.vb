@@ -1,0 +1,6 @@
+Namespace CxFmLib
+    Public Class MAiRecoBeam
+
+
+    End Class
+End Namespace

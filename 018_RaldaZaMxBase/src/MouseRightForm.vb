@@ -1,0 +1,14 @@
+Imports System.Windows.Forms
+''' <summary>
+''' Load and MouseUp are wired by Handles clauses on the form itself.
+''' </summary>
+Public Class MouseRightForm
+
+    Private Sub MouseRightForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+
+    End Sub
+
+    Private Sub MouseRightForm_MouseUp(sender As Object, e As MouseEventArgs) Handles Me.MouseUp
+
+    End Sub
+End Class

@@ -1,0 +1,10 @@
+namespace RaldaZa.NetExtension
+{
+    public interface IDeepClone<T>
+    {
+        /// <summary>
+        /// Returns T rather than object, so callers need no cast.
+        /// </summary>
+        T DeepClone();
+    }
+}
