@@ -1,0 +1,23 @@
+#!/usr/bin/env bash
+# Builds the solution and runs every test project under tests/ with the xunit console runner under Mono and Xvfb.
+# Prints a closing line "N passed, N failed"; exits non-zero on a failed build or a failed test.
+set -uo pipefail
+cd "$(dirname "$0")"
+dotnet build AlvoRa.sln -c Debug -nologo -v q || { echo "build failed"; exit 1; }
+runner="$(ls "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)"
+passed=0; failed=0; status=0
+mkdir -p tests/results
+for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
+  [ -e "$dll" ] || continue
+  name="$(basename "$dll" .dll)"
+  MONO_IOMAP=all xvfb-run -a mono "$runner" "$dll" -noshadow -noappdomain -xml "tests/results/$name.xml" || status=1
+  if [ -f "tests/results/$name.xml" ]; then
+    p=$(grep -o 'passed="[0-9]*"' "tests/results/$name.xml" | head -1 | grep -o '[0-9]*')
+    f=$(grep -o 'failed="[0-9]*"' "tests/results/$name.xml" | head -1 | grep -o '[0-9]*')
+    passed=$((passed + ${p:-0})); failed=$((failed + ${f:-0}))
+  else
+    status=1
+  fi
+done
+echo "$passed passed, $failed failed"
+[ "$failed" -eq 0 ] && [ "$status" -eq 0 ]
