@@ -58,6 +58,21 @@ namespace RaldaZa.NetExtension
         // 摘要:
         //     验证失败
         [Description("验证失败")]
-        VerifyFailed
+        VerifyFailed,
+        //
+        // 摘要:
+        //     读写错误
+        [Description("读写错误")]
+        IOFault,
+        //
+        // 摘要:
+        //     条目不存在
+        [Description("条目不存在")]
+        EntryNotFound,
+        //
+        // 摘要:
+        //     加载或保存文件失败
+        [Description("加载或保存文件失败")]
+        LoadOrSaveFile
     }
 }

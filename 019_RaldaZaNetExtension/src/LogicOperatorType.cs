@@ -41,6 +41,20 @@ namespace RaldaZa.NetExtension
         //
         // 摘要:
         //     不包含
-        NoContain
+        NoContain,
+        //
+        // 摘要:
+        //     以…开头
+        BeginWith,
+        //
+        // 摘要:
+        //     以…结尾
+        EndWith,
+        //
+        // 摘要:
+        //     MathEx 所用的别名
+        GreaterEqual = GreaterOrEqual,
+        LessEqual = LessOrEqual,
+        NotEqual = NoEqual
     }
 }
