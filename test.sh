@@ -6,10 +6,10 @@ cd "$(dirname "$0")"
 dotnet build AlvoRa.sln -c Debug -nologo -v q || { echo "build failed"; exit 1; }
 runner="$(ls "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)"
 passed=0; failed=0; status=0
-mkdir -p tests/results
-for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
-  [ -e "$dll" ] || continue
-  name="$(basename "$dll" .dll)"
+rm -rf tests/results; mkdir -p tests/results
+for proj in $(grep -o 'tests[\\/][^"]*\.[cv][sb]proj' AlvoRa.sln | tr '\\' '/'); do
+  name="$(basename "$proj" | sed 's/\.[cv][sb]proj$//')"
+  dll="$(dirname "$proj")/bin/Debug/net48/$name.dll"
   MONO_IOMAP=all xvfb-run -a mono "$runner" "$dll" -noshadow -noappdomain -xml "tests/results/$name.xml" || status=1
   if [ -f "tests/results/$name.xml" ]; then
     p=$(grep -o 'passed="[0-9]*"' "tests/results/$name.xml" | head -1 | grep -o '[0-9]*')
