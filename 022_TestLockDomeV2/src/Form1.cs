@@ -9,6 +9,8 @@ namespace TestLockDomeV2
         public Form1()
         {
             InitializeComponent();
+            LockClass.SWSLLockClass.LockExitingEvent += SWSLLockClass_LockExitingEvent;
+            btnGetToken.Click += btnUpdateToken_Click;
         }
 
         private void btnLockID_Click(object sender, EventArgs e)
