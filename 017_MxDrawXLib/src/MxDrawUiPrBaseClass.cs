@@ -10,32 +10,32 @@ namespace MxDrawXLib
     /// DispIds from 0x60020004 to 0x6002000d, so those IDs must stay in step across all the
     /// classes.
     /// </summary>
-    [ComImport, TypeLibType((short) 2), ClassInterface(ClassInterfaceType.None), Guid("02B9356B-D713-452C-B8B3-B13C20AE13F9")]
-    public class MxDrawUiPrBaseClass : IMxDrawUiPrBase, MxDrawUiPrBase
+    [TypeLibType((short) 2), ClassInterface(ClassInterfaceType.None), Guid("02B9356B-D713-452C-B8B3-B13C20AE13F9")]
+    public partial class MxDrawUiPrBaseClass : IMxDrawUiPrBase, MxDrawUiPrBase
     {
         /// <summary>
         /// Returns the keyword the user chose. It is only meaningful when go() reports a keyword
         /// rather than a value.
         /// </summary>
-        [DispId(0x60020004), MethodImpl(MethodImplOptions.InternalCall)]
+        [DispId(0x60020004)]
         [return: MarshalAs(UnmanagedType.BStr)]
-        public virtual extern string keyWordPicked();
-        [DispId(0x60020005), MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern bool isKeyWordPicked([MarshalAs(UnmanagedType.BStr), In] string matchKeyWord);
-        [DispId(0x6002000a), MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual string keyWordPicked() => St.Picked;
+        [DispId(0x60020005)]
+        public virtual bool isKeyWordPicked([MarshalAs(UnmanagedType.BStr), In] string matchKeyWord) => string.Equals(St.Picked, matchKeyWord, StringComparison.OrdinalIgnoreCase);
+        [DispId(0x6002000a)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        public virtual extern MxDrawCustomEntity InitUserDraw([MarshalAs(UnmanagedType.BStr), In] string sGuid);
-        [DispId(0x6002000b), MethodImpl(MethodImplOptions.InternalCall)]
-        public virtual extern void setExData([MarshalAs(UnmanagedType.Interface), In] MxDrawResbuf pVal);
-        [DispId(0x6002000c), MethodImpl(MethodImplOptions.InternalCall)]
+        public virtual MxDrawCustomEntity InitUserDraw([MarshalAs(UnmanagedType.BStr), In] string sGuid) => St.InitUserDraw(sGuid);
+        [DispId(0x6002000b)]
+        public virtual void setExData([MarshalAs(UnmanagedType.Interface), In] MxDrawResbuf pVal) { St.ExData = pVal; }
+        [DispId(0x6002000c)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        public virtual extern MxDrawResbuf getExData();
+        public virtual MxDrawResbuf getExData() => St.ExData;
         /// <summary>
         /// Shows the prompt and blocks until the user answers. The returned status tells a value, a
         /// keyword and a cancel apart.
         /// </summary>
-        [DispId(0x6002000d), MethodImpl(MethodImplOptions.InternalCall)]
+        [DispId(0x6002000d)]
         [return: ComAliasName("MxDrawXLib.MCAD_McUiPrStatus")]
-        public virtual extern MCAD_McUiPrStatus go();
+        public virtual MCAD_McUiPrStatus go() => St.Run(a => false);
     }
 }

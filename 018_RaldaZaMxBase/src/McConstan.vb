@@ -22,4 +22,14 @@ Public Enum MxFilterStyle
     Polygon_Crossing_Show = 7    '交叉过滤显示图形
     Polygon_Inner = 26        '窗口的时候过滤图形
     Polygon_Inner_Show = 6   '窗口过滤的时候显示的图形
+    ''' <summary>
+    ''' Names other parts use for the same selection modes: crossing selection of shown
+    ''' entities (a pick box, entities inside or crossing the box, what is visible on screen)
+    ''' and the control's current selection (9).
+    ''' </summary>
+    Crossing = 1
+    Pick = 1
+    BelongSpaceAndOverSpace = 1
+    VisibleOnScreen = 1
+    CurrentSelectStyle = 9
 End Enum

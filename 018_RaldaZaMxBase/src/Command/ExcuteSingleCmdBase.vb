@@ -72,7 +72,7 @@ Namespace Command
             ' Esc-on-new-function is forced on, and the drawing command starts at once with the
             ' caller's arguments.
             _CadCommondBounding.ExcuteCommandInfo.IsRunningExcute = True
-            Param.StartPressExcuteExitExcute()
+            Me.Param.StartPressExcuteExitExcute()
 
             Dim pCmd As CommandParam = New CommandParam()
             pCmd.inArgs = param.inArgs
