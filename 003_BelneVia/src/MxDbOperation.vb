@@ -1,4 +1,4 @@
-Imports RaldaZa, System.IO, MxDrawXLib.MxDrawResbuf, System.Text.RegularExpressions
+Imports RaldaZa, System.IO, MxDrawXLib.MxDrawResbufClass, System.Text.RegularExpressions
 Imports MxDrawXLib
 Imports System.Xml, System.Runtime.Serialization.Formatters.Binary, System.Runtime.Serialization, System.Drawing
 Imports AxMxDrawXLib
@@ -1032,7 +1032,7 @@ Public Class MxDbOperation
         insertBlock.Erase()
 
         ' The source database is not used after Insert and is released here.
-        Runtime.InteropServices.Marshal.ReleaseComObject(database)
+        Marshal.ReleaseComObject(database)
         Return insertBlock
     End Function
 

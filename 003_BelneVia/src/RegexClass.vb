@@ -518,7 +518,7 @@ Public Class RegexClass
         For Each strCondition In allConditon
             Dim bContain As Boolean = True
             Dim Conditions = strCondition.Split(";")
-            For Each str In Conditions
+            For Each str As String In Conditions
                 If Not Regex.IsMatch(sourceString, str) Then
                     bContain = False
                     Exit For

@@ -43,7 +43,13 @@ namespace MxDrawXLib
         public MxDrawMcDbObject ObjectIdToObject(long id) => Objs.TryGetValue(id, out var o) && !o.Erased ? o : null;
         public MxDrawMcDbObject HandleToObject(string handle) { try { return ObjectIdToObject(Convert.ToInt64(handle, 16)); } catch (FormatException) { return null; } catch (ArgumentException) { return null; } }
         internal Dictionary<string, MxDrawResbuf> props = new Dictionary<string, MxDrawResbuf>(StringComparer.OrdinalIgnoreCase);
-        public MxDrawResbuf GetProp(string name) => props.TryGetValue(name, out var r) ? r : null;
+        public MxDrawResbuf GetProp(string name)
+        {
+            if (props.TryGetValue(name, out var r)) return r;
+            if (name != "getMaxDrawOrder" && name != "getMinDrawOrder") return null;
+            var orders = Objs.Values.OfType<MxDrawEntityClass>().Where(e => !e.Erased && e.Owner != null).Select(e => e.DrawOrder).DefaultIfEmpty(0);
+            var res = new MxDrawResbufClass(); res.AddLong(name == "getMaxDrawOrder" ? orders.Max() : orders.Min()); return res;
+        }
         public void SetProp(string name, MxDrawResbuf val) => props[name] = val;
         public bool ReadDwgFile(string path, string password = "") { if (!System.IO.File.Exists(path)) return false; using (var s = System.IO.File.OpenRead(path)) DrawingFile.Read(this, s); FileName = path; return true; }
         public bool SaveAs(string path = null, int version = 0) { path = string.IsNullOrEmpty(path) ? FileName : path; if (string.IsNullOrEmpty(path)) return false; using (var s = System.IO.File.Create(path)) DrawingFile.Write(this, s); FileName = path; return true; }
@@ -51,6 +57,8 @@ namespace MxDrawXLib
         public long Insert(MxDrawDatabase source, string blockName = "", MxDrawPoint basePt = null)
         {
             var src = (MxDrawDatabaseClass)source; var target = string.IsNullOrEmpty(blockName) ? (MxDrawBlockTableRecordClass)CurrentSpace() : (MxDrawBlockTableRecordClass)Blocks.Add(blockName);
+            foreach (MxDrawDimStyleTableRecordClass d in src.DimStyles.Live())
+                if (!DimStyles.Has(d.Name)) { var n = (MxDrawDimStyleTableRecordClass)DimStyles.Add(d.Name); foreach (var v in d.Vars) n.Vars[v.Key] = v.Value; }
             foreach (var e in ((MxDrawBlockTableRecordClass)src.CurrentSpace()).Entities()) { if (e is MxDrawBlockReferenceClass br && !string.IsNullOrEmpty(br.block)) CopyBlock(src, br.block); target.AddEntity((MxDrawEntity)e.Clone()); }
             return target.Id;
         }
@@ -178,6 +186,13 @@ namespace MxDrawXLib
             return Put(br);
         }
         public override void Erase() { foreach (var e in Entities()) e.Erase(); base.Erase(); }
+        internal void SortByDrawOrder() { var s = Ids.Select((x, i) => (x, i, o: (Db.ObjectIdToObject(x) as MxDrawMcDbObjectClass)?.DrawOrder ?? 0)).OrderBy(t => t.o).ThenBy(t => t.i).Select(t => t.x).ToList(); Ids.Clear(); Ids.AddRange(s); }
+        // Reading "CXML_<type>" creates a custom entity of that registered type here and answers its id.
+        internal override MxDrawResbuf Computed(string name)
+        {
+            if (!name.StartsWith("CXML_", StringComparison.Ordinal) || Db == null) return null;
+            var r = new MxDrawResbufClass(); r.AddObjectId(AddEntity(new MxDrawCustomEntityClass { Guid = name.Substring(5) })); return r;
+        }
     }
 
     public partial class MxDrawLayerTableClass

@@ -19,8 +19,11 @@ namespace MxDrawXLib
         public virtual string ObjectName => GetType().Name.Replace("Class", "").Replace("MxDraw", "McDb");
         public void AssertWriteEnabled() { Db?.Undo.Touch(this); }
         public virtual void Erase() { if (Db != null && !Erased) { Db.Undo.Touch(this); Erased = true; Db.Changed(this, true); } }
-        public MxDrawResbuf GetProp(string name) => Props.TryGetValue(name, out var r) ? r : null;
-        public void SetProp(string name, MxDrawResbuf val) { AssertWriteEnabled(); Props[name] = val; }
+        public MxDrawResbuf GetProp(string name) => Props.TryGetValue(name, out var r) ? r : Computed(name);
+        internal virtual MxDrawResbuf Computed(string name) => null;
+        // "drawOrder" (a long) places the entity among its owner's entities: a larger number draws later.
+        public void SetProp(string name, MxDrawResbuf val) { AssertWriteEnabled(); Props[name] = val; if (name == "drawOrder") (Owner as MxDrawBlockTableRecordClass)?.SortByDrawOrder(); }
+        internal int DrawOrder => Props.TryGetValue("drawOrder", out var r) && r.Count > 0 ? r.AtLong(0) : 0;
         public MxDrawMcDbObject Clone() { var c = (MxDrawMcDbObjectClass)MemberwiseClone(); c.DeepCopy(); c.Id = 0; c.Db = null; c.Owner = null; c.Erased = false; return c; }
         internal virtual void DeepCopy() { Props = Props.ToDictionary(p => p.Key, p => ((MxDrawResbufClass)p.Value).Copy(), StringComparer.OrdinalIgnoreCase); }
         internal virtual void Write(Dictionary<string, string> d) { }

@@ -122,6 +122,8 @@ namespace MxDrawXLib
         internal readonly List<MxDrawPoint> L = new List<MxDrawPoint>();
         public int Count => L.Count;
         public MxDrawPoint Item(int index) => L[index];
+        [System.Runtime.CompilerServices.IndexerName("ItemAt")]
+        public MxDrawPoint this[int index] => L[index];
         public void Add(double x, double y, double z = 0) => L.Add(new MxDrawPointClass(x, y, z));
         public void Add2(MxDrawPoint pt) => L.Add(pt);
         public void Remove(int index) => L.RemoveAt(index);

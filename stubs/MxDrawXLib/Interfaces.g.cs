@@ -226,7 +226,7 @@ namespace MxDrawXLib
         void SetDimVarDouble(int code, double val);
         void SetDimVarInt(int code, int val);
         double GetDimVarDouble(int code);
-        void RecomputeDimBlock();
+        void RecomputeDimBlock(bool isForce = true);
         double Measurement();
     }
     [ComImport, Guid("9e0e3124-6b7b-0784-0396-9b265870b3f4"), CoClass(typeof(MxDrawDimensionClass))]
@@ -430,6 +430,7 @@ namespace MxDrawXLib
     {
         int Count { get; }
         MxDrawPoint Item(int index);
+        [System.Runtime.CompilerServices.IndexerName("ItemAt")] MxDrawPoint this[int index] { get; }
         void Add(double x, double y, double z = 0);
         void Add2(MxDrawPoint pt);
         void Remove(int index);

@@ -188,7 +188,7 @@ namespace MxDrawXLib
         public void SetDimVarDouble(int code, double val) { AssertWriteEnabled(); Vars[code] = val; }
         public void SetDimVarInt(int code, int val) { AssertWriteEnabled(); Vars[code] = val; }
         public double GetDimVarDouble(int code) => Vars.TryGetValue(code, out var v) ? v : 0;
-        public void RecomputeDimBlock() { }
+        public void RecomputeDimBlock(bool isForce = true) { }
         public virtual double Measurement() => p1.DistanceTo(p2);
         internal override string DxfName => "DIMENSION";
         internal override IEnumerable<MxDrawPoint> ExtentPoints() => new[] { p1, p2, dl };

@@ -36,6 +36,8 @@ for f in files:
                             d -= 1
                             if d == 0: end = i + 1; break
                     members[cur].append(s[:end] + ';')
+                elif ' this[' in head:
+                    members[cur].append('[System.Runtime.CompilerServices.IndexerName("ItemAt")] ' + head + ' { get; }')
                 else:
                     name = head
                     acc = 'get; set;' if re.search(r'\bset\b', s) else 'get;'

@@ -23,5 +23,9 @@ Public Interface IADUS(Of T)
     ''' <param name="index">索引值</param>
     ''' <remarks></remarks>
     Sub Remove(ByVal index As Integer)
+    ''' <summary>
+    ''' Number of entities or graphics held.
+    ''' </summary>
+    ReadOnly Property Count As Integer
 End Interface
 End Namespace

@@ -95,7 +95,7 @@ Public Class ExcuteFormCmdBase
         Return ""
     End Function
 
-    Protected ReadOnly Property Param As ExcuteCommandInfo
+    Protected ReadOnly Property Param As ExcuteCommandInfo Implements IExcuteCommand.Param
         Get
             Return _CadCommondBounding.ExcuteCommandInfo
         End Get

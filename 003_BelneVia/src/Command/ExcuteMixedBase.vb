@@ -82,7 +82,7 @@ Public MustInherit Class ExcuteMixedBase
     Public Overridable Function GetName() As String Implements IExcute.GetName
         Return ""
     End Function
-    Protected ReadOnly Property Param As ExcuteCommandInfo
+    Protected ReadOnly Property Param As ExcuteCommandInfo Implements IExcuteCommand.Param
         Get
             Return _CadCommondBounding.ExcuteCommandInfo
         End Get

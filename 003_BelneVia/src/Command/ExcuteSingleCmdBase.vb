@@ -73,7 +73,7 @@ Partial Public MustInherit Class ExcuteSingleCmdBase
     Public Overridable Function GetName() As String Implements IExcute.GetName
         Return ""
     End Function
-    Protected ReadOnly Property Param As ExcuteCommandInfo
+    Protected ReadOnly Property Param As ExcuteCommandInfo Implements IExcuteCommand.Param
         Get
             Return _CadCommondBounding.ExcuteCommandInfo
         End Get

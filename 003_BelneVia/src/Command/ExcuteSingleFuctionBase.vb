@@ -46,7 +46,7 @@ Public MustInherit Class ExcuteSingleFuctionBase
     Public Overridable Function GetName() As String Implements IExcute.GetName
         Return ""
     End Function
-    Protected ReadOnly Property Param As ExcuteCommandInfo
+    Protected ReadOnly Property Param As ExcuteCommandInfo Implements IExcuteCommand.Param
         Get
             Return _CadCommondBounding.ExcuteCommandInfo
         End Get

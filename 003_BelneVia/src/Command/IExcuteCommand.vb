@@ -17,6 +17,7 @@ Public Interface IExcuteCommand
     Sub CommandRun(ByVal id As Short, ByVal ParamArray inObjs As Object())
     Sub DynWorldDraw(ByVal e As _DMxDrawXEvents_DynWorldDrawEvent)
     ReadOnly Property CadObj As AxMxDrawX
+    ReadOnly Property Param As ExcuteCommandInfo
     ''' <summary>
     ''' Not IDisposable, so Using blocks cannot call this; callers must call Dispose explicitly.
     ''' </summary>

@@ -1,0 +1,26 @@
+Imports BelneVia.Sort
+
+Public Class SortTests
+    <Fact>
+    Public Sub NamesSortNaturally()
+        Dim list As New List(Of String) From {"B1", "A10", "A2", "A1B", "A1"}
+        Dim ret = SortObjClass.SortObject(list)
+        Assert.Same(list, ret)
+        Assert.Equal(New String() {"A1", "A1B", "A2", "A10", "B1"}, list.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub NumbersBeforeLetters()
+        Dim list As New List(Of String) From {"b", "3", "a", "12"}
+        SortObjClass.SortObject(list)
+        Assert.Equal(New String() {"3", "12", "a", "b"}, list.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub FloorsSortByFloorThenInterFloor()
+        ' 1012 is the second inter floor of floor 101; 1011 its first.
+        Dim list As New List(Of Integer) From {1012, 3, -1, 1011, 101}
+        SortObjClass.SortFloorObj(list)
+        Assert.Equal(New Integer() {-1, 3, 101, 1011, 1012}, list.ToArray())
+    End Sub
+End Class
