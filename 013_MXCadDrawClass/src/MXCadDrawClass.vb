@@ -98,7 +98,7 @@ Public Class MXCadDrawClass
     Public Sub Init()
         Dim mxDb As MxDrawDatabase
         mxDb = New MxDrawDatabase()
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(mxDb)
+        Marshal.ReleaseComObject(mxDb)
         Try
             Dim tEntitysObjects As List(Of MxDrawEntity)
             tEntitysObjects = GetAllEntity()
@@ -483,7 +483,7 @@ Public Class MXCadDrawClass
 
             End If
         Next
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(tres)
+        Marshal.ReleaseComObject(tres)
         Return tEntityList.ToArray()
     End Function
 

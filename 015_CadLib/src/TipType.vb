@@ -7,4 +7,5 @@ Public Enum TipType
     InputTip 'data entry. when entering data
     NextPosTip 'next position data . when drawng
     CurPosTip 'current position data. when drawng
+    NoTip = NoneTip
 End Enum

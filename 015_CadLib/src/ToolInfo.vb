@@ -12,4 +12,8 @@ Public Enum ToolInfo
     RectTool
     EllipseTool
     ArcTool
+    ObjectCut
+    ObjectSplit
+    ObjectBreak
+    DefTool = SelectedTool
 End Enum

@@ -173,7 +173,8 @@ namespace MxDrawXLib
         }
         public long AddEntityEx(MxDrawEntity ent) => AddEntity(ent);
         T Put<T>(T e) where T : MxDrawEntityClass { AddEntity(e); return e; }
-        public long AddLine(double x1, double y1, double x2, double y2) => Put(new MxDrawLineClass { StartPoint = new MxDrawPointClass(x1, y1), EndPoint = new MxDrawPointClass(x2, y2) }).Id;
+        public MxDrawLine AddLine(double x1, double y1, double x2, double y2) => Put(new MxDrawLineClass { StartPoint = new MxDrawPointClass(x1, y1), EndPoint = new MxDrawPointClass(x2, y2) });
+        public MxDrawArc AddArc(double cx, double cy, double radius, double startAngle, double endAngle) => Put(new MxDrawArcClass { Center = new MxDrawPointClass(cx, cy), Radius = radius, StartAngle = startAngle, EndAngle = endAngle });
         public long AddCircle(double cx, double cy, double radius) => Put(new MxDrawCircleClass { Center = new MxDrawPointClass(cx, cy), Radius = radius }).Id;
         public long AddEllipse(double cx, double cy, double majorX, double majorY, double radiusRatio) => Put(new MxDrawEllipseClass { Center = new MxDrawPointClass(cx, cy), MajorAxis = new MxDrawVector3dClass(majorX, majorY), RadiusRatio = radiusRatio }).Id;
         public MxDrawBlockReference InsertBlock(double x, double y, string blockName, double scale, double angle)

@@ -73,7 +73,8 @@ namespace MxDrawXLib
         MxDrawBlockTableRecordIterator NewIterator();
         long AddEntity(MxDrawEntity ent);
         long AddEntityEx(MxDrawEntity ent);
-        long AddLine(double x1, double y1, double x2, double y2);
+        MxDrawLine AddLine(double x1, double y1, double x2, double y2);
+        MxDrawArc AddArc(double cx, double cy, double radius, double startAngle, double endAngle);
         long AddCircle(double cx, double cy, double radius);
         long AddEllipse(double cx, double cy, double majorX, double majorY, double radiusRatio);
         MxDrawBlockReference InsertBlock(double x, double y, string blockName, double scale, double angle);
@@ -514,6 +515,7 @@ namespace MxDrawXLib
     {
         bool Open(string path, string password = "");
         MxDrawDatabase GetDatabase();
+        void MakeCurrent();
     }
     [ComImport, Guid("c2ba7e78-5c49-050f-48da-9aacc45c2b85"), CoClass(typeof(MxDrawServiceClass))]
     public partial interface MxDrawService : IMxDrawService { }

@@ -157,6 +157,8 @@ namespace MxDrawXLib
     {
         MxDrawDatabaseClass db;
         public bool Open(string path, string password = "") { db = new MxDrawDatabaseClass(); return db.ReadDwgFile(path, password); }
-        public MxDrawDatabase GetDatabase() => db;
+        public MxDrawDatabase GetDatabase() => db ?? (db = new MxDrawDatabaseClass());
+        // Makes the service's drawing the one that prompts and commands work on, in place of a control's.
+        public void MakeCurrent() { Prompt.Host = null; MxDrawDatabaseClass.Current = (MxDrawDatabaseClass)GetDatabase(); }
     }
 }
