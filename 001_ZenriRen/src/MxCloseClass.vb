@@ -46,7 +46,7 @@ Public Class MxCloseClass
     ''' </summary>
     ''' <param name="ps">点数组</param>
     ''' <returns>多段线</returns>
-    Private Shared Function GetPolyLineFromPsArray(ps As Collection) As MxDrawXLib.MxDrawPolyline
+    Friend Shared Function GetPolyLineFromPsArray(ps As Collection) As MxDrawXLib.MxDrawPolyline
         Dim mxPolyline As New MxDrawXLib.MxDrawPolyline()
         ' A Nothing or empty collection yields a polyline with no vertices rather than Nothing,
         ' and the caller still adds it to the result.
@@ -71,7 +71,7 @@ Public Class MxCloseClass
     ''' <param name="yMin">y最小值</param>
     ''' <param name="Xmax">x最大值</param>
     ''' <param name="Ymax">y最大值</param>
-    Private Shared Sub GetZoomWindow(listEnts As IList, ByRef xMin As Double, ByRef yMin As Double, ByRef Xmax As Double, ByRef Ymax As Double)
+    Friend Shared Sub GetZoomWindow(listEnts As IList, ByRef xMin As Double, ByRef yMin As Double, ByRef Xmax As Double, ByRef Ymax As Double)
         ' The seeds let the first box replace them, so a single box from (2, 3) to (8, 9) gives
         ' xMin 2, yMin 3, Xmax 8 and Ymax 9.
         Dim tMaxY As Double = Double.MinValue

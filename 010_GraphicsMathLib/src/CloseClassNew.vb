@@ -177,7 +177,7 @@ Public Class CloseClassNew
                 ' The cap point that continues in the segment's own direction from spt comes
                 ' first, so the cap is crossed starting from the side spt already lies on.
                 If IsSamePoint(spt, p1) = False Then
-                    If IsSameAngle(GetLineAngle(pt1, pt2), GetLineAngle(spt, p1)) = True Then
+                    If LayerObjectClass.IsSameAngle(GetLineAngle(pt1, pt2), GetLineAngle(spt, p1)) = True Then
                         pts(0) = spt
                         pts(1) = p1
                         pts(2) = p2
@@ -189,7 +189,7 @@ Public Class CloseClassNew
                         spt = pts(2)
                     End If
                 Else
-                    If IsSameAngle(GetLineAngle(pt1, pt2), GetLineAngle(spt, p2)) = True Then
+                    If LayerObjectClass.IsSameAngle(GetLineAngle(pt1, pt2), GetLineAngle(spt, p2)) = True Then
                         pts(0) = spt
                         pts(1) = p2
                         pts(2) = p1
@@ -2136,7 +2136,7 @@ Public Class CloseClassNew
                     Dim xhPtR As Double = GetRadiusByMbr(CType(reClosePs.Item(j), UserPointNew).Obj.DblMbr)
                     Dim xhSang As Double = 360 - CType(CType(reClosePs.Item(j), UserPointNew).Obj, ArcBlock).EndAng '弧的起止点角度
                     Dim xhEang As Double = 360 - CType(CType(reClosePs.Item(j), UserPointNew).Obj, ArcBlock).StartAng
-                    Dim xhAng As Double = GetTangentSlope(GetP2, xhPtOrig, xhPtR, xhSang, xhEang, (xhSang + xhEang) / 2)
+                    Dim xhAng As Double = LayerObjectClass.GetTangentSlope(GetP2, xhPtOrig, xhPtR, xhSang, xhEang, (xhSang + xhEang) / 2)
                     ' For an arc side, the neighbour is replaced by a point 1000 units along the
                     ' arc's tangent angle taken at GetP2. The corner then follows the arc's
                     ' direction at the node.
@@ -2149,7 +2149,7 @@ Public Class CloseClassNew
                     Dim xhPtR As Double = GetRadiusByMbr(CType(reClosePs.Item(j + 1), UserPointNew).Obj.DblMbr)
                     Dim xhSang As Double = 360 - CType(CType(reClosePs.Item(j + 1), UserPointNew).Obj, ArcBlock).EndAng '弧的起止点角度
                     Dim xhEang As Double = 360 - CType(CType(reClosePs.Item(j + 1), UserPointNew).Obj, ArcBlock).StartAng
-                    Dim xhAng As Double = GetTangentSlope(GetP2, xhPtOrig, xhPtR, xhSang, xhEang, (xhSang + xhEang) / 2)
+                    Dim xhAng As Double = LayerObjectClass.GetTangentSlope(GetP2, xhPtOrig, xhPtR, xhSang, xhEang, (xhSang + xhEang) / 2)
 
                     GetP3 = GetExtendPt(CType(reClosePs(j + 1), UserPointNew).pt, xhAng, 1000)
                 Else

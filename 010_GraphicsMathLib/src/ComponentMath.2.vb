@@ -1,6 +1,6 @@
 Imports System.Math
 Imports CadLib
-Imports Interop.MxDrawXLib
+Imports MxDrawXLib
 Imports System.Drawing
 
 Partial Public Class ComponentMath

@@ -311,8 +311,8 @@ Partial Public Class ComponentMath
         Dim graphpath As System.Drawing.Drawing2D.GraphicsPath = New System.Drawing.Drawing2D.GraphicsPath() '声明一个GraphicsPath对象
         ' GDI+ measures angles clockwise from +X in Y-down coordinates. The sweep is EndAngle −
         ' StartAngle, so a negative difference sweeps the other way.
-        graphpath.AddPie(OriginPt.X - CSng(Radius), OriginPt.Y - CSng(Radius), 2 * CSng(Radius), 2 * CSng(Radius), _
-                               StartAngle, EndAngle - StartAngle) '原点在左上角
+        graphpath.AddPie(CSng(OriginPt.X - CSng(Radius)), CSng(OriginPt.Y - CSng(Radius)), 2 * CSng(Radius), 2 * CSng(Radius), _
+                               CSng(StartAngle), CSng(EndAngle - StartAngle)) '原点在左上角
 
         ' TestPt is rounded to whole Integer coordinates before the hit test.
         Return graphpath.IsVisible(PointDblToPoint(TestPt))

@@ -379,7 +379,7 @@ Partial Public Class ComponentMath
             Dim tmpGP As New GraphicsPath()
             ' GDI+ reads the third AddArc argument as a sweep, not an end angle. IsVisible treats
             ' the open arc as closed by its chord.
-            tmpGP.AddArc(arcObj.DblMbr.GetBound, arcObj.StartAng, arcObj.EndAng)
+            tmpGP.AddArc(arcObj.DblMbr.GetBound, CSng(arcObj.StartAng), CSng(arcObj.EndAng))
             ' Only ps(0) is tested. If it is outside, ps(1) is used without a check.
             If tmpGP.IsVisible(PointDblToPoint(lineObj.ps(0))) Then
                 retPT.Add(lineObj.ps(0).X)

@@ -1,6 +1,6 @@
 Imports System.Math
 Imports CadLib
-Imports Interop.MxDrawXLib
+Imports MxDrawXLib
 
 Partial Public Class ComponentMath
     ''' <summary>

@@ -554,7 +554,7 @@ Partial Public Class ComponentMath
             tempAng = EndAngle - StartAngle
             ' The rectangle is the circle's bounding square: centre (100,50) with radius 20 gives
             ' corner (80,30) and size 40 by 40.
-            cadobj.g.DrawArc(Pens.White, OriginPt.X - Radius, OriginPt.Y - Radius, Radius * 2, Radius * 2, StartAngle, tempAng)
+            cadobj.g.DrawArc(Pens.White, CSng(OriginPt.X - Radius), CSng(OriginPt.Y - Radius), CSng(Radius * 2), CSng(Radius * 2), CSng(StartAngle), CSng(tempAng))
         Else
             If Radius = 0 Then Exit Sub
             Dim tempAng As Double = 0
@@ -563,7 +563,7 @@ Partial Public Class ComponentMath
             StartAngle = tempAng
             tempAng = EndAngle - StartAngle
             Dim redPens As New Pen(System.Drawing.Color.Red, 5)
-            cadobj.g.DrawArc(redPens, OriginPt.X - Radius, OriginPt.Y - Radius, Radius * 2, Radius * 2, StartAngle, tempAng)
+            cadobj.g.DrawArc(redPens, CSng(OriginPt.X - Radius), CSng(OriginPt.Y - Radius), CSng(Radius * 2), CSng(Radius * 2), CSng(StartAngle), CSng(tempAng))
         End If
     End Sub
 

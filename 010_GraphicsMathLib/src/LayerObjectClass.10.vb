@@ -282,13 +282,13 @@ Partial Public Class LayerObjectClass
             For i As Integer = 2 To ps.Count
                 ' An fid of -1 marks a step with no drawing entity, drawn as a straight line.
                 If CType(ps.Item(i), UserPoint).fid = -1 Then
-                    Path.AddLine(CType(ps.Item(i - 1), UserPoint).Pt.X, CType(ps.Item(i - 1), UserPoint).Pt.Y, CType(ps.Item(i), UserPoint).Pt.X, CType(ps.Item(i), UserPoint).Pt.Y)
+                    Path.AddLine(CSng(CType(ps.Item(i - 1), UserPoint).Pt.X), CSng(CType(ps.Item(i - 1), UserPoint).Pt.Y), CSng(CType(ps.Item(i), UserPoint).Pt.X), CSng(CType(ps.Item(i), UserPoint).Pt.Y))
                     Continue For
                 End If
                 Graphy = mxCadObj.GetGraphyByid(CType(ps.Item(i), UserPoint).fid)
                 If Graphy Is Nothing Then Continue For
                 If TypeOf Graphy Is PolyLineBlock Then
-                    Path.AddLine(CType(ps.Item(i - 1), UserPoint).Pt.X, CType(ps.Item(i - 1), UserPoint).Pt.Y, CType(ps.Item(i), UserPoint).Pt.X, CType(ps.Item(i), UserPoint).Pt.Y)
+                    Path.AddLine(CSng(CType(ps.Item(i - 1), UserPoint).Pt.X), CSng(CType(ps.Item(i - 1), UserPoint).Pt.Y), CSng(CType(ps.Item(i), UserPoint).Pt.X), CSng(CType(ps.Item(i), UserPoint).Pt.Y))
                 Else
                     Dim mbr As New RectangleF
                     mbr.X = CType(Graphy, ArcBlock).DblMbr.XMin
@@ -325,13 +325,13 @@ Partial Public Class LayerObjectClass
             For i As Integer = 2 To ps.Count
                 ' An fid of -1 marks a step with no drawing entity, drawn as a straight line.
                 If CType(ps.Item(i), UserPoint).fid = -1 Then
-                    Path.AddLine(CType(ps.Item(i - 1), UserPoint).Pt.X, CType(ps.Item(i - 1), UserPoint).Pt.Y, CType(ps.Item(i), UserPoint).Pt.X, CType(ps.Item(i), UserPoint).Pt.Y)
+                    Path.AddLine(CSng(CType(ps.Item(i - 1), UserPoint).Pt.X), CSng(CType(ps.Item(i - 1), UserPoint).Pt.Y), CSng(CType(ps.Item(i), UserPoint).Pt.X), CSng(CType(ps.Item(i), UserPoint).Pt.Y))
                     Continue For
                 End If
                 Graphy = CadObj.GetObjValue(CType(ps.Item(i), UserPoint).fno, CInt(CType(ps.Item(i), UserPoint).fid))
                 If Graphy Is Nothing Then Continue For
                 If TypeOf Graphy Is PolyLineBlock Then
-                    Path.AddLine(CType(ps.Item(i - 1), UserPoint).Pt.X, CType(ps.Item(i - 1), UserPoint).Pt.Y, CType(ps.Item(i), UserPoint).Pt.X, CType(ps.Item(i), UserPoint).Pt.Y)
+                    Path.AddLine(CSng(CType(ps.Item(i - 1), UserPoint).Pt.X), CSng(CType(ps.Item(i - 1), UserPoint).Pt.Y), CSng(CType(ps.Item(i), UserPoint).Pt.X), CSng(CType(ps.Item(i), UserPoint).Pt.Y))
                 Else
                     Dim mbr As New RectangleF
                     mbr.X = CType(Graphy, ArcBlock).DblMbr.XMin

@@ -26,7 +26,7 @@ Partial Public Class LayerObjectClass
                If unionObj Is Nothing Then Continue For
 
                If TypeOf unionObj Is PolyLineBlock Then
-                  Path.AddLine(CType(ps(i - 1), UserPoint).Pt.X, CType(ps(i - 1), UserPoint).Pt.Y, CType(ps(i), UserPoint).Pt.X, CType(ps(i), UserPoint).Pt.Y)
+                  Path.AddLine(CSng(CType(ps(i - 1), UserPoint).Pt.X), CSng(CType(ps(i - 1), UserPoint).Pt.Y), CSng(CType(ps(i), UserPoint).Pt.X), CSng(CType(ps(i), UserPoint).Pt.Y))
                Else
                   RectF.X = CType(unionObj, ArcBlock).DblMbr.XMin
                   RectF.Y = CType(unionObj, ArcBlock).DblMbr.YMin

@@ -18,10 +18,10 @@ Partial Public Class LayerObjectClass
         ' segment. It must hold at least two points.
         If TypeOf obj1 Is CadLib.PolyLineBlock Then
             If TypeOf obj2 Is CadLib.PolyLineBlock Then
-                Dim obj1PtA As CadLib.PointDouble = CType(obj1, CadLib.PolyLineBlock).ps.Item(0)
-                Dim obj1PtB As CadLib.PointDouble = CType(obj1, CadLib.PolyLineBlock).ps.Item(1)
-                Dim obj2PtA As CadLib.PointDouble = CType(obj2, CadLib.PolyLineBlock).ps.Item(0)
-                Dim obj2PtB As CadLib.PointDouble = CType(obj2, CadLib.PolyLineBlock).ps.Item(1)
+                Dim obj1PtA As CadLib.PointDouble = CType(obj1, CadLib.PolyLineBlock).ps(0)
+                Dim obj1PtB As CadLib.PointDouble = CType(obj1, CadLib.PolyLineBlock).ps(1)
+                Dim obj2PtA As CadLib.PointDouble = CType(obj2, CadLib.PolyLineBlock).ps(0)
+                Dim obj2PtB As CadLib.PointDouble = CType(obj2, CadLib.PolyLineBlock).ps(1)
 
                 ' Non-parallel segments can share at most one point, so there is no overlap piece
                 ' to return.
@@ -165,10 +165,10 @@ Partial Public Class LayerObjectClass
 
         If TypeOf obj1 Is CadLib.PolyLineBlock Then
             If TypeOf obj2 Is CadLib.PolyLineBlock Then
-                Dim obj1PtA As CadLib.PointDouble = CType(obj1, CadLib.PolyLineBlock).ps.Item(0)
-                Dim obj1PtB As CadLib.PointDouble = CType(obj1, CadLib.PolyLineBlock).ps.Item(1)
-                Dim obj2PtA As CadLib.PointDouble = CType(obj2, CadLib.PolyLineBlock).ps.Item(0)
-                Dim obj2PtB As CadLib.PointDouble = CType(obj2, CadLib.PolyLineBlock).ps.Item(1)
+                Dim obj1PtA As CadLib.PointDouble = CType(obj1, CadLib.PolyLineBlock).ps(0)
+                Dim obj1PtB As CadLib.PointDouble = CType(obj1, CadLib.PolyLineBlock).ps(1)
+                Dim obj2PtA As CadLib.PointDouble = CType(obj2, CadLib.PolyLineBlock).ps(0)
+                Dim obj2PtB As CadLib.PointDouble = CType(obj2, CadLib.PolyLineBlock).ps(1)
 
                 If GraphicsMathLib.ComponentMath.IsParallel(obj1PtA, obj1PtB, obj2PtA, obj2PtB) = False Then Return 0
 
@@ -350,7 +350,7 @@ Partial Public Class LayerObjectClass
         If TypeOf obj1 Is CadLib.PolyLineBlock Then
             If TypeOf obj2 Is CadLib.PolyLineBlock Then
                 ' Only the first two points of each polyline are intersected.
-                ResultPt = GraphicsMathLib.ComponentMath.GetTowLineIntersecPt(CType(obj1, CadLib.PolyLineBlock).ps.Item(0), CType(obj1, CadLib.PolyLineBlock).ps.Item(1), CType(obj2, CadLib.PolyLineBlock).ps.Item(0), CType(obj2, CadLib.PolyLineBlock).ps.Item(1))
+                ResultPt = GraphicsMathLib.ComponentMath.GetTowLineIntersecPt(CType(obj1, CadLib.PolyLineBlock).ps(0), CType(obj1, CadLib.PolyLineBlock).ps(1), CType(obj2, CadLib.PolyLineBlock).ps(0), CType(obj2, CadLib.PolyLineBlock).ps(1))
             ElseIf TypeOf obj2 Is CadLib.ArcBlock Then
                 Dim LineToArcPts() As CadLib.PointDouble = Nothing
 
@@ -362,7 +362,7 @@ Partial Public Class LayerObjectClass
                 Dim ArcEndAng As Double = (360 - CType(obj2, CadLib.ArcBlock).EndAng)
                 Dim ArcStartAng As Double = (360 - CType(obj2, CadLib.ArcBlock).StartAng)
 
-                ComponentMath.GetArcLineIntersectPt(CType(obj1, CadLib.PolyLineBlock).ps.Item(0), CType(obj1, CadLib.PolyLineBlock).ps.Item(1), ArcOriginPt, ArcRadious, ArcEndAng, ArcStartAng, LineToArcPts)
+                ComponentMath.GetArcLineIntersectPt(CType(obj1, CadLib.PolyLineBlock).ps(0), CType(obj1, CadLib.PolyLineBlock).ps(1), ArcOriginPt, ArcRadious, ArcEndAng, ArcStartAng, LineToArcPts)
 
                 ' If the helper finds no crossing, the result is Nothing.
                 If LineToArcPts Is Nothing Then Return Nothing
@@ -516,8 +516,8 @@ Partial Public Class LayerObjectClass
 
         If IsSameGraphy(obj1, obj2) Then
             If TypeOf obj1 Is CadLib.PolyLineBlock Then
-                Dim obj1PtA As CadLib.PointDouble = CType(obj1, CadLib.PolyLineBlock).ps.Item(0)
-                Dim obj1PtB As CadLib.PointDouble = CType(obj1, CadLib.PolyLineBlock).ps.Item(1)
+                Dim obj1PtA As CadLib.PointDouble = CType(obj1, CadLib.PolyLineBlock).ps(0)
+                Dim obj1PtB As CadLib.PointDouble = CType(obj1, CadLib.PolyLineBlock).ps(1)
 
                 Dim BasePtA As New CadLib.PointDouble
                 Dim BasePtB As New CadLib.PointDouble

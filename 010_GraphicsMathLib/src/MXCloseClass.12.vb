@@ -2,7 +2,7 @@ Imports CadLib
 
 Partial Public Class MXCloseClass
 
-    Private BackPs() As Collection
+    ' Private BackPs() As Collection
 
     ' 反出 所有的闭合区域
     Sub GetAllClose(ByVal fno As Integer, ByRef Ps() As Collection)

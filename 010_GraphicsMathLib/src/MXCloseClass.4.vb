@@ -8,9 +8,9 @@ Partial Public Class MXCloseClass
     ''' <summary>
     ''' 回退的点集合，只处理1，2从没有，和0，end的情况
     ''' </summary>
-    Private BackPs() As Collection
+    ' Private BackPs() As Collection
 
-    Private ReBackPs() As Collection
+    ' Private ReBackPs() As Collection
 
     ''' <summary>
     ''' 将已知线按给定点延长(距离 = 延长值，相交之后，长的线会无限延长)，形成的点不确定，因此),，并将征集延长

@@ -91,8 +91,8 @@ Partial Public Class MXCloseClass
         If (arcObjs Is Nothing) = True Then Exit Sub
         For i As Integer = 0 To arcObjs.Length - 1
             Dim tempArcObj As ArcBlock = arcObjs(i)
-            Dim tempOrgPt As PointDouble = GetOriginPtByMbr(tempArcObj.DblMbr)
-            Dim tempR As Double = GetRadiusByMbr(tempArcObj.DblMbr)
+            Dim tempOrgPt As PointDouble = ComponentMath.GetOriginPtByMbr(tempArcObj.DblMbr)
+            Dim tempR As Double = ComponentMath.GetRadiusByMbr(tempArcObj.DblMbr)
             ' Arc angles are mirrored with θ → 360 − θ, which reverses the sweep, so start and end
             ' swap to keep the sweep running from start to end. For example, StartAng 30 and
             ' EndAng 90 give 270 and 330.
@@ -141,7 +141,7 @@ Partial Public Class MXCloseClass
             ' The last argument is the middle of the mirrored sweep (270 and 330 give 300). The
             ' tangent at this end is then offset by +1 when the end is the arc's computed start
             ' point and by −1 otherwise, so each arc end gets its own value.
-            tempAngle.m = GetTangentSlope(tempData.LinePs1.Pt, tempOrgPt, tempR, tempStartAng, tempEndAng, (tempStartAng + tempEndAng) / 2)
+            tempAngle.m = LayerObjectClass.GetTangentSlope(tempData.LinePs1.Pt, tempOrgPt, tempR, tempStartAng, tempEndAng, (tempStartAng + tempEndAng) / 2)
             If IsSamePoint(tempData.LinePs1.Pt, tempPs24(0)) = True Then
                 tempAngle.m += 1
             Else
@@ -157,7 +157,7 @@ Partial Public Class MXCloseClass
             tempAngle.LinePs2.fno = 0
             tempAngle.LinePs2.Index = tempAngle.Index
             LinkPsAngle(tempSPtIndex).Add(tempAngle)
-            tempAngle.m = GetTangentSlope(tempData.LinePs2.Pt, tempOrgPt, tempR, tempStartAng, tempEndAng, (tempStartAng + tempEndAng) / 2)
+            tempAngle.m = LayerObjectClass.GetTangentSlope(tempData.LinePs2.Pt, tempOrgPt, tempR, tempStartAng, tempEndAng, (tempStartAng + tempEndAng) / 2)
             If IsSamePoint(tempData.LinePs2.Pt, tempPs24(0)) = True Then
                 tempAngle.m += 1
             Else
@@ -329,8 +329,8 @@ Partial Public Class MXCloseClass
                 LinkPsAngle(tempEPtIndex).Add(tempAngle)
             Else
                 Dim tempArcObj As ArcBlock = DirectCast(tempEntity, ArcBlock)
-                Dim tempOrgPt As PointDouble = GetOriginPtByMbr(tempArcObj.DblMbr)
-                Dim tempR As Double = GetRadiusByMbr(tempArcObj.DblMbr)
+                Dim tempOrgPt As PointDouble = ComponentMath.GetOriginPtByMbr(tempArcObj.DblMbr)
+                Dim tempR As Double = ComponentMath.GetRadiusByMbr(tempArcObj.DblMbr)
                 Dim tempStartAng As Double = 360 - tempArcObj.EndAng
                 Dim tempEndAng As Double = 360 - tempArcObj.StartAng
                 Dim tempPs24(1) As PointDouble
@@ -373,7 +373,7 @@ Partial Public Class MXCloseClass
                 DataPsCol.Add(tempData, tempData.Index.ToString)
 
                 tempAngle.Index = tempData.Index
-                tempAngle.m = GetTangentSlope(tempData.LinePs1.Pt, tempOrgPt, tempR, tempStartAng, tempEndAng, (tempStartAng + tempEndAng) / 2)
+                tempAngle.m = LayerObjectClass.GetTangentSlope(tempData.LinePs1.Pt, tempOrgPt, tempR, tempStartAng, tempEndAng, (tempStartAng + tempEndAng) / 2)
                 If IsSamePoint(tempData.LinePs1.Pt, tempPs24(0)) = True Then
                     tempAngle.m += 1
                 Else
@@ -388,7 +388,7 @@ Partial Public Class MXCloseClass
                 tempAngle.LinePs2.fno = 0
                 tempAngle.LinePs2.Index = tempAngle.Index
                 LinkPsAngle(tempSPtIndex).Add(tempAngle)
-                tempAngle.m = GetTangentSlope(tempData.LinePs2.Pt, tempOrgPt, tempR, tempStartAng, tempEndAng, (tempStartAng + tempEndAng) / 2)
+                tempAngle.m = LayerObjectClass.GetTangentSlope(tempData.LinePs2.Pt, tempOrgPt, tempR, tempStartAng, tempEndAng, (tempStartAng + tempEndAng) / 2)
                 If IsSamePoint(tempData.LinePs2.Pt, tempPs24(0)) = True Then
                     tempAngle.m += 1
                 Else

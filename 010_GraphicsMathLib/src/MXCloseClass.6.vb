@@ -3,9 +3,9 @@ Imports CadLib.Math
 Imports CadLib.CadMath
 Partial Public Class MXCloseClass
 
-   Private BackPs() As Collection
+   ' Private BackPs() As Collection
 
-   Private ReBackPs() As Collection
+   ' Private ReBackPs() As Collection
 
 
    Public Sub GetMaxCloseArea(ByRef Ps() As Collection, ByRef RePs() As Collection)

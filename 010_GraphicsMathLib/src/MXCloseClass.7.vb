@@ -2,8 +2,8 @@ Imports CadLib
 
 Imports System.Math
 Partial Public Class MXCloseClass
-    Private BackPs As Collection()
-    Private ReBackPs As Collection()
+    ' Private BackPs As Collection()
+    ' Private ReBackPs As Collection()
 
     '获取所有外边线
     Public Sub GetAllLine(ByRef Ps As Collection())

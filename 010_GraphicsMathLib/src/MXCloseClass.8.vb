@@ -418,7 +418,7 @@ Partial Public Class MXCloseClass
                 PtTmp = pts1
             End If
             If IsSameAngle(stagfirst, stagsecond) Then
-                If Not IsSameAngle1(stagfirst, stagsecond) Then
+                If Not LayerObjectClass.IsSameAngle1(stagfirst, stagsecond) Then
                     ' The joined line runs between the two far ends, which drops the shared point
                     ' cpt.
                     UnionObj = LayerObjectClass.ConstructGraphy(BasePtOne, PtTmp)

@@ -4,7 +4,7 @@ Imports System.Windows
 Imports GraphicsMathLib.ComponentMath
 Imports CadLib
 Partial Public Class MXCloseClass
-    Private BackPs() As Collection
+    ' Private BackPs() As Collection
 
     ''' <summary>
     ''' 找线
@@ -263,7 +263,7 @@ Partial Public Class MXCloseClass
             ' For an arc the tangent at userpt2 is used, then shifted by 1: +1 when userpt2 is the
             ' point at the start angle dsArg, -1 otherwise. So the two ends of one arc give
             ' different search angles.
-            Dim d As Double = GetTangentSlope(userpt2.Pt, acPt, acgr, dsArg, deArg, (dsArg + deArg) / 2)
+            Dim d As Double = LayerObjectClass.GetTangentSlope(userpt2.Pt, acPt, acgr, dsArg, deArg, (dsArg + deArg) / 2)
             Dim CirclePoint As PointDouble = GetExtendPt(acPt, dsArg, acgr)
             If IsSamePoint(userpt2.Pt, CirclePoint) Then
                 d = d + 1

@@ -436,7 +436,7 @@ Public Class MXGirderBreakClass
         If IsSamePoint(line1pt1, line2pt1) Then
             Dim a1 As Double = GetLineAngle(line1pt2, line1pt1)
             Dim a2 As Double = GetLineAngle(line2pt2, line2pt1)
-            If IsSameAngle1(a1, a2) Then
+            If ComponentMath.IsSameAngle1(a1, a2) Then
                 If CalcDistance(line1pt1, line1pt2) >= CalcDistance(line2pt1, line2pt2) Then
                     DeleteObj(fid)
                 Else
@@ -448,7 +448,7 @@ Public Class MXGirderBreakClass
         ElseIf IsSamePoint(line1pt1, line2pt2) Then
             Dim a1 As Double = GetLineAngle(line1pt2, line1pt1)
             Dim a2 As Double = GetLineAngle(line2pt1, line2pt2)
-            If IsSameAngle1(a1, a2) Then
+            If ComponentMath.IsSameAngle1(a1, a2) Then
                 If CalcDistance(line1pt1, line1pt2) >= CalcDistance(line2pt1, line2pt2) Then
                     DeleteObj(fid)
                 Else
@@ -461,7 +461,7 @@ Public Class MXGirderBreakClass
         ElseIf IsSamePoint(line1pt2, line2pt1) Then
             Dim a1 As Double = GetLineAngle(line1pt1, line1pt2)
             Dim a2 As Double = GetLineAngle(line2pt2, line2pt1)
-            If IsSameAngle1(a1, a2) Then
+            If ComponentMath.IsSameAngle1(a1, a2) Then
                 If CalcDistance(line1pt1, line1pt2) >= CalcDistance(line2pt1, line2pt2) Then
                     DeleteObj(fid)
                 Else
@@ -475,7 +475,7 @@ Public Class MXGirderBreakClass
         ElseIf IsSamePoint(line1pt2, line2pt2) Then
             Dim a1 As Double = GetLineAngle(line1pt1, line1pt2)
             Dim a2 As Double = GetLineAngle(line2pt1, line2pt2)
-            If IsSameAngle1(a1, a2) Then
+            If ComponentMath.IsSameAngle1(a1, a2) Then
                 If CalcDistance(line1pt1, line1pt2) >= CalcDistance(line2pt1, line2pt2) Then
                     DeleteObj(fid)
                 Else

@@ -144,12 +144,12 @@ Partial Public Class OverlayClass
                         If dis1 > dis2 Then
                             Dim TempNew As PointDouble
                             TempNew = New PointDouble((pt.X + Parts(i + 1).X) / 2, (pt.Y + Parts(i + 1).Y) / 2)
-                            If Areapath.IsVisible(TempNew.X, TempNew.Y) = True Then
+                            If Areapath.IsVisible(CSng(TempNew.X), CSng(TempNew.Y)) = True Then
                                 TempSource.DrawLine(pt, Parts(i + 1))
                             End If
                         Else
                             Dim TempNew As New PointDouble((pt.X + Parts(i).X) / 2, (pt.Y + Parts(i).Y) / 2)
-                            If Areapath.IsVisible(TempNew.X, TempNew.Y) = True Then
+                            If Areapath.IsVisible(CSng(TempNew.X), CSng(TempNew.Y)) = True Then
                                 TempSource.DrawLine(pt, Parts(i))
                             End If
                         End If
@@ -265,11 +265,11 @@ Partial Public Class OverlayClass
                         If dis1 > dis2 Then
                             Dim objTemp As GraphicsBlock = ConstructGraphy(pt, Parts(i + 1))
                             ' Continue For drops this crossing and goes on to the next j.
-                            If IsFullContain(maxObj, objTemp) = False Then Continue For
+                            If LayerObjectClass.IsFullContain(maxObj, objTemp) = False Then Continue For
                             TempSource.DrawLine(pt, Parts(i + 1))
                         Else
                             Dim objTemp As GraphicsBlock = ConstructGraphy(pt, Parts(i))
-                            If IsFullContain(maxObj, objTemp) = False Then Continue For
+                            If LayerObjectClass.IsFullContain(maxObj, objTemp) = False Then Continue For
                             TempSource.DrawLine(pt, Parts(i))
                         End If
                     End If
@@ -294,7 +294,7 @@ Partial Public Class OverlayClass
                     Obj1.GetBegEndPoint(lineBeg2, lineEnd2)
                     Dim ang1 As Double = GetLineAngle(lineBeg1, lineEnd1)
                     Dim ang2 As Double = GetLineAngle(lineBeg2, lineEnd2)
-                    If IsSameAngle(ang1, ang2) = True Then
+                    If LayerObjectClass.IsSameAngle(ang1, ang2) = True Then
                         ' Two polylines are merged into one segment spanning both when they have
                         ' the same angle and the first one's start point lies on the other's line.
                         If IsOnLine(lineBeg1, lineBeg2, lineEnd2) = True Then
@@ -324,7 +324,7 @@ Partial Public Class OverlayClass
                             ' The merge happens only when the midpoint of the merged line lies
                             ' inside graphy's filled path. Otherwise the scan moves on to the next
                             ' i.
-                            If Areapath.IsVisible(ptTemp.X, ptTemp.Y) = False Then Continue For
+                            If Areapath.IsVisible(CSng(ptTemp.X), CSng(ptTemp.Y)) = False Then Continue For
                             Dim objTemp1 As GraphicsBlock = ConstructGraphy(lineEndTemp, lineBegTemp)
                             If UnionObjsTemp Is Nothing Then
                                 ReDim Preserve UnionObjsTemp(0)
@@ -385,11 +385,11 @@ Partial Public Class OverlayClass
                                 Dim dis2 As Double = CalcDistance(lineEnd, ptTow)
                                 If dis1 > dis2 Then
                                     Dim objTemp As GraphicsBlock = ConstructGraphy(ptTow, lineEnd)
-                                    If IsFullContain(maxObj, objTemp) = False Then Continue For
+                                    If LayerObjectClass.IsFullContain(maxObj, objTemp) = False Then Continue For
                                     TempSource.DrawLine(ptTow, lineEnd)
                                 Else
                                     Dim objTemp As GraphicsBlock = ConstructGraphy(ptTow, lineBeg)
-                                    If IsFullContain(maxObj, objTemp) = False Then Continue For
+                                    If LayerObjectClass.IsFullContain(maxObj, objTemp) = False Then Continue For
                                     TempSource.DrawLine(ptTow, lineBeg)
                                 End If
                             End If
@@ -407,11 +407,11 @@ Partial Public Class OverlayClass
                                 Dim dis2 As Double = CalcDistance(lineEnd, ptTow)
                                 If dis1 > dis2 Then
                                     Dim objTemp As GraphicsBlock = ConstructGraphy(ptTow, lineEnd)
-                                    If IsFullContain(maxObj, objTemp) = False Then Continue For
+                                    If LayerObjectClass.IsFullContain(maxObj, objTemp) = False Then Continue For
                                     TempSource.DrawLine(ptTow, lineEnd)
                                 Else
                                     Dim objTemp As GraphicsBlock = ConstructGraphy(ptTow, lineBeg)
-                                    If IsFullContain(maxObj, objTemp) = False Then Continue For
+                                    If LayerObjectClass.IsFullContain(maxObj, objTemp) = False Then Continue For
                                     TempSource.DrawLine(ptTow, lineBeg)
                                 End If
                             End If
@@ -456,7 +456,7 @@ Partial Public Class OverlayClass
     Public Shared Function IsOverGraphy(ByVal srcObj As GraphicsBlock, ByVal destObj As GraphicsBlock) As Boolean
         If srcObj Is Nothing Or destObj Is Nothing Then Return False
         ' Or does not short-circuit, so both containment tests always run.
-        If IsFullContain(srcObj, destObj) = True Or IsFullContain(destObj, srcObj) = True Then Return True
+        If LayerObjectClass.IsFullContain(srcObj, destObj) = True Or LayerObjectClass.IsFullContain(destObj, srcObj) = True Then Return True
         Dim Areapath As GraphicsPath = Nothing
         GraphyTransPath(srcObj, Areapath)
         If Areapath Is Nothing Then Return False
@@ -522,7 +522,7 @@ Partial Public Class OverlayClass
     End Function
     Public Shared Function IsOverGraphy1(ByVal srcObj As GraphicsBlock, ByVal destObj As GraphicsBlock) As Boolean
         If srcObj Is Nothing Or destObj Is Nothing Then Return False
-        If IsFullContain(srcObj, destObj) = True Or IsFullContain(destObj, srcObj) = True Then Return True
+        If LayerObjectClass.IsFullContain(srcObj, destObj) = True Or LayerObjectClass.IsFullContain(destObj, srcObj) = True Then Return True
         Dim Areapath As GraphicsPath = Nothing
         GraphyTransPath(srcObj, Areapath)
         If Areapath Is Nothing Then Return False
