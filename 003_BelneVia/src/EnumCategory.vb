@@ -11,6 +11,9 @@ Public Enum EComponentGraphyCategory
     ''' 面图元 如：内间净距
     ''' </summary>
     Face = 3
+    Point_Component = Point
+    Curve_Component = Curve
+    Face_Component = Face
     ''' <summary>
     ''' None is declared last but, being zero, is the default value.
     ''' </summary>
@@ -36,4 +39,10 @@ Public Enum EDeleteGraphyCategory
     ''' </summary>
     ''' <remarks></remarks>
     Instance = 2
+    ''' <summary>基本实体与实例图元都删除</summary>
+    Both = EntityAndInstance
+    ''' <summary>仅删除基本实体</summary>
+    BaseGraphy = BaseGraphyEntity
+    ''' <summary>都不删除</summary>
+    None = -1
 End Enum

@@ -57,4 +57,21 @@ Partial Public Class RegexClass
             Return "[" & Regex.Escape(RvtUserlessChars).Replace("]", "\]") & "]"
         End Get
     End Property
+    ''' <summary>
+    ''' A concrete grade written with its letter, "C30", "C35.5": the form a floor's grade is kept in.
+    ''' </summary>
+    Public Shared ReadOnly Property LevelFromMatchReg As String
+        Get
+            Return "[Cc]\d{2}(?:\.\d+)?"
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' A concrete grade given by its number alone, "30": taken when no lettered grade is found.
+    ''' </summary>
+    Public Shared ReadOnly Property LevelToMatchReg As String
+        Get
+            Return "\d{2}(?:\.\d+)?"
+        End Get
+    End Property
 End Class

@@ -14,11 +14,14 @@ namespace MxDrawXLib
         public void BeginSetValue() => AssertWriteEnabled();
         public void EntSetValue() => Db?.Changed(this, false);
         void Put(string n, object v) { AssertWriteEnabled(); Vals[n] = v; }
-        public void SetLong(string name, int val) => Put(name, val);
+        public override void SetLong(string name, int val) => Put(name, val);
+        public void SetLongPtr(string name, long val) => Put(name, val);
+        public long GetLongPtr(string name) => Vals.TryGetValue(name, out var v) ? Convert.ToInt64(v) : 0;
+        public MxDrawPoints IntersectWith(MxDrawEntity other, MCAD_McExtendOption option = MCAD_McExtendOption.mcExtendNone) => G.Intersect(this, (MxDrawEntityClass)other, option);
         public void SetDouble(string name, double val) => Put(name, val);
         public void SetString(string name, string val) => Put(name, val ?? "");
         public void SetPoint(string name, MxDrawPoint val) => Put(name, G.P(val));
-        public int GetLong(string name) => Vals.TryGetValue(name, out var v) ? Convert.ToInt32(v) : 0;
+        public override int GetLong(string name) => Vals.TryGetValue(name, out var v) ? Convert.ToInt32(v) : 0;
         public double GetDouble(string name) => Vals.TryGetValue(name, out var v) ? Convert.ToDouble(v) : 0;
         public string GetString(string name) => Vals.TryGetValue(name, out var v) ? Convert.ToString(v, System.Globalization.CultureInfo.InvariantCulture) : "";
         public MxDrawPoint GetPoint(string name) => Vals.TryGetValue(name, out var v) && v is MxDrawPoint p ? G.P(p) : new MxDrawPointClass();

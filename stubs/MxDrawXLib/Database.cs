@@ -192,7 +192,7 @@ namespace MxDrawXLib
         internal override MxDrawResbuf Computed(string name)
         {
             if (!name.StartsWith("CXML_", StringComparison.Ordinal) || Db == null) return null;
-            var r = new MxDrawResbufClass(); r.AddObjectId(AddEntity(new MxDrawCustomEntityClass { Guid = name.Substring(5) })); return r;
+            var ce = new MxDrawCustomEntityClass { Guid = name.Substring(5) }; AddEntity(ce); var r = new MxDrawResbufClass(); r.Put(ce, 330); return r;
         }
     }
 

@@ -20,6 +20,9 @@ namespace MxDrawXLib
         public void AssertWriteEnabled() { Db?.Undo.Touch(this); }
         public virtual void Erase() { if (Db != null && !Erased) { Db.Undo.Touch(this); Erased = true; Db.Changed(this, true); } }
         public MxDrawResbuf GetProp(string name) => Props.TryGetValue(name, out var r) ? r : Computed(name);
+        // A named whole number kept with the entity (custom entities keep theirs with their other values).
+        public virtual void SetLong(string name, int val) { var r = new MxDrawResbufClass(); r.AddLong(val); SetProp(name, r); }
+        public virtual int GetLong(string name) => Props.TryGetValue(name, out var r) && r.Count > 0 ? r.AtLong(0) : 0;
         internal virtual MxDrawResbuf Computed(string name) => null;
         // "drawOrder" (a long) places the entity among its owner's entities: a larger number draws later.
         public void SetProp(string name, MxDrawResbuf val) { AssertWriteEnabled(); Props[name] = val; if (name == "drawOrder") (Owner as MxDrawBlockTableRecordClass)?.SortByDrawOrder(); }
@@ -153,6 +156,8 @@ namespace MxDrawXLib
         public double GetStartParam() => 0;
         public double StartParam => 0;
         public double GetEndParam() => GetLength2();
+        // Tangent of the curve at the point of it closest to pt.
+        public MxDrawVector3d GetFirstDerivEx(MxDrawPoint pt) { MxDrawVector3d v = new MxDrawVector3dClass(); GetFirstDeriv(GetDistAtPoint2(GetClosestPointTo2(pt)), ref v); return v; }
         public bool GetFirstDeriv(double param, ref MxDrawVector3d vec)
         {
             double d = param;

@@ -113,6 +113,7 @@ namespace MxDrawXLib
         double GetStartParam();
         double StartParam { get; }
         double GetEndParam();
+        MxDrawVector3d GetFirstDerivEx(MxDrawPoint pt);
         bool GetFirstDeriv(double param, ref MxDrawVector3d vec);
         MxDrawPoints GetSamplePoints(int count);
     }
@@ -124,11 +125,12 @@ namespace MxDrawXLib
         string Guid { get; set; }
         void BeginSetValue();
         void EntSetValue();
-        void SetLong(string name, int val);
+        void SetLongPtr(string name, long val);
+        long GetLongPtr(string name);
+        MxDrawPoints IntersectWith(MxDrawEntity other, MCAD_McExtendOption option = MCAD_McExtendOption.mcExtendNone);
         void SetDouble(string name, double val);
         void SetString(string name, string val);
         void SetPoint(string name, MxDrawPoint val);
-        int GetLong(string name);
         double GetDouble(string name);
         string GetString(string name);
         MxDrawPoint GetPoint(string name);
@@ -398,6 +400,8 @@ namespace MxDrawXLib
         void AssertWriteEnabled();
         void Erase();
         MxDrawResbuf GetProp(string name);
+        void SetLong(string name, int val);
+        int GetLong(string name);
         void SetProp(string name, MxDrawResbuf val);
         MxDrawMcDbObject Clone();
     }

@@ -30,6 +30,13 @@ Namespace Box
         End Sub
 
         ''' <summary>
+        ''' Box around the points of the array.
+        ''' </summary>
+        Public Sub New(ByVal ps As MxDrawPoint())
+            MyBase.New(ps)
+        End Sub
+
+        ''' <summary>
         ''' Corners as given, min first.
         ''' </summary>
         Public Sub New(ByVal minPt As MxDrawPoint, ByVal maxPt As MxDrawPoint)

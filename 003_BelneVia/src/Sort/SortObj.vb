@@ -379,6 +379,11 @@ Namespace Sort
                 Return _Oder
             End Get
         End Property
+        Public ReadOnly Property PropertyOrderAttribute() As Integer
+            Get
+                Return _Oder
+            End Get
+        End Property
     End Class
 #End Region
 
