@@ -234,6 +234,7 @@ namespace DevExpress.XtraTreeList
     // A tree list on a WinForms TreeView: each node shows its visible columns' texts; bound data builds the nodes by key and parent field.
     public class TreeList : TreeView, ISupportInitialize
     {
+        public DevExpress.XtraEditors.LookAndFeelHolder LookAndFeel { get; } = new DevExpress.XtraEditors.LookAndFeelHolder();
         object dataSource; int nextId; int unbound; bool syncing, initializing;
         TreeListNode focused;
         public TreeList()
