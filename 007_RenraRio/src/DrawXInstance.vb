@@ -291,7 +291,7 @@ Public Class DrawXInstance
         Dim MxTemp As MxDrawCustomEntity = cadObj.ObjectIdToObject(acResbuf.AtObjectId(0))
         acResbuf.RemoveAll()
         ' Release the COM result buffer now rather than waiting for garbage collection.
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(acResbuf)
+        Marshal.ReleaseComObject(acResbuf)
         Return MxTemp
     End Function
     ''' <summary>

@@ -202,7 +202,7 @@ Public Class FileManager
         If File.Exists(destFilepathName) Then
             File.Delete(destFilepathName)
         End If
-        ZipFile.CreateFromDirectory(bakPath & "project", destFilepathName)
+        ZipFile.CreateFromDirectory(mDb.GetCurrentProjectDirectory(), destFilepathName)
     End Sub
 
     Public Sub ProjectSave()
@@ -212,7 +212,9 @@ Public Class FileManager
         ' A backup copy is made beside the archive, so "a.cdb" becomes "a.bak". True overwrites an
         ' older backup.
         Dim newProjectName As String = projectPath.Replace(".cdb", ".bak")
-        File.Copy(projectPath, newProjectName, True)
+        If newProjectName <> projectPath Then
+            File.Copy(projectPath, newProjectName, True)
+        End If
     End Sub
 
     Public Sub Close()

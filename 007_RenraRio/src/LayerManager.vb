@@ -217,7 +217,7 @@ Public Class LayerManager
 
     Public Sub SetAllLayerVisible(cptBn As Boolean, baseGraphyBn As Boolean)
         For Each item In mGroupLayerDic
-            For Each layer In item.Value.Layers
+            For Each layer As String In item.Value.Layers
                 LayerOperate.SetLayerVisible(mCadObj, layer, baseGraphyBn)
             Next
         Next
@@ -229,7 +229,7 @@ Public Class LayerManager
 
     Public Sub SetAllBaseLayerVisible(baseGraphyBn As Boolean)
         For Each item In mGroupLayerDic
-            For Each layer In item.Value.Layers
+            For Each layer As String In item.Value.Layers
                 LayerOperate.SetLayerVisible(mCadObj, layer, baseGraphyBn)
             Next
         Next
@@ -332,7 +332,7 @@ Public Class LayerManager
                 Continue For
             End If
 
-            For Each layer In item.Value.Layers
+            For Each layer As String In item.Value.Layers
                 re.Add(layer)
             Next
         Next

@@ -286,7 +286,7 @@ Public Class MxDrawEx
             Throw New Exception("楼层不能为空！")
         End If
 
-        If RegexClass.IsCantainsRvtUserlessChar(name) Then
+        If BelneVia.RegexClass.IsCantainsRvtUserlessChar(name) Then
             Throw New Exception("不可用字符串：/t,%,{,},\n,\t,\\,\f,\v,\a,\r,/n等!")
 
         End If
@@ -397,7 +397,7 @@ Public Class MxDrawEx
         ' StructureType is set after CreateNewXSymbleEnd, so AddXSymbleEnd handlers run before it
         ' is assigned. The other Create methods follow the same order.
         sy.StructureType = "矩形柱"
-        FenreNexCommon.FilterClassUtil.GetColumnTypeFilter(True).Contains(name, sy.StructureType)
+        FilterClassUtil.GetColumnTypeFilter(True).Contains(name, sy.StructureType)
         Return sy
     End Function
 
@@ -424,7 +424,7 @@ Public Class MxDrawEx
 
         CreateNewXSymbleEnd(sy, True)
         sy.StructureType = "矩形柱"
-        FenreNexCommon.FilterClassUtil.GetColumnTypeFilter(True).Contains(name, sy.StructureType)
+        FilterClassUtil.GetColumnTypeFilter(True).Contains(name, sy.StructureType)
 
         Return sy
     End Function
@@ -447,7 +447,7 @@ Public Class MxDrawEx
 
         CreateNewXSymbleEnd(sy, True)
         sy.StructureType = "矩形柱"
-        FenreNexCommon.FilterClassUtil.GetColumnTypeFilter(True).Contains(name, sy.StructureType)
+        FilterClassUtil.GetColumnTypeFilter(True).Contains(name, sy.StructureType)
         Return sy
     End Function
 
@@ -515,7 +515,7 @@ Public Class MxDrawEx
         sy = New XSymbleDoor(CadObj, name, floorNum, width, height)
         CreateNewXSymbleEnd(sy, True)
         sy.StructureType = "门"
-        FenreNexCommon.FilterClassUtil.GetMCDTypeFilter(True).Contains(name, sy.StructureType)
+        FilterClassUtil.GetMCDTypeFilter(True).Contains(name, sy.StructureType)
         Return sy
     End Function
 
@@ -537,7 +537,7 @@ Public Class MxDrawEx
 
         CreateNewXSymbleEnd(sy, True)
         sy.StructureType = "窗"
-        FenreNexCommon.FilterClassUtil.GetMCDTypeFilter(True).Contains(name, sy.StructureType)
+        FilterClassUtil.GetMCDTypeFilter(True).Contains(name, sy.StructureType)
         Return sy
     End Function
 
@@ -571,7 +571,7 @@ Public Class MxDrawEx
             sy = New XSymbleIFFirst(CadObj, floor, name, a1, b1, h1)
             CreateNewXSymbleEnd(sy, True)
             sy.StructureType = ComponentNameType.DljcType
-            FenreNexCommon.FilterClassUtil.GetIFTypeFilter(True).Contains(name, sy.StructureType)
+            FilterClassUtil.GetIFTypeFilter(True).Contains(name, sy.StructureType)
 
         End If
 
@@ -610,7 +610,7 @@ Public Class MxDrawEx
             sy = New XSymbleIFSecond(CadObj, floor, name, a1, b1, h1, a2, b2, h2)
             CreateNewXSymbleEnd(sy, True)
             sy.StructureType = ComponentNameType.DljcType
-            FenreNexCommon.FilterClassUtil.GetIFTypeFilter(True).Contains(name, sy.StructureType)
+            FilterClassUtil.GetIFTypeFilter(True).Contains(name, sy.StructureType)
 
         End If
 
@@ -655,7 +655,7 @@ Public Class MxDrawEx
             sy = New XSymbleIFThired(CadObj, floor, name, a1, b1, h1, a2, b2, h2, a3, b3, h3)
             CreateNewXSymbleEnd(sy, True)
             sy.StructureType = ComponentNameType.DljcType
-            FenreNexCommon.FilterClassUtil.GetIFTypeFilter(True).Contains(name, sy.StructureType)
+            FilterClassUtil.GetIFTypeFilter(True).Contains(name, sy.StructureType)
 
         End If
 
@@ -697,7 +697,7 @@ Public Class MxDrawEx
             sy = New XSymbleIFSlope(CadObj, floor, name, a1, b1, h1, a2, b2, h2)
             CreateNewXSymbleEnd(sy, True)
             sy.StructureType = ComponentNameType.DljcType
-            FenreNexCommon.FilterClassUtil.GetIFTypeFilter(True).Contains(name, sy.StructureType)
+            FilterClassUtil.GetIFTypeFilter(True).Contains(name, sy.StructureType)
 
         End If
 
@@ -738,7 +738,7 @@ Public Class MxDrawEx
             sy = New XSymbleIFInvertedPrism(CadObj, floor, name, a1, b1, h1, a2, b2, h2)
             CreateNewXSymbleEnd(sy, True)
             sy.StructureType = ComponentNameType.DljcType
-            FenreNexCommon.FilterClassUtil.GetIFTypeFilter(True).Contains(name, sy.StructureType)
+            FilterClassUtil.GetIFTypeFilter(True).Contains(name, sy.StructureType)
 
         End If
 
@@ -765,7 +765,7 @@ Public Class MxDrawEx
 
             CreateNewXSymbleEnd(sy, True)
             sy.StructureType = ComponentNameType.DljcType
-            FenreNexCommon.FilterClassUtil.GetIFTypeFilter(True).Contains(name, sy.StructureType)
+            FilterClassUtil.GetIFTypeFilter(True).Contains(name, sy.StructureType)
 
         End If
 
@@ -793,7 +793,7 @@ Public Class MxDrawEx
             sy = New XSymbleBeam(CadObj, floor, name, width, height, spanStr)
             CreateNewXSymbleEnd(sy, True)
             sy.StructureType = "梁"
-            FenreNexCommon.FilterClassUtil.GetBeamTypeFilter(True).Contains(name, sy.StructureType)
+            FilterClassUtil.GetBeamTypeFilter(True).Contains(name, sy.StructureType)
         End If
 
         Return sy
@@ -820,7 +820,7 @@ Public Class MxDrawEx
             sy = New XSymbleFoundationBeam(CadObj, floor, name, width, height, spanStr)
             CreateNewXSymbleEnd(sy, True)
             sy.StructureType = "基础梁"
-            FenreNexCommon.FilterClassUtil.GetFBTypeFilter(True).Contains(name, sy.StructureType)
+            FilterClassUtil.GetFBTypeFilter(True).Contains(name, sy.StructureType)
         End If
 
         Return sy
@@ -844,7 +844,7 @@ Public Class MxDrawEx
             sy = New XSymbleBrickWall(CadObj, floor, name, width)
             CreateNewXSymbleEnd(sy, True)
             sy.StructureType = "砖墙"
-            FenreNexCommon.FilterClassUtil.GetBrickWallTypeFilter(True).Contains(name, sy.StructureType)
+            FilterClassUtil.GetBrickWallTypeFilter(True).Contains(name, sy.StructureType)
         End If
 
 
@@ -868,7 +868,7 @@ Public Class MxDrawEx
             sy = New XSymbleCoreWall(CadObj, floor, name, width)
             CreateNewXSymbleEnd(sy, True)
             sy.StructureType = "核心筒墙"
-            FenreNexCommon.FilterClassUtil.GetCoreWallTypeFilter(True).Contains(name, sy.StructureType)
+            FilterClassUtil.GetCoreWallTypeFilter(True).Contains(name, sy.StructureType)
         End If
 
 
@@ -1010,7 +1010,7 @@ Public Class MxDrawEx
         myRes.RemoveAll()
         ' The result buffer is a COM object, so it is released explicitly once the id has been
         ' read.
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(myRes)
+        Marshal.ReleaseComObject(myRes)
 
         ' All values are written between BeginSetValue and EntSetValue.
         gj.BeginSetValue()
@@ -1508,51 +1508,51 @@ Public Class MxDrawEx
         ' Adds one root node with parent -1, then the sorted definitions as its children, keyed by
         ' GetHashCode. Root ids are fixed per kind. An unrecognised component adds nothing at all.
         Dim listGj As New List(Of XDbSymble.XSymble)
-        If component = FenreNexCommon.ComponentNameType.DljcType Then
-            listGj = GetXSymbleOfType(FenreNexCommon.ComponentNameType.DljcType, currFloor)
+        If component = ComponentNameType.DljcType Then
+            listGj = GetXSymbleOfType(ComponentNameType.DljcType, currFloor)
             currParentID = 0
-            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, FenreNexCommon.ComponentNameType.DoorType, 3, Nothing))
-        ElseIf component = FenreNexCommon.ComponentNameType.JclType Then
-            listGj = GetXSymbleOfType(FenreNexCommon.ComponentNameType.JclType, currFloor)
+            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, ComponentNameType.DoorType, 3, Nothing))
+        ElseIf component = ComponentNameType.JclType Then
+            listGj = GetXSymbleOfType(ComponentNameType.JclType, currFloor)
             currParentID = 1
-            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, FenreNexCommon.ComponentNameType.JclType, 4, Nothing))
-        ElseIf component = FenreNexCommon.ComponentNameType.ColunmType Then
-            listGj = GetXSymbleOfType(FenreNexCommon.ComponentNameType.ColunmType, currFloor)
+            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, ComponentNameType.JclType, 4, Nothing))
+        ElseIf component = ComponentNameType.ColunmType Then
+            listGj = GetXSymbleOfType(ComponentNameType.ColunmType, currFloor)
             currParentID = 2
-            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, FenreNexCommon.ComponentNameType.ColunmType, 5, Nothing))
-        ElseIf component = FenreNexCommon.ComponentNameType.BeamType Then
-            listGj = GetXSymbleOfType(FenreNexCommon.ComponentNameType.BeamType, currFloor)
+            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, ComponentNameType.ColunmType, 5, Nothing))
+        ElseIf component = ComponentNameType.BeamType Then
+            listGj = GetXSymbleOfType(ComponentNameType.BeamType, currFloor)
             currParentID = 3
-            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, FenreNexCommon.ComponentNameType.BeamType, 6, Nothing))
-        ElseIf component = FenreNexCommon.ComponentNameType.CorewallType Then
-            listGj = GetXSymbleOfType(FenreNexCommon.ComponentNameType.CorewallType, currFloor)
+            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, ComponentNameType.BeamType, 6, Nothing))
+        ElseIf component = ComponentNameType.CorewallType Then
+            listGj = GetXSymbleOfType(ComponentNameType.CorewallType, currFloor)
             currParentID = 4
-            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, FenreNexCommon.ComponentNameType.CorewallType, 7, Nothing))
-        ElseIf component = FenreNexCommon.ComponentNameType.BrickwallType Then
-            listGj = GetXSymbleOfType(FenreNexCommon.ComponentNameType.BrickwallType, currFloor)
+            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, ComponentNameType.CorewallType, 7, Nothing))
+        ElseIf component = ComponentNameType.BrickwallType Then
+            listGj = GetXSymbleOfType(ComponentNameType.BrickwallType, currFloor)
             currParentID = 5
-            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, FenreNexCommon.ComponentNameType.BrickwallType, 7, Nothing))
-        ElseIf component = FenreNexCommon.ComponentNameType.BoardType Then
+            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, ComponentNameType.BrickwallType, 7, Nothing))
+        ElseIf component = ComponentNameType.BoardType Then
             ' Boards build three roots. Mj, dj and kbmj rebar go under 8 and bfj under 9, and the
             ' method returns without running the common tail below.
-            list.Add(New GJListBdData.NewXSymbleOfType(6, -1, FenreNexCommon.ComponentNameType.BoardType, 8, Nothing))
+            list.Add(New GJListBdData.NewXSymbleOfType(6, -1, ComponentNameType.BoardType, 8, Nothing))
             list.Add(New GJListBdData.NewXSymbleOfType(8, -1, "面筋", 8, Nothing)) '面筋(历史原因，写法如此：里的为主概念，外面的为从)
             list.Add(New GJListBdData.NewXSymbleOfType(9, -1, "底筋", 8, Nothing)) '底筋(历史原因，写法如此：里的为主概念，外面的为从)
             '筋作为父节点，它的子节点需要递归查看----另行处理
-            GetComponent(FenreNexCommon.ComponentNameType.BoardType, currFloor, 6, list)
-            GetComponent(FenreNexCommon.ComponentNameType.BoardmjType, currFloor, 8, list)
-            GetComponent(FenreNexCommon.ComponentNameType.BoarddjType, currFloor, 8, list)
-            GetComponent(FenreNexCommon.ComponentNameType.BoardkbmjType, currFloor, 8, list)
-            GetComponent(FenreNexCommon.ComponentNameType.BoardbfjType, currFloor, 9, list)
+            GetComponent(ComponentNameType.BoardType, currFloor, 6, list)
+            GetComponent(ComponentNameType.BoardmjType, currFloor, 8, list)
+            GetComponent(ComponentNameType.BoarddjType, currFloor, 8, list)
+            GetComponent(ComponentNameType.BoardkbmjType, currFloor, 8, list)
+            GetComponent(ComponentNameType.BoardbfjType, currFloor, 9, list)
             Return
-        ElseIf component = FenreNexCommon.ComponentNameType.WallholeType Then
-            listGj = GetXSymbleOfType(FenreNexCommon.ComponentNameType.WallholeType, currFloor)
+        ElseIf component = ComponentNameType.WallholeType Then
+            listGj = GetXSymbleOfType(ComponentNameType.WallholeType, currFloor)
             currParentID = 7
             list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, "墙洞", 9, Nothing))
-        ElseIf component = FenreNexCommon.ComponentNameType.RaftFoundationBoardType Then
-            listGj = GetXSymbleOfType(FenreNexCommon.ComponentNameType.RaftFoundationBoardType, currFloor)
+        ElseIf component = ComponentNameType.RaftFoundationBoardType Then
+            listGj = GetXSymbleOfType(ComponentNameType.RaftFoundationBoardType, currFloor)
             currParentID = 10 '设置父ID为10，以区分筏板
-            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, FenreNexCommon.ComponentNameType.RaftFoundationBoardType, 10, Nothing))
+            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, ComponentNameType.RaftFoundationBoardType, 10, Nothing))
         End If
 
         '找到子类 更符合需求

@@ -3,7 +3,7 @@ Imports RenraRio.DB
 Imports RenraRio.XDbInstance
 Imports RenraRio.XDbSymble
 
-Module PubModule
+Public Module PubModule
     ''' <summary>
     ''' Shared across the program; holds Nothing until a DbManager is assigned.
     ''' </summary>

@@ -49,6 +49,11 @@ Public Class VersionManager
             Case FileOperateResult.LoadOrSaveFile
                 MsgBox("非可读工程文件", MsgBoxStyle.OkOnly, "Error")
                 Return False
+            Case FileOperateResult.Succeed
+                ' A project in the current format is a zip of the working folder: it is unpacked
+                ' there and its db.xml read.
+                ZipFile.ExtractToDirectory(DbM.GetSrcProjectPath, mFileDir)
+                DbM.FileManager.ReadProjectXmlData(DbM)
         End Select
         Return True
     End Function

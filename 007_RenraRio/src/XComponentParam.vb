@@ -666,7 +666,7 @@ Public Class XComponentParam
         Dim separator As Char = ","c
 
         Dim pValue As String = Nothing
-        For Each str In inHandles
+        For Each str As String In inHandles
             If pValue Is Nothing Then
                 pValue = str
             Else

@@ -27,7 +27,7 @@ Namespace CxEvent
         ''' <summary>
         ''' Both only when both flags are set; BaseGraphy when only the base-graphic flag is set.
         ''' </summary>
-        ReadOnly Property DeleteGraphyCategory() As Global.CxFmCommon.EDeleteGraphyCategory
+        ReadOnly Property DeleteGraphyCategory() As Global.BelneVia.EDeleteGraphyCategory
             Get
                 If IsDeleteBaseGrapy AndAlso IsDeleteInstance Then
                     Return EDeleteGraphyCategory.Both

@@ -149,6 +149,25 @@ Namespace DB
         MCD_DefaultWidth = 109     '墙宽未标注,已使用默认墙宽
         MCD_NotMappingWall = 110     '门窗未锚定到墙上
         Beam_SpanDimNotSure = 112
+        ' The errors the recognition and checks of other parts mark (numbered on from 113).
+        BeamMissSpan = 113
+        err_nameAdd = 114
+        err_nameError = 115
+        POINT_DIM_NO_NAME_H = 116
+        POINT_DIM_PINGMIAN_LEAK = 117
+        DimAttAndRealWidth = 118
+        dljc_err_MappingSymbleNoMappingGraphy = 119
+        UnLinkWall = 120
+        NotSureBeam = 121
+        NoFoundBeamDim = 122
+        McdWidthErr = 123
+        McdTypeNull = 124
+        JzMoreThenOneDimensionInGroup = 125
+        DimNotSure = 126
+        DimHeightNotSet = 127
+        CONFLICT_INS_AND_SYMBLE = 128
+        BeamNameNotNumber = 129
+        BeamNameNoMode = 130
     End Enum
 
     ''' <summary>
@@ -158,6 +177,9 @@ Namespace DB
         First = 1
         Second = 2
         Third = 3
+        ' Errors shown as errors, and marks shown only for the moment.
+        [Error] = 4
+        TempShow = 5
     End Enum
 
     Public Enum ESysRecoParam

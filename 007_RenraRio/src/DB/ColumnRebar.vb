@@ -66,7 +66,7 @@ Namespace DB
 
             Dim resValue As New List(Of String)
             Dim tmpListListZj As New List(Of List(Of LongitudinalRebar))
-            For Each rebar In pRebarManage.ListLongitudinalRebar
+            For Each rebar As RenraRio.Rebar.LongitudinalRebar In pRebarManage.ListLongitudinalRebar
 
                 If rebar.isjj = 4 Then
                     '箍筋
@@ -199,7 +199,7 @@ Namespace DB
                 ' Pairs are applied in order. A bar renamed by an earlier pair can match a later
                 ' old token.
                 For qfa = 0 To tmpListStrOld.Count - 1
-                    For Each rebar In pRebarManage.ListLongitudinalRebar
+                    For Each rebar As RenraRio.Rebar.LongitudinalRebar In pRebarManage.ListLongitudinalRebar
 
                         Dim r As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(rebar.info, "[0-9]+[a-zA-Z]+")
                         If r.Value = tmpListStrOld(qfa) Then
@@ -234,7 +234,7 @@ Namespace DB
             If tmpListStrOld.Count = tmpListStrNew.Count Then
 
                 For qfa = 0 To tmpListStrOld.Count - 1
-                    For Each rebar In pRebarManage.ListHoopingRebar
+                    For Each rebar As RenraRio.Rebar.HoopingRebar In pRebarManage.ListHoopingRebar
 
                         ' Whole-string equality; no pattern is applied to stirrups.
                         If rebar.info = tmpListStrOld(qfa) Then
@@ -277,7 +277,7 @@ Namespace DB
         ''' </summary>
         Public Function IsCanPut(pPoint As MxDrawXLib.MxDrawPoint) As Boolean
 
-            For Each rebar In pRebarManage.ListLongitudinalRebar
+            For Each rebar As RenraRio.Rebar.LongitudinalRebar In pRebarManage.ListLongitudinalRebar
                 Dim pt As New MxDrawXLib.MxDrawPointClass
                 pt.x = rebar.centerPtDx
                 pt.y = rebar.centerPtDy

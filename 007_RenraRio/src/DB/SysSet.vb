@@ -41,7 +41,7 @@ Namespace DB
             For Each item In ComponentVisibleByTypeItems
                 If item.Type = pType Then
                     Dim Strs() = item.VisibleTypes.Split(","c)
-                    For Each str In Strs
+                    For Each str As String In Strs
                         If str = "" Then Continue For
                         re.Add(str)
                     Next

@@ -18,7 +18,7 @@ Namespace TalteTro
         ''' <summary>
         ''' 位置线
         ''' </summary>
-        Default Public ReadOnly Property Location(Optional isGetOffset As Boolean = False) As MxDrawPolyline
+        Public ReadOnly Property Location(Optional isGetOffset As Boolean = False) As MxDrawPolyline
             Get
                 ' This is fetched again on every call, so moving the result does not change the
                 ' stored span.

@@ -98,7 +98,7 @@ Namespace TalteTro
             Next
             ' The grip list is handed back through SetEventRetEx and the resbuf is then released.
             Me.CadObj.SetEventRetEx(dataSets)
-            Runtime.InteropServices.Marshal.ReleaseComObject(dataSets)
+            Marshal.ReleaseComObject(dataSets)
         End Sub
         ' <summary>
         ' 自定义图元点捕捉点
@@ -326,7 +326,7 @@ Namespace TalteTro
             Next
 
             Me.CadObj.SetEventRetEx(dataSets)
-            Runtime.InteropServices.Marshal.ReleaseComObject(dataSets)
+            Marshal.ReleaseComObject(dataSets)
 
             e.pOk = 1
         End Sub

@@ -94,7 +94,7 @@ Namespace TalteTro
             ' The points are handed back through SetEventRetEx, then the resbuf is released at
             ' once.
             Me.CadObj.SetEventRetEx(rsb)
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(rsb)
+            Marshal.ReleaseComObject(rsb)
             e.pOk = 1
         End Sub
 
@@ -282,7 +282,7 @@ Namespace TalteTro
             ' span.
             If curveName.Length > 0 Then
                 '»ćÖĆ±ęÖľÎÄ×Ö
-                Dim curvePline As MxDrawPolyline = mBeam.ListSpan.Item(0)(True)
+                Dim curvePline As MxDrawPolyline = mBeam.ListSpan.Item(0).Location(True)
                 DrawCurveName(pDraw, curvePline, sy.Width, curveName)
             End If
 
@@ -314,7 +314,7 @@ Namespace TalteTro
             Next
 
             Me.CadObj.SetEventRetEx(rsb)
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(rsb)
+            Marshal.ReleaseComObject(rsb)
 
         End Sub
         Public Overrides Sub CxCustom_getOsnapPoints(cus As MxDrawXLib.MxDrawCustomEntity, e As AxMxDrawXLib._DMxDrawXEvents_CustomEntity_getOsnapPointsEvent)

@@ -128,7 +128,7 @@ Friend Class Cx_DoorWindowHoleCustomEntityEvent
         ' The grip list is handed to the control before the COM wrapper is released, and pOk = 1
         ' marks the result as supplied.
         CadObj.SetEventRetEx(res)
-        Runtime.InteropServices.Marshal.ReleaseComObject(res)
+        Marshal.ReleaseComObject(res)
         e.pOk = 1
     End Sub
 

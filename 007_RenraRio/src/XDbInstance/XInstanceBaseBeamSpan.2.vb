@@ -119,7 +119,7 @@ Namespace XDbInstance
             Dim bulge As Double = GetBulge()
 
             Dim xspan As XInstanceBaseBeamSpan = mListGP(0)
-            Dim xlocationcurve As XEntityLocationCurve = xspan.GetOffsetLocationCuve()
+            Dim xlocationcurve As MxDrawPolyline = xspan.GetOffsetLocationCuve()
 
             Dim mylineArr As MxDrawPolyline = New MxDrawPolylineClass()
             mylineArr.AddVertexAt(spt, bulge)

@@ -313,4 +313,72 @@ Public Class XConstKey
 #End Region
 
 End Class
+
+''' <summary>
+''' The keys and layers the symbol classes store under the DxConst names: the same "&amp;Name&amp;"
+''' keys as XConstKey, joined here so that one table holds them.
+''' </summary>
+Public NotInheritable Class DxConst
+    '' Layer of the hidden symbol entities, and the prefix of the instance layers (+ floor + type).
+    Public Const xCusLay As String = "MxCAD_Instance"
+    Public Const xInstanceLay As String = "MxCAD_Instance_"
+    '' Property of the current space that makes the symbol's (hidden) custom entity.
+    Public Const xCusKey As String = mcsMxCadObjPropPrefix & GjGuidConfig.XSymbleModuleGuid
+    '' The floor and the component-type code of a symbol, under the keys the symbol classes write.
+    Public Const ZIndex As String = "FloorId"
+    Public Const FjMc As String = XConstKey.FullName
+    Public Const FjMcName As String = XConstKey.KeyName
+    Public Const FjType As String = "ComponentType"
+    Public Const RevitId As String = XConstKey.RevitID
+    Public Const IsRecoFlag As String = XConstKey.IsRecoNew
+    Public Const NumVerts As String = "&NumVerts&"
+    Public Const Point As String = "&Point&"
+    Public Const BulgeNum As String = "&BulgeNum&"
+    Public Const WidthGeo As String = "&WidthGeo&"
+    '' Message of a symbol given an empty name.
+    Public Const ErrName As String = "名称不能为空。"
+End Class
+
+''' <summary>
+''' The XConstKey keys under the Key* names the column, door/window and column-rebar symbols use.
+''' </summary>
+Public Module XConstKeyNames
+    Public Const KeyB As String = XConstKey.B
+    Public Const KeyH As String = XConstKey.H
+    Public Const KeyR As String = XConstKey.R
+    Public Const KeyW As String = XConstKey.Width
+    Public Const KeyFullName As String = XConstKey.FullName
+    Public Const KeyMcType As String = XConstKey.McType
+    Public Const KeyFloor As String = DxConst.ZIndex
+    Public Const KeyDoWindowHeight As String = XConstKey.WindowHeight
+    Public Const KeyMemo As String = "&Memo&"
+End Module
+
+''' <summary>
+''' The keys the board and foundation-beam symbols store their properties under.
+''' </summary>
+Public NotInheritable Class SymbleProperty
+    Public Const Name As String = XConstKey.Name
+    Public Const ComponentName As String = XConstKey.FullName
+    Public Const ComponentType As String = DxConst.FjType
+    Public Const TopLevel As String = XConstKey.TopLevel
+    Public Const OffSet As String = XConstKey.LevelOffset
+    Public Const floor As String = DxConst.ZIndex
+    Public Const width As String = XConstKey.Width
+    Public Const height As String = XConstKey.Height
+    Public Const 厚度 As String = XConstKey.Think
+    Public Const 跨度 As String = XConstKey.SpanStr
+    Public Const 构件强度 As String = XConstKey.ConcreteStrengthGrade
+    Public Const 面标高 As String = "&FaceLevel&"
+    Public Const 板配筋标注 As String = "&BoardRebarDim&"
+End Class
+
+''' <summary>
+''' Categories of the symbol properties in the property grid.
+''' </summary>
+Public NotInheritable Class CommonCategorys
+    Public Const 构件属性 As String = "构件属性"
+    Public Const 尺寸 As String = "尺寸"
+    Public Const 钢筋信息 As String = "钢筋信息"
+End Class
 End Namespace

@@ -2,7 +2,7 @@ Imports RenraRio.XDbBase
 Imports RenraRio.XDbInstance
 Imports RaldaZa.MxBase.MxGraphic
 Imports RaldaZa.MxBase.MxMath.GeometryMath
-Imports FenreNexCommon.RegexClass
+Imports BelneVia.RegexClass
 Imports System.ComponentModel
 
 Namespace XDbSymble

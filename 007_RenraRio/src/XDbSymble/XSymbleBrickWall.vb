@@ -41,11 +41,11 @@ Namespace XDbSymble
 
 			' Finds entities whose xdata 404 holds this wall's handle, then the entities linked to
 			' each by xdata 376, and marks each one write-enabled so it is updated.
-			Dim ents = GraphicFilter.GetEntityOfXData(404, GetHandle(), "", "")
+			Dim ents = GraphicFilter.GetEntityOfXData(CStr(404), GetHandle(), "", "")
 			If IsNothing(ents) Then Return
 			For Each ent In ents
 				ent.AssertWriteEnabled()
-				Dim dictents = GraphicFilter.GetEntityOfXData(376, ent.handle, "", "")
+				Dim dictents = GraphicFilter.GetEntityOfXData(CStr(376), ent.handle, "", "")
 				If IsNothing(dictents) Then Continue For
 				For Each dic In dictents
 					dic.AssertWriteEnabled()

@@ -45,7 +45,7 @@ Public MustInherit Class XSymbleColunm
             ' A blank or whitespace grade falls back to the floor's PoleLevel without saving it.
             ' If the floor is not found, the blank value is returned.
             If String.IsNullOrWhiteSpace(olds) Then
-                Dim levelId As XDbElement.FloorLevel = m_DbM.FloorManager.GetFloorLevelByFloorId(Me.FloorId)
+                Dim levelId As FloorLevel = m_DbM.FloorManager.GetFloorLevelByFloorId(Me.FloorId)
                 If levelId IsNot Nothing Then
                     olds = levelId.PoleLevel
                 End If
@@ -132,7 +132,7 @@ Public MustInherit Class XSymbleColunm
                 If aEnti IsNot Nothing Then
 
                     Dim pInsColumnRebar As RenraRio.XDbInstance.XInstanceColumnRebar
-                    pInsColumnRebar = RenraRio.XDbInstance.XElementCreate.CreateXInstanceColumnRebar(aEnti)
+                    pInsColumnRebar = RenraRio.XElementCreate.CreateXInstanceColumnRebar(aEnti)
                     _ColumnRebar.pRebarManage.EncryptionArea = pInsColumnRebar.mEncryptionArea
                     _ColumnRebar.pRebarManage.ListLongitudinalRebar = pInsColumnRebar.GetListLongitudinalRebar
                     _ColumnRebar.pRebarManage.ListHoopingRebar = pInsColumnRebar.GetListHoopingRebar
@@ -155,7 +155,7 @@ Public MustInherit Class XSymbleColunm
                 If aEnti IsNot Nothing Then
 
                     Dim pInsColumnRebar As RenraRio.XDbInstance.XInstanceColumnRebar
-                    pInsColumnRebar = RenraRio.XDbInstance.XElementCreate.CreateXInstanceColumnRebar(aEnti)
+                    pInsColumnRebar = RenraRio.XElementCreate.CreateXInstanceColumnRebar(aEnti)
                     ' This floor's data is removed from the linked entity before the value moves
                     ' to XData.
                     pInsColumnRebar.DeleteFloor(FloorId)
