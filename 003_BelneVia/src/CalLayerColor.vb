@@ -88,4 +88,23 @@ Public Class CalLayerColor
     Public Function GetLayer() As String
         Return GetLayerByMoreThenAsString(-1)
     End Function
+
+    ''' <summary>
+    ''' Layers counted whose name holds part (layer names compare without case), the most counted first.
+    ''' </summary>
+    Public Function GetContains(ByVal part As String) As List(Of String)
+        If String.IsNullOrEmpty(part) Then Return New List(Of String)
+        Return mCounts.Where(Function(kv) kv.Key.IndexOf(part, StringComparison.OrdinalIgnoreCase) >= 0).
+            OrderByDescending(Function(kv) kv.Value).Select(Function(kv) kv.Key).ToList()
+    End Function
+
+    ''' <summary>
+    ''' Drops from the tally every layer that is not in layers, so only those count on.
+    ''' </summary>
+    Public Sub RemoveNoContains(ByVal layers As IEnumerable(Of String))
+        Dim keep As New HashSet(Of String)(layers)
+        For Each layer In mCounts.Keys.ToList()
+            If Not keep.Contains(layer) Then mCounts.Remove(layer)
+        Next
+    End Sub
 End Class

@@ -11,4 +11,8 @@ Public Enum DrawType As UShort
     Rect = 4           '画矩形
     Point = 0           '画点
     Circle = 3           '画圆
+    ' Drawn point after point as joined line segments: the drawing commands take them as Line (1).
+    Polyline = Line           '画多段线
+    Board = Line           '画板边线
+    RaftFoundationBoard = Line           '画筏板边线
 End Enum

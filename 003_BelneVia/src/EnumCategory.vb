@@ -14,6 +14,9 @@ Public Enum EComponentGraphyCategory
     Point_Component = Point
     Curve_Component = Curve
     Face_Component = Face
+    ' Block components are placed at a point (columns, foundations), hatches fill a face.
+    Block = Point
+    Hatch = Face
     ''' <summary>
     ''' None is declared last but, being zero, is the default value.
     ''' </summary>

@@ -29,6 +29,11 @@ Public Class GraphicFilterTagged
         pEnt.SetxDataLong(xAppName, 0, tagType)
     End Sub
 
+    ''' <summary> Tags under the text-recognition tag name, XDataAppName.TaggedTypeName. </summary>
+    Shared Sub SetTagged(pEnt As MxDrawEntity, tagType As ETaggedType)
+        SetTagged(pEnt, XDataAppName.TaggedTypeName, tagType)
+    End Sub
+
     Public Shared Function GetTaggedValue(pEnt As MxDrawEntity, xAppName As String) As ETaggedType
         Dim tagValue = pEnt.GetxDataLong2(xAppName, 0)
 

@@ -43,7 +43,7 @@ Public Class RegexClass
     Public Sub New()
         ' Each instance builds its own four patterns, and GetBeamConcentratioMark creates a new
         ' instance on every call.
-        Regex1 = New Regex("^((.)+\(((滑梁)?(\d+|([A-Za-z]+))?((B|KL(XB)?|L|LL|WKL|z?L|JLL|JZL|JL|TZ(-?\w*)?|JZ|BZ)(b|W|N|JN|P)?|BK|S(J(XB)?|C(XB)?)).*)\)((.)*)?$")
+        Regex1 = New Regex("^((.)+)\(((滑梁)?(\d+|([A-Za-z]+))?((B|KL(XB)?|L|LL|WKL|z?L|JLL|JZL|JL|TZ(-?\w*)?|JZ|BZ)(b|W|N|JN|P)?|BK|S(J(XB)?|C(XB)?)).*)\)((.)*)?$")
         Regex2 = New Regex("^((.)*)(\d{2,5}(\s+)?[*xX](\s+)?\d{2,5})((.)*)$")
         Regex3 = New Regex("^((.)+)\((((.)*)(b|W|N|JN|P))\)((.)*)$")
         Regex4 = New Regex("^[^\(|（|\)|（]+$")
@@ -310,7 +310,7 @@ Public Class RegexClass
     ''' <param name="name"></param>
     ''' <param name="replace"></param>
     ''' <returns></returns>
-    Public Shared Function ReplaceRvtUserlessChar(name As String, replace As String) As String
+    Public Shared Function ReplaceRvtUserlessChar(name As String, Optional replace As String = "") As String
         ' An empty name gives "" without running the pattern.
         If String.IsNullOrEmpty(name) Then Return ""
         Return Regex.Replace(name, GetFileSavePathChar, replace)

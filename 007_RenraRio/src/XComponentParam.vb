@@ -6,6 +6,18 @@ Imports MxDrawXLib
 
 Public Class XComponentParam
 
+    ''' <summary> The component type of slabs, under which their instances are layered. </summary>
+    Public Const CPT_CLASS_LAYER As String = ComponentNameType.BoardType
+    ''' <summary> The structure kind of a slab symbol (its component type "BSLJ"). </summary>
+    Public Const STRUCT_TYPE_LAYER As String = "板受力筋"
+
+    ''' <summary> The xdata name under which an entity keeps its symbol's handle (as SetBlockName writes it). </summary>
+    Public Shared ReadOnly Property CPT_ID As String
+        Get
+            Return btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(404)
+        End Get
+    End Property
+
     ''' <summary>
     ''' One labelled group of distinct strings. pType holds the label and listStr holds the values.
     ''' </summary>

@@ -982,7 +982,7 @@ Partial Public Class ComponentMath
         End If
     End Function
 
-    Public Shared Function IsINArc(target As PointDouble, Orign As PointDouble, r As Double, sAng As Double, eAng As Double, WCValue As Integer) As Boolean
+    Public Shared Function IsINArc(target As PointDouble, Orign As PointDouble, r As Double, sAng As Double, eAng As Double, Optional WCValue As Integer = 0) As Boolean
         Dim Distan As Double = CalcDistance(target, Orign)
         If Not (Math.Abs(Distan - r) < 2 + WCValue) Then
             Return False

@@ -530,6 +530,12 @@ Partial Public Class ComponentMath
             Return False
         End If
     End Function
+    ''' <summary>
+    ''' The two points are one point, by the class's test without a tolerance (IsSamePoint).
+    ''' </summary>
+    Public Shared Function Point2IsSame(pt1 As PointDouble, pt2 As PointDouble) As Boolean
+        Return IsSamePoint(pt1, pt2)
+    End Function
     ' 与精度相关
     Public Shared Function IsSamePoint(pt1 As PointDouble, pt2 As PointDouble, wcLen As Double) As Boolean
         ' This is the same square test, with the half-width wcLen chosen by the caller.

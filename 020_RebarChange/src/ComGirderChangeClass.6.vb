@@ -34,7 +34,7 @@ Partial Public Class ComGirderChangeClass
             GetGirderGrap(t, CenterLine, obj2, obj)
             If Not girder.isArcGirder AndAlso Not t.isArcGirder Then
                 ' Straight girders need a GirderLineShape at llist0(0). An empty llist0 throws.
-                If IsSameAngle(DirectCast(girder.llist0(0), GirderLineShape).Angle, DirectCast(t.llist0(0), GirderLineShape).Angle, 2.0) Then
+                If CADComponentMath.IsSameAngle(DirectCast(girder.llist0(0), GirderLineShape).Angle, DirectCast(t.llist0(0), GirderLineShape).Angle, 2.0) Then
                     Dim Lpt1 As PointDouble
                     Dim Lpt2 As PointDouble
                     Dim pt1 As PointDouble
@@ -108,7 +108,7 @@ Partial Public Class ComGirderChangeClass
 
             ' Straight pairs within 2 degrees of each other are never removed here.
             If Not girder.isArcGirder AndAlso Not girder2.isArcGirder Then
-                If IsSameAngle(DirectCast(girder.llist0(0), GirderLineShape).Angle, DirectCast(girder2.llist0(0), GirderLineShape).Angle, 2.0) Then
+                If CADComponentMath.IsSameAngle(DirectCast(girder.llist0(0), GirderLineShape).Angle, DirectCast(girder2.llist0(0), GirderLineShape).Angle, 2.0) Then
                     Continue For
                 End If
             End If
@@ -126,7 +126,7 @@ Partial Public Class ComGirderChangeClass
             GetGirderGrap(girder2, obj1, centLine2, obj3)
 
             If Not girder.isArcGirder AndAlso Not girder2.isArcGirder Then
-                If IsSameAngle(DirectCast(girder.llist0(0), GirderLineShape).Angle, DirectCast(girder2.llist0(0), GirderLineShape).Angle, 2.0) Then
+                If CADComponentMath.IsSameAngle(DirectCast(girder.llist0(0), GirderLineShape).Angle, DirectCast(girder2.llist0(0), GirderLineShape).Angle, 2.0) Then
                     Continue For
                 End If
             End If
@@ -223,7 +223,7 @@ Partial Public Class ComGirderChangeClass
                 num41 = 0
                 ' A candidate running within 2 degrees of col scores 360, the highest score, so
                 ' one parallel candidate sets the side's maximum.
-                If IsSameAngle(ang, col, 2) Then
+                If CADComponentMath.IsSameAngle(ang, col, 2) Then
                     num30 = 360
                 Else
                     ' Angles above 181 are folded to 360 minus the angle, so 270 becomes 90 and
@@ -273,7 +273,7 @@ Partial Public Class ComGirderChangeClass
                 End If
                 Dim num40 As Double = 0
                 Dim num42 As Double = 0
-                If IsSameAngle(ang2, col, 2.0) Then
+                If CADComponentMath.IsSameAngle(ang2, col, 2.0) Then
                     num32 = 360
 
                 Else
@@ -303,7 +303,7 @@ Partial Public Class ComGirderChangeClass
             Next
             ' Example: the candidates peak at 90 and an existing right girder scores 360, so
             ' isNoright is True. Maxima within 2 degrees of each other leave it False.
-            If Not IsSameAngle(num32, num30, 2) AndAlso num32 > num30 Then
+            If Not CADComponentMath.IsSameAngle(num32, num30, 2) AndAlso num32 > num30 Then
                 isNoright = True
             Else
                 isNoright = False
@@ -338,7 +338,7 @@ Partial Public Class ComGirderChangeClass
                 End If
                 Dim num17 As Double = 0
                 Dim num19 As Double = 0
-                If IsSameAngle(ang, col, 2.0) Then
+                If CADComponentMath.IsSameAngle(ang, col, 2.0) Then
                     col2 = 360.0
 
                 Else
@@ -382,7 +382,7 @@ Partial Public Class ComGirderChangeClass
                     pt2 = line.pt2
                     ang = line.Angle
                 End If
-                If IsSameAngle(ang, col, 2.0) Then
+                If CADComponentMath.IsSameAngle(ang, col, 2.0) Then
                     num7 = 360.0
 
                 Else
@@ -413,7 +413,7 @@ Partial Public Class ComGirderChangeClass
             Next
 
 
-            If Not IsSameAngle(num7, col2, 2.0) AndAlso num7 > col2 Then
+            If Not CADComponentMath.IsSameAngle(num7, col2, 2.0) AndAlso num7 > col2 Then
                 isNoleft = True
             Else
                 isNoleft = False
@@ -557,7 +557,7 @@ Partial Public Class ComGirderChangeClass
                         Dim doublee As Double = ComponentMath.GetLineAngle(qpt1, qpt2)
                         ' Only girder2's angle is tested, with a 2-degree tolerance, for pieces
                         ' joining either edge.
-                        If Not IsSameAngle(girder2.Angle, doublee, 2.0) Then
+                        If Not CADComponentMath.IsSameAngle(girder2.Angle, doublee, 2.0) Then
                             Continue For
                         End If
                         ' A piece joins the edge it lies on only if LineProjetAndParallHalf also

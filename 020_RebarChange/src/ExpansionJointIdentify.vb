@@ -79,7 +79,7 @@ Public Class ExpansionJointIdentify
             Dim mFloorSlabShapeData As FloorSlabShapeDataClass = floorSlabShapeDatas.Item(i)
             Dim m_obj As GraphicsBlock = mFloorSlabShapeData.Obj
             Try
-                Dim m_mbr As MBRDoubleVar = GetGraphyMBR(mFloorSlabShapeData.Obj)
+                Dim m_mbr As MBRDoubleVar = CADCommGraphyClass.GetGraphyMBR(mFloorSlabShapeData.Obj)
                 Dim ids As List(Of Integer) = quadTree.GetIdListByMBR(m_mbr) '获取所有的id
                 If ids Is Nothing OrElse ids.Count = 0 Then Continue For '判断nothing 及 id.coubt为0
                 ids = ids.Distinct.ToList '去掉重复项
@@ -103,7 +103,7 @@ Public Class ExpansionJointIdentify
                             Continue For
                         End If
                         PtOrder(newObj, 2)
-                        Dim dis As Double = CalcDistance(newObj.First, newObj.Last)
+                        Dim dis As Double = GraphicsMathLib.ComponentMath.CalcDistance(newObj.First, newObj.Last)
                         ' After ordering, a joint whose outermost crossing points are less than
                         ' 500 apart is dropped as too short to lay out.
                         If dis < 500 Then
@@ -177,7 +177,7 @@ Public Class ExpansionJointIdentify
                 i1 += 1
                 Continue While
             End If
-            Dim m_mbr As MBRDoubleVar = GetGraphyMBR(obj1)
+            Dim m_mbr As MBRDoubleVar = CADCommGraphyClass.GetGraphyMBR(obj1)
             Dim list1 As List(Of Integer) = quadTree.GetIdListByMBR(m_mbr)
             If list1 Is Nothing OrElse list1.Count = 0 Then
                 i1 += 1
@@ -195,7 +195,7 @@ Public Class ExpansionJointIdentify
                 If obj2 Is Nothing Then Continue For
                 ' Only pairs whose graphics overlap within 2, are not parallel and truly intersect
                 ' can produce a split point.
-                If IsOverLineGraphy(obj1, obj2, 2) = False Then Continue For
+                If CADComponentMath.IsOverLineGraphy(obj1, obj2, 2) = False Then Continue For
                 If IsParallelObj(obj1, obj2) Then Continue For
                 If IsIntersection(obj1, obj2) = False Then Continue For
                 Dim pt As PointDouble = GetTowGraphyPt(obj1, obj2)
@@ -281,12 +281,12 @@ Public Class ExpansionJointIdentify
                 Dim ptList As New List(Of PointDouble) From {pt, pt3}
                 ' If a single slab edge stores heights at both crossing points, that edge's height
                 ' data and length are used directly.
-                Dim lineSlabShapeData As SlabShapeDataClass = floorSlabShapeDatas.Find(Function(f) f.ptDataDic.Keys.ToList.FindAll(Function(g) ptList.Exists(Function(x) IsSamePoint(g, x))).Count >= 2)
+                Dim lineSlabShapeData As SlabShapeDataClass = floorSlabShapeDatas.Find(Function(f) f.ptDataDic.Keys.ToList.FindAll(Function(g) ptList.Exists(Function(x) GraphicsMathLib.ComponentMath.IsSamePoint(g, x))).Count >= 2)
                 If lineSlabShapeData IsNot Nothing Then
                     Dim dis As Double = lineSlabShapeData.obj.CalcLen
                     ' The end of obj1 away from its crossing point is where the two pieces meet.
                     ' The meeting height is interpolated there.
-                    Dim pt5 As PointDouble = IIf(IsSamePoint(pt1, pt), pt2, pt1)
+                    Dim pt5 As PointDouble = IIf(GraphicsMathLib.ComponentMath.IsSamePoint(pt1, pt), pt2, pt1)
                     Dim expansionJointDatas As List(Of ExpansionJointDataClass) = AddExpansionJointData(expansionJointName, obj1, obj2, pt, pt3, pt5, dis, color, lineSlabShapeData)
                     If expansionJointDatas.Count > 0 Then
                         m_expansionJointDatas.AddRange(expansionJointDatas)
@@ -308,7 +308,7 @@ Public Class ExpansionJointIdentify
                         ptDic1.obj = obj1
                         Dim dis As Double = lineSlabShapeData.obj.CalcLen
                         Dim height As Double = GetHeightByPtOnLine(lineSlabShapeData.ptDataDic, pt6, dis)
-                        If ptDic1.ptDataDic.Keys.ToList.Exists(Function(g) IsSamePoint(g, pt6)) Then Continue For
+                        If ptDic1.ptDataDic.Keys.ToList.Exists(Function(g) GraphicsMathLib.ComponentMath.IsSamePoint(g, pt6)) Then Continue For
                         ptDic1.ptDataDic.Add(pt6, height)
                     Else
                         Dim pt7 As PointDouble = removeLine.points.Find(Function(x) IsOnLineOrArc(x, lineSlabShapeData.obj, 2))
@@ -317,7 +317,7 @@ Public Class ExpansionJointIdentify
                             ptDic2.obj = obj2
                             Dim dis As Double = lineSlabShapeData.obj.CalcLen
                             Dim height As Double = GetHeightByPtOnLine(lineSlabShapeData.ptDataDic, pt7, dis)
-                            If ptDic2.ptDataDic.Keys.ToList.Exists(Function(g) IsSamePoint(g, pt7)) Then Continue For
+                            If ptDic2.ptDataDic.Keys.ToList.Exists(Function(g) GraphicsMathLib.ComponentMath.IsSamePoint(g, pt7)) Then Continue For
                             ptDic2.ptDataDic.Add(pt7, height)
                         End If
                     End If
@@ -326,12 +326,12 @@ Public Class ExpansionJointIdentify
                 ' When the points lie on different edges, a two-point edge is built from each
                 ' line's crossing point and its height. Interpolation runs over the combined
                 ' length of both pieces.
-                Dim pt8 As PointDouble = IIf(IsSamePoint(pt1, pt), pt2, pt1)
+                Dim pt8 As PointDouble = IIf(GraphicsMathLib.ComponentMath.IsSamePoint(pt1, pt), pt2, pt1)
                 Dim len As Double = obj1.CalcLen + obj2.CalcLen
                 Dim slabShapeData As New SlabShapeDataClass
                 ' Two identical points would give no slope to interpolate along, so the pair is
                 ' skipped.
-                If IsSamePoint(ptDic1.ptDataDic.Keys.First, ptDic2.ptDataDic.Keys.First) = False Then
+                If GraphicsMathLib.ComponentMath.IsSamePoint(ptDic1.ptDataDic.Keys.First, ptDic2.ptDataDic.Keys.First) = False Then
                     slabShapeData.ptDataDic.Add(ptDic1.ptDataDic.Keys.First, ptDic1.ptDataDic.Values.First)
                     slabShapeData.ptDataDic.Add(ptDic2.ptDataDic.Keys.First, ptDic2.ptDataDic.Values.First)
                 Else
@@ -362,7 +362,7 @@ Public Class ExpansionJointIdentify
 
             ' An edge whose stored points match at least two of the joint's crossing points
             ' already holds both end heights.
-            Dim lineSlabShapeData As SlabShapeDataClass = floorSlabShapeDatas.Find(Function(f) f.ptDataDic.Keys.ToList.FindAll(Function(g) line.points.Exists(Function(x) IsSamePoint(g, x))).Count >= 2)
+            Dim lineSlabShapeData As SlabShapeDataClass = floorSlabShapeDatas.Find(Function(f) f.ptDataDic.Keys.ToList.FindAll(Function(g) line.points.Exists(Function(x) GraphicsMathLib.ComponentMath.IsSamePoint(g, x))).Count >= 2)
             If lineSlabShapeData IsNot Nothing Then
                 Dim expansionJointData As New ExpansionJointDataClass
                 expansionJointData.id = line.obj.PenCode
@@ -384,7 +384,7 @@ Public Class ExpansionJointIdentify
                 Dim dis As Double = lineSlabShapeData.obj.CalcLen
                 Dim height As Double = GetHeightByPtOnLine(lineSlabShapeData.ptDataDic, pt, dis)
                 ' A crossing point at a corner lies on two edges. It is recorded only once.
-                If slabShapeData.ptDataDic.Keys.ToList.Exists(Function(g) IsSamePoint(g, pt)) Then Continue For
+                If slabShapeData.ptDataDic.Keys.ToList.Exists(Function(g) GraphicsMathLib.ComponentMath.IsSamePoint(g, pt)) Then Continue For
                 slabShapeData.ptDataDic.Add(pt, height)
             Next
             ' A segment needs heights at two ends. Otherwise the joint is left out for this slab.
@@ -416,13 +416,13 @@ Public Class ExpansionJointIdentify
         ' point m_pt.
         Dim expansionJointDatas As New List(Of ExpansionJointDataClass)
         Dim ptHeight As Double = GetHeightByPtOnLine(slabShapeData.ptDataDic, m_pt, len)
-        Dim keyValue1 As KeyValuePair(Of PointDouble, Double) = slabShapeData.ptDataDic.FirstOrDefault(Function(x) IsSamePoint(x.Key, m_pt1))
-        Dim keyValue2 As KeyValuePair(Of PointDouble, Double) = slabShapeData.ptDataDic.FirstOrDefault(Function(x) IsSamePoint(x.Key, m_pt2))
+        Dim keyValue1 As KeyValuePair(Of PointDouble, Double) = slabShapeData.ptDataDic.FirstOrDefault(Function(x) GraphicsMathLib.ComponentMath.IsSamePoint(x.Key, m_pt1))
+        Dim keyValue2 As KeyValuePair(Of PointDouble, Double) = slabShapeData.ptDataDic.FirstOrDefault(Function(x) GraphicsMathLib.ComponentMath.IsSamePoint(x.Key, m_pt2))
         ' A default KeyValuePair means m_pt1 is not among the stored points, so no segment is made
         ' for obj1. The same applies to m_pt2 below.
         If Not keyValue1.Equals(New KeyValuePair(Of PointDouble, Double)) Then
             ' A crossing point equal to m_pt would give a zero-length segment.
-            If Not IsSamePoint(keyValue1.Key, m_pt) Then
+            If Not GraphicsMathLib.ComponentMath.IsSamePoint(keyValue1.Key, m_pt) Then
                 Dim expansionJointData As New ExpansionJointDataClass
                 Dim slabShapeData1 As New SlabShapeDataClass
                 slabShapeData1.obj = obj1
@@ -436,7 +436,7 @@ Public Class ExpansionJointIdentify
             End If
         End If
         If Not keyValue2.Equals(New KeyValuePair(Of PointDouble, Double)) Then
-            If Not IsSamePoint(keyValue2.Key, m_pt) Then
+            If Not GraphicsMathLib.ComponentMath.IsSamePoint(keyValue2.Key, m_pt) Then
                 Dim expansionJointData As New ExpansionJointDataClass
                 Dim slabShapeData1 As New SlabShapeDataClass
                 slabShapeData1.obj = obj2
@@ -469,7 +469,7 @@ Public Class ExpansionJointIdentify
         ' Height change per unit of length. Example: h1 = 3.000, h2 = 3.600, objLen = 6000 gives
         ' 0.0001. A point 1500 from pt1 then gets 3.000 + 0.15 = 3.150.
         Dim blShip As Double = (h2 - h1) / objLen '比例关系
-        Dim dict1 As Double = CalcDistance(pt1, pt) '距离
+        Dim dict1 As Double = GraphicsMathLib.ComponentMath.CalcDistance(pt1, pt) '距离
         Dim dict2 As Double = blShip * dict1 '比例关系*距离=所需要的距离
         Dim height As Double = h1 + dict2
         Return Math.Round(height, 3) '保留三位小数
@@ -499,7 +499,7 @@ Public Class ExpansionJointIdentify
             If dic.TryGetValue(id1, pJointData) = False Then Continue For
             If pJointData Is Nothing Then Continue For
             Dim obj1 As GraphicsBlock = pJointData.slabShapeDatas.First.obj
-            Dim m_mbr As MBRDoubleVar = GetGraphyMBR(obj1)
+            Dim m_mbr As MBRDoubleVar = CADCommGraphyClass.GetGraphyMBR(obj1)
             Dim list1 As List(Of Integer) = quadTree.GetIdListByMBR(m_mbr)
             If list1 Is Nothing OrElse list1.Count = 0 Then Continue For
             list1 = list1.Distinct.ToList
@@ -508,7 +508,7 @@ Public Class ExpansionJointIdentify
                 Dim pJointData2 As ExpansionJointDataClass = Nothing
                 If dic.TryGetValue(id2, pJointData2) = False Then Continue For
                 Dim obj2 As GraphicsBlock = pJointData2.slabShapeDatas.First.obj
-                If IsOverLineGraphy(obj1, obj2, 2) = False Then Continue For
+                If CADComponentMath.IsOverLineGraphy(obj1, obj2, 2) = False Then Continue For
                 Dim dis1 As Double = obj1.CalcLen '距离
                 Dim dis2 As Double = obj2.CalcLen
                 If dis1 > dis2 Then '取最长的线

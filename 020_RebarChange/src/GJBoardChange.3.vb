@@ -1,4 +1,4 @@
-Imports Interop.MxDrawXLib
+Imports MxDrawXLib
 Imports CadLib
 Imports System.Linq
 Imports GraphicsMathLib.ComponentMath

@@ -20,7 +20,7 @@ Partial Public Class GJBoardChange
             ' it lies. Candidates come only from the lists held on info.
             Dim extendPt1 As PointDouble = GetExtendPt(info.boardLine.ps(1), info.boardLine.ps(0), 100000)
             Dim extendPt2 As PointDouble = GetExtendPt(info.boardLine.ps(0), info.boardLine.ps(1), 100000)
-            Dim xLineAngle As Double = GetLineAngle(extendPt1, extendPt2)
+            Dim xLineAngle As Double = GraphicsMathLib.ComponentMath.GetLineAngle(extendPt1, extendPt2)
             Dim xLine As PolyLineBlock = ConstructGraphy(extendPt1, extendPt2)
             ' Two or more supports are needed to bound the bar at both ends; otherwise board edges
             ' are used. With one support and no boards nothing is collected and the sub returns.
@@ -190,7 +190,7 @@ Partial Public Class GJBoardChange
             Dim objDis As Double = CalcDistance(stPt, edPt)
             ' Segments longer than 450 are not treated as hooks.
             If objDis > 450 Then Continue For
-            Dim objAngle = GetLineAngle(stPt, edPt)
+            Dim objAngle = GraphicsMathLib.ComponentMath.GetLineAngle(stPt, edPt)
             If IsIntersection(info.boardLine, obj) = True Then
                 ' A hook must cross the bar and have one end on the bar's left or right endpoint.
                 ' The side its other end lies on decides the type: -1 gives BJ_DJ, 1 gives BJ_MJ.
@@ -247,7 +247,7 @@ Partial Public Class GJBoardChange
     ''' label, or unrelated text.
     ''' </summary>
     Private Sub GetBoardRebarBZ(ByVal pt1 As PointDouble, ByVal pt2 As PointDouble, ByVal pBoardParam As BoardParam, ByRef info As BoardInfoClass)
-        Dim recBoardAngle As Double = GetLineAngle(pt1, pt2)
+        Dim recBoardAngle As Double = GraphicsMathLib.ComponentMath.GetLineAngle(pt1, pt2)
         Dim bjsizeDis As Double = Double.MaxValue
         Dim bjbzDis As Double = Double.MaxValue
         Dim bjsizeDis1 As Double = Double.MaxValue
@@ -270,7 +270,7 @@ Partial Public Class GJBoardChange
             Dim testikpt1 As New PointDouble(textObj.X, textObj.Y)
 
             ' Texts not parallel to the bar are ignored.
-            If IsSameAngle(recBoardAngle, textObj.Angle) = False Then
+            If GraphicsMathLib.ComponentMath.IsSameAngle(recBoardAngle, textObj.Angle) = False Then
                 Continue For
             End If
 
@@ -453,7 +453,7 @@ Partial Public Class GJBoardChange
     ''' some region is crossed at least twice; with NonSupport True it always returns False.
     ''' </summary>
     Private Function GetBoard(ByVal pt1 As PointDouble, ByVal pt2 As PointDouble, ByVal pBoardParam As BoardParam, ByRef info As BoardInfoClass, ByVal NonSupport As Boolean) As Boolean
-        Dim recBoardAngle As Double = GetLineAngle(pt1, pt2)
+        Dim recBoardAngle As Double = GraphicsMathLib.ComponentMath.GetLineAngle(pt1, pt2)
         Dim extendPt1 As New PointDouble
         Dim extendPt2 As New PointDouble
 
@@ -487,7 +487,7 @@ Partial Public Class GJBoardChange
                 If intersectnum >= 2 Then                                                               '判断两上端点是否在梁体内部
                     info.BoardList.Add(oneBoard)
                     istate = True
-                ElseIf IsFullContain(pModel, info.boardLine) = True Then
+                ElseIf GraphicsMathLib.ComponentMath.IsFullContain(pModel, info.boardLine) = True Then
                     Dim pt_1 = GetPtToObjMinLen(pt1, pModel)
                     Dim pt_2 = GetPtToObjMinLen(pt2, pModel)
                     Dim startpt As PointDouble
@@ -529,7 +529,7 @@ Partial Public Class GJBoardChange
                 Dim newModel As GraphicsBlock = Nothing
                 ' The region outline is grown by half that width before the containment test.
                 GetExtenGraphy(pModel, ExtenDis / 2, newModel, False)
-                If IsFullContain(newModel, info.boardLine) = True Then
+                If GraphicsMathLib.ComponentMath.IsFullContain(newModel, info.boardLine) = True Then
                     info.BoardList.Add(oneBoard)
                     boarIDlist.Add(oneBoard)
                     Continue For

@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 
-Imports Interop.MxDrawXLib
+Imports MxDrawXLib
 Imports System.Runtime.InteropServices
 Imports System.Collections.Generic
 
@@ -58,7 +58,7 @@ Partial Public Class GJBoardChange
                 pt = GetTowLineIntersecPt(MPt, NPt, bpt, ept)
                 ' pt keeps the computed point even when False is returned, so callers must go by
                 ' the return value only.
-                If Not IsOnSect(pt, bpt, ept) Then Return False
+                If Not GraphicsMathLib.ComponentMath.IsOnSect(pt, bpt, ept) Then Return False
                 isIntersect = True
             End If
         ElseIf TypeOf Profle Is ArcBlock Then '线与圆弧
@@ -150,7 +150,7 @@ Partial Public Class GJBoardChange
                 If pts Is Nothing OrElse pts.Length = 0 Then Return False
                 For i = 0 To pts.Length - 1
                     pt = pts(i)
-                    If Not IsOnSect(pt, bpt, ept) Then
+                    If Not GraphicsMathLib.ComponentMath.IsOnSect(pt, bpt, ept) Then
                         Continue For
                     Else
                         isIntersect = True
@@ -175,7 +175,7 @@ Partial Public Class GJBoardChange
             For Each b In a.BoardList
                 If Not (ETheSameBoard.Contains(b.Id) OrElse ETheSameBoard.Contains((b.MxId))) Then Continue For
                 If a.bzfwLineObj IsNot Nothing Then Continue For
-                Dim lineAngle As Double = GetLineAngle(a.boardLine.ps(0), a.boardLine.ps(1))
+                Dim lineAngle As Double = GraphicsMathLib.ComponentMath.GetLineAngle(a.boardLine.ps(0), a.boardLine.ps(1))
                 Dim dic As New Dictionary(Of Integer, String)
                 If ETheSameBoard.Contains(b.Id) Then
                     ' The Id is looked up as a string key of the collection.
@@ -207,8 +207,8 @@ Partial Public Class GJBoardChange
                 '获取左右点
                 GetLocationLeftAndRight(a.boardLine.ps(0), a.boardLine.ps(1), LeftPt, RightPt)
                 '右-左偏移角度
-                Dim LeftOffAngle As Double = GetLineAngle(LeftPt, RightPt),
-                    RightOffAngle As Double = GetLineAngle(RightPt, LeftPt)
+                Dim LeftOffAngle As Double = GraphicsMathLib.ComponentMath.GetLineAngle(LeftPt, RightPt),
+                    RightOffAngle As Double = GraphicsMathLib.ComponentMath.GetLineAngle(RightPt, LeftPt)
                 ' Perpendiculars pointing to opposite sides of the edge: a Left-to-Right angle of
                 ' 0 gives 90 for the left offset and 270 for the right. Only an exact 360 is
                 ' folded back to 0.
@@ -318,7 +318,7 @@ Partial Public Class GJBoardChange
                         pt6 = GetExtendPt(pt7, pt6, 200)
                         pt7 = GetExtendPt(pt6, pt7, 200)
                         pt2 = GetTowLineIntersecPt(pt6, pt7, rightPt1, leftPt1)
-                        If Not IsOnSect(pt2, pt6, pt7) Then
+                        If Not GraphicsMathLib.ComponentMath.IsOnSect(pt2, pt6, pt7) Then
                             Continue For
                         End If
                     End If
@@ -366,7 +366,7 @@ Partial Public Class GJBoardChange
     End Function
     '矩形区域面域  由多段线进行偏移得到
     Public Shared Sub ConstructArea(ByVal polyObj As GraphicsBlock, ByVal Width As Double, ByRef Area As GraphicsBlock)
-        Area = GetAreaObj(polyObj, Width)
+        Area = CADCommGraphyClass.GetAreaObj(polyObj, Width)
     End Sub
     Private Function GetDirection(pt1 As PointDouble, pt2 As PointDouble, pt As PointDouble) As Integer  '1表示向左偏移  -1表示向右偏移
         ' Lines within 1 of vertical are judged by X alone: a point within 1 in X is on the line,

@@ -1,4 +1,4 @@
-Imports Interop.MxDrawXLib
+Imports MxDrawXLib
 Imports GeometryLib
 Imports System.Math
 Imports GraphicsMathLib
@@ -242,7 +242,7 @@ Partial Public Class GJPoleChange
         For Each t In textNameObjDic.Keys
             ' One new record per name text. All name texts under the same split key receive the
             ' same steel, hooping and level data.
-            For Each text In textNameObjDic(t)
+            For Each text As GraphyTableClass In textNameObjDic(t)
                 Dim newPoleData As New PoleDataGroupClass
 
                 ' The pole object and rebar graphics are shared with the original group, not

@@ -191,4 +191,5 @@ End Structure
         ''' 正向钢筋标注
         ''' </summary>
         forwarddesign
+        revitdesign
     End Enum

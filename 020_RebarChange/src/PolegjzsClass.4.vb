@@ -21,7 +21,7 @@ Partial Public Class PolegjzsClass
         '延长基点到合适位置（拆筋圆圈相交即可）
         Dim tmpv As New PointDouble(5000000, 5000000)
         Dim dis As Double = CalcDistance(midpt, tmpv)
-        Dim g As Double = GetLineAngle(tmpv, midpt)
+        Dim g As Double = GraphicsMathLib.ComponentMath.GetLineAngle(tmpv, midpt)
         Dim tmpBlock As GraphicsBlock = Nothing
         pt = GetExtendPt(pt, g, dis)
         Dim minbl As Double = 0
@@ -44,7 +44,7 @@ Partial Public Class PolegjzsClass
             For Each id In ids
                 Dim guijin As GraphicsBlock = CadObj.GetObjValue(fno + 1, id)
                 If guijin.PenCode <> 1 Then Continue For
-                If Not IsMbrOver(guijin.DblMbr, mbr) Then Continue For
+                If Not GraphicsMathLib.OverlayClass.IsMbrOver(guijin.DblMbr, mbr) Then Continue For
                 ' There is no Exit For, so when several bars match, the last one in ids wins.
                 unid = id
             Next
@@ -52,7 +52,7 @@ Partial Public Class PolegjzsClass
             objname = unid.ToString
             Dim trygujin As GraphicsBlock = CadObj.GetObjValue(fno + 1, unid)
             Dim origpt As PointDouble = GraphicsMathLib.ComponentMath.GetOriginPtByMbr(trygujin.DblMbr)
-            Dim g1 As Double = GetLineAngle(origpt, pt)
+            Dim g1 As Double = GraphicsMathLib.ComponentMath.GetLineAngle(origpt, pt)
             ' A circular bar's position is stored as the fraction of a full turn from its MBR
             ' origin to pt. For example, 90 degrees gives 0.25.
             minbl = g1 / 360
@@ -93,7 +93,7 @@ Partial Public Class PolegjzsClass
                     ' 拆分筋
                     If guijin.PenCode <> 1 Then Continue For
                     guijin.GetBegEndPoint(minpb, maxpb)
-                    Dim g1 As Double = GetLineAngle(minpb, maxpb)
+                    Dim g1 As Double = GraphicsMathLib.ComponentMath.GetLineAngle(minpb, maxpb)
 
                     ' The fixed-length ray runs to the right of pt. Of the bars it hits, the one
                     ' with the smallest XMin is kept, and its id is held in a Double that becomes
@@ -127,7 +127,7 @@ Partial Public Class PolegjzsClass
 
                     Dim spt1 As New PointDouble, spt2 As New PointDouble
                     minGujin.GetBegEndPoint(spt1, spt2)
-                    Dim lineAngle As Double = GetLineAngle(spt1, spt2)
+                    Dim lineAngle As Double = GraphicsMathLib.ComponentMath.GetLineAngle(spt1, spt2)
                     Orderps(spt1, spt2)
                     Dim footPt As PointDouble = NormalLineInterSect(pt, spt1, spt2)
                     Dim len1 As Double = CalcDistance(spt1, footPt)
@@ -146,7 +146,7 @@ Partial Public Class PolegjzsClass
                     ' gujingh is still Nothing in this block, so only the first branch runs.
                     If gujingh Is Nothing Then
                         gujingh = minbl1 & Chr(8) & minbl
-                    ElseIf IsSameAngle(lineAngle, 90, 2) Then
+                    ElseIf CADComponentMath.IsSameAngle(lineAngle, 90, 2) Then
                         gujingh = gujingh & Chr(8) & minbl1 & Chr(8) & minbl
                     Else
                         gujingh = minbl1 & Chr(8) & minbl & Chr(8) & gujingh
@@ -157,7 +157,7 @@ Partial Public Class PolegjzsClass
 
                     Dim spt1 As New PointDouble, spt2 As New PointDouble
                     minGujin1.GetBegEndPoint(spt1, spt2)
-                    Dim lineAngle As Double = GetLineAngle(spt1, spt2)
+                    Dim lineAngle As Double = GraphicsMathLib.ComponentMath.GetLineAngle(spt1, spt2)
                     Orderps(spt1, spt2)
                     Dim footPt As PointDouble = NormalLineInterSect(pt, spt1, spt2)
                     Dim len1 As Double = CalcDistance(spt1, footPt)
@@ -173,7 +173,7 @@ Partial Public Class PolegjzsClass
                     cj_libobj.DblMbr.YMax = pt.Y + cjR
                     If gujingh Is Nothing Then
                         gujingh = minbl2 & Chr(8) & minbl
-                    ElseIf IsSameAngle(lineAngle, 90, 2) Then
+                    ElseIf CADComponentMath.IsSameAngle(lineAngle, 90, 2) Then
                         gujingh = gujingh & Chr(8) & minbl2 & Chr(8) & minbl
                     Else
                         gujingh = minbl2 & Chr(8) & minbl & Chr(8) & gujingh
@@ -286,7 +286,7 @@ Partial Public Class PolegjzsClass
             ' 拆分筋
             If guijin.PenCode <> 1 Then Continue For
             guijin.GetBegEndPoint(minpb, maxpb)
-            Dim g1 As Double = GetLineAngle(minpb, maxpb)
+            Dim g1 As Double = GraphicsMathLib.ComponentMath.GetLineAngle(minpb, maxpb)
             ' Only bars at exactly 90 or 270 degrees meet the horizontal ray, and only bars at
             ' exactly 0 or 180 meet the vertical ray. Bars at any other angle never take part. The
             ' ray length is tempbhc*100, so tempbhc 30 gives 3000.
@@ -325,7 +325,7 @@ Partial Public Class PolegjzsClass
 
             Dim spt1 As New PointDouble, spt2 As New PointDouble
             minGujin.GetBegEndPoint(spt1, spt2)
-            Dim lineAngle As Double = GetLineAngle(spt1, spt2)
+            Dim lineAngle As Double = GraphicsMathLib.ComponentMath.GetLineAngle(spt1, spt2)
             Orderps(spt1, spt2)
             footPt = NormalLineInterSect(pt, spt1, spt2)
             Dim len1 As Double = CalcDistance(spt1, footPt)
@@ -353,7 +353,7 @@ Partial Public Class PolegjzsClass
 
             Dim spt1 As New PointDouble, spt2 As New PointDouble
             minGujin1.GetBegEndPoint(spt1, spt2)
-            Dim lineAngle As Double = GetLineAngle(spt1, spt2)
+            Dim lineAngle As Double = GraphicsMathLib.ComponentMath.GetLineAngle(spt1, spt2)
             Orderps(spt1, spt2)
             footPt = NormalLineInterSect(pt, spt1, spt2)
             Dim len1 As Double = CalcDistance(spt1, footPt)
@@ -429,7 +429,7 @@ Partial Public Class PolegjzsClass
         Y = sizd.Height / 2 + Hight
         Angle = 0
         '首先计算文字的方向(0-180)
-        obj.Angle = GetLineAngle(pt1, pt2)
+        obj.Angle = GraphicsMathLib.ComponentMath.GetLineAngle(pt1, pt2)
         If obj.Angle = 360 Then obj.Angle = 0
         Angle = obj.Angle
         '文字为竖直方向

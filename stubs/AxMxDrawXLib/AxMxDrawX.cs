@@ -21,7 +21,6 @@ namespace AxMxDrawXLib
         readonly List<string> pending = new List<string>();
         readonly Stack<string> running = new Stack<string>();
         readonly Dictionary<string, double> layerBright = new Dictionary<string, double>(StringComparer.OrdinalIgnoreCase);
-        readonly Dictionary<long, int> drawOrder = new Dictionary<long, int>();
         string typed; bool waiting, stopAll, showCmd = true;
         double vx0 = 0, vy0 = 0, vx1 = 1000, vy1 = 1000;
         MxDrawPoint lastInput;
@@ -139,12 +138,14 @@ namespace AxMxDrawXLib
         public string LayerName { get => db.CurrentlyLayerName; set { if (!db.Layers.Has(value)) db.Layers.Add(value); db.CurrentlyLayerName = value; } }
         public string TextStyle { get => db.CurrentlyTextStyle; set => db.CurrentlyTextStyle = value; }
         public int DrawColor { get; set; } = 256;
+        // The line type entities drawn through the control take ("" or "ByLayer": the layer's).
+        public string LineType { get; set; } = "";
         public long AddLayer(string name) => ((MxDrawLayerTableRecordClass)db.Layers.Add(name)).ObjectID;
         public void Erase(long id) => (db.ObjectIdToObject(id) as MxDrawMcDbObjectClass)?.Erase();
         // A named group: an xrecord of object ids under "ACAD_GROUP" in the named-object dictionary; null when there is none.
         public MxDrawResbuf GetGroup(string name) => ((db.Named.GetAt("ACAD_GROUP") as MxDrawDictionaryClass)?.GetAt(name) as MxDrawXRecordClass)?.GetXRecordData();
         public long AddTextStyle2(string name, string fontName, double xScale) { var r = (MxDrawTextStyleTableRecordClass)db.TextStyles.Add(name); r.FileName = fontName; r.XScale = xScale; return r.ObjectID; }
-        long Put(MxDrawEntityClass e) { e.Layer = db.CurrentlyLayerName; if (DrawColor != 256) e.colorIndex = DrawColor; return ((MxDrawBlockTableRecordClass)db.CurrentSpace()).AddEntity(e); }
+        long Put(MxDrawEntityClass e) { e.Layer = db.CurrentlyLayerName; if (DrawColor != 256) e.colorIndex = DrawColor; if (!string.IsNullOrEmpty(LineType)) e.LineType = LineType; return ((MxDrawBlockTableRecordClass)db.CurrentSpace()).AddEntity(e); }
         public long DrawEntity(MxDrawEntity ent) => ((MxDrawBlockTableRecordClass)db.CurrentSpace()).AddEntity(ent);
         public long DrawLine(double x1, double y1, double x2, double y2) => Put(new MxDrawLineClass { StartPoint = P(x1, y1), EndPoint = P(x2, y2) });
         public long DrawCircle(double cx, double cy, double radius) => Put(new MxDrawCircleClass { Center = P(cx, cy), Radius = radius });
@@ -158,14 +159,9 @@ namespace AxMxDrawXLib
         public string GetMTextContent(long id) => (db.ObjectIdToObject(id) as MxDrawMTextClass)?.Contents ?? "";
         static MxDrawPoint P(double x, double y) => new MxDrawPointClass { x = x, y = y };
 
-        // Draw order: a larger number draws later (on top); model space keeps its entities in that order.
-        public void SetEntityDrawOrder(long id, int order)
-        {
-            drawOrder[id] = order; var ms = (MxDrawBlockTableRecordClass)db.CurrentSpace();
-            var sorted = ms.Ids.Select((x, i) => (x, i)).OrderBy(t => drawOrder.TryGetValue(t.x, out var o) ? o : 0).ThenBy(t => t.i).Select(t => t.x).ToList();
-            ms.Ids.Clear(); ms.Ids.AddRange(sorted);
-        }
-        public int GetEntityDrawOrder(long id) => drawOrder.TryGetValue(id, out var o) ? o : 0;
+        // Draw order: kept as the entity's "drawOrder" property; a larger number draws later (on top).
+        public void SetEntityDrawOrder(long id, int order) { var r = new MxDrawResbufClass(); r.AddLong(order); (db.ObjectIdToObject(id) as MxDrawMcDbObjectClass)?.SetProp("drawOrder", r); }
+        public int GetEntityDrawOrder(long id) => (db.ObjectIdToObject(id) as MxDrawMcDbObjectClass)?.DrawOrder ?? 0;
 
         // ---- selection ----
         public MxDrawSelectionSet NewSelectionSet() => new MxDrawSelectionSetClass();
@@ -218,7 +214,7 @@ namespace AxMxDrawXLib
         public bool OpenDwgFile(string path)
         {
             var d = new MxDrawDatabaseClass(); if (!d.ReadDwgFile(path)) return false;
-            Attach(d); MxDrawDatabaseClass.Current = db; layerBright.Clear(); drawOrder.Clear(); sink.OpenFileComplete(); return true;
+            Attach(d); MxDrawDatabaseClass.Current = db; layerBright.Clear(); sink.OpenFileComplete(); return true;
         }
         public bool SaveDwgFile(string path) => db.SaveAs(path);
         public bool ReadBinStream(object bytes, string password, int flags)

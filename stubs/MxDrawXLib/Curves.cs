@@ -86,6 +86,10 @@ namespace MxDrawXLib
         internal override string DxfName => "LWPOLYLINE";
         public int NumVerts => Vs.Count;
         public bool IsClosedStatus { get => closed; set { AssertWriteEnabled(); closed = value; } }
+        // Closed: marked so, or its last vertex lies on its first.
+        public bool IsClosed() => closed || Vs.Count > 2 && Vs[0].P.DistanceTo(Vs[Vs.Count - 1].P) < 1e-6;
+        // The point lies inside the outline (straight edges between the vertices).
+        public bool PointInPolygon(double x, double y) => Filter.Inside(x, y, Vs.Select(v => v.P).ToList());
         public double ConstantWidth { get => Vs.Count > 0 ? Vs[0].W0 : 0; set { AssertWriteEnabled(); foreach (var v in Vs) v.W0 = v.W1 = value; } }
         public void AddVertexAt(MxDrawPoint pt, double bulge = 0, double startWidth = -1, double endWidth = -1)
         {

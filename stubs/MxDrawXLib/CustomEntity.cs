@@ -17,14 +17,13 @@ namespace MxDrawXLib
         public override void SetLong(string name, int val) => Put(name, val);
         public void SetLongPtr(string name, long val) => Put(name, val);
         public long GetLongPtr(string name) => Vals.TryGetValue(name, out var v) ? Convert.ToInt64(v) : 0;
-        public MxDrawPoints IntersectWith(MxDrawEntity other, MCAD_McExtendOption option = MCAD_McExtendOption.mcExtendNone) => G.Intersect(this, (MxDrawEntityClass)other, option);
         public void SetDouble(string name, double val) => Put(name, val);
         public void SetString(string name, string val) => Put(name, val ?? "");
         public void SetPoint(string name, MxDrawPoint val) => Put(name, G.P(val));
         public override int GetLong(string name) => Vals.TryGetValue(name, out var v) ? Convert.ToInt32(v) : 0;
         public double GetDouble(string name) => Vals.TryGetValue(name, out var v) ? Convert.ToDouble(v) : 0;
         public string GetString(string name) => Vals.TryGetValue(name, out var v) ? Convert.ToString(v, System.Globalization.CultureInfo.InvariantCulture) : "";
-        public MxDrawPoint GetPoint(string name) => Vals.TryGetValue(name, out var v) && v is MxDrawPoint p ? G.P(p) : new MxDrawPointClass();
+        public override MxDrawPoint GetPoint(string name) => Vals.TryGetValue(name, out var v) && v is MxDrawPoint p ? G.P(p) : new MxDrawPointClass();
         public bool IsHave(string name) => Vals.ContainsKey(name);
         internal _DMxDrawXEvents Ev => (Db ?? MxDrawDatabaseClass.Current)?.Events;
         // The program's CustomEntity_intersectWith handler answers with points through SetEventRetEx.

@@ -49,6 +49,9 @@ namespace MxDrawXLib
         public string Dxf0 => DxfName;
         internal virtual string DxfName => "ENTITY";
         public void Highlight(bool isHighlight) => highlighted = isHighlight;
+        // A named point kept with the entity (custom entities keep theirs with their other values).
+        public virtual MxDrawPoint GetPoint(string name) => Props.TryGetValue(name, out var r) && r.Count > 0 && r.AtPoint(0) != null ? G.P(r.AtPoint(0)) : new MxDrawPointClass();
+        public MxDrawPoints IntersectWith(MxDrawEntity other, MCAD_McExtendOption option = MCAD_McExtendOption.mcExtendNone) => G.Intersect(this, (MxDrawEntityClass)other, option);
         // xdata: values per application name, by index.
         List<object> X(string app) { if (!XData.TryGetValue(app, out var l)) XData[app] = l = new List<object>(); return l; }
         void SetX(string app, int index, object v) { AssertWriteEnabled(); var l = X(app); while (l.Count <= index) l.Add(null); l[index] = v; }
@@ -152,7 +155,6 @@ namespace MxDrawXLib
             if (!(segs[0].At(0).IsEqualTo(segs[segs.Count - 1].At(segs[segs.Count - 1].Len), 1e-6))) { var p = segs[segs.Count - 1].At(segs[segs.Count - 1].Len); var q = segs[0].At(0); a += p.x * q.y - q.x * p.y; }
             return Math.Abs(a / 2);
         }
-        public MxDrawPoints IntersectWith(MxDrawEntity other, MCAD_McExtendOption option = MCAD_McExtendOption.mcExtendNone) => G.Intersect(this, (MxDrawEntityClass)other, option);
         public double GetStartParam() => 0;
         public double StartParam => 0;
         public double GetEndParam() => GetLength2();

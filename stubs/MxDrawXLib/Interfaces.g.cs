@@ -109,7 +109,6 @@ namespace MxDrawXLib
         double GetDistAtPoint2(MxDrawPoint pt);
         MxDrawPoint GetClosestPointTo2(MxDrawPoint pt, bool extend = false);
         double GetArea2();
-        MxDrawPoints IntersectWith(MxDrawEntity other, MCAD_McExtendOption option = MCAD_McExtendOption.mcExtendNone);
         double GetStartParam();
         double StartParam { get; }
         double GetEndParam();
@@ -127,13 +126,11 @@ namespace MxDrawXLib
         void EntSetValue();
         void SetLongPtr(string name, long val);
         long GetLongPtr(string name);
-        MxDrawPoints IntersectWith(MxDrawEntity other, MCAD_McExtendOption option = MCAD_McExtendOption.mcExtendNone);
         void SetDouble(string name, double val);
         void SetString(string name, string val);
         void SetPoint(string name, MxDrawPoint val);
         double GetDouble(string name);
         string GetString(string name);
-        MxDrawPoint GetPoint(string name);
         bool IsHave(string name);
     }
     [ComImport, Guid("a7513ea4-809a-fccd-7302-b71c22b93cc2"), CoClass(typeof(MxDrawCustomEntityClass))]
@@ -255,6 +252,8 @@ namespace MxDrawXLib
         bool Visible { get; set; }
         string Dxf0 { get; }
         void Highlight(bool isHighlight);
+        MxDrawPoint GetPoint(string name);
+        MxDrawPoints IntersectWith(MxDrawEntity other, MCAD_McExtendOption option = MCAD_McExtendOption.mcExtendNone);
         bool SetxDataString(string app, int index, string val);
         bool SetxDataLong(string app, int index, int val);
         bool SetxDataDouble(string app, int index, double val);
@@ -449,6 +448,8 @@ namespace MxDrawXLib
     {
         int NumVerts { get; }
         bool IsClosedStatus { get; set; }
+        bool IsClosed();
+        bool PointInPolygon(double x, double y);
         double ConstantWidth { get; set; }
         void AddVertexAt(MxDrawPoint pt, double bulge = 0, double startWidth = -1, double endWidth = -1);
         void InsertVertexAt(int index, MxDrawPoint pt, double bulge = 0, double startWidth = 0, double endWidth = 0);
@@ -507,7 +508,7 @@ namespace MxDrawXLib
         void Clear();
         void Free();
         void AllSelect(MxDrawResbuf filter = null);
-        void Select(MCAD_McSelect mode, MxDrawPoint pt1 = null, MxDrawPoint pt2 = null, MxDrawResbuf filter = null);
+        void Select(MCAD_McSelect mode = MCAD_McSelect.mcSelectionSetUserSelect, MxDrawPoint pt1 = null, MxDrawPoint pt2 = null, MxDrawResbuf filter = null);
         void SelectByPolygon(MCAD_McSelect mode, MxDrawPoints points, MxDrawResbuf filter = null);
         void SelectAtPoint(MxDrawPoint pt, MxDrawResbuf filter = null);
         void CurrentSelect(MxDrawResbuf filter = null);

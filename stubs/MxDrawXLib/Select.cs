@@ -85,7 +85,7 @@ namespace MxDrawXLib
             new MxDrawPointClass(Math.Min(a.x, b.x), Math.Min(a.y, b.y)), new MxDrawPointClass(Math.Max(a.x, b.x), Math.Min(a.y, b.y)),
             new MxDrawPointClass(Math.Max(a.x, b.x), Math.Max(a.y, b.y)), new MxDrawPointClass(Math.Min(a.x, b.x), Math.Max(a.y, b.y)) };
         public void AllSelect(MxDrawResbuf filter = null) { L.Clear(); Keep(All(filter)); }
-        public void Select(MCAD_McSelect mode, MxDrawPoint pt1 = null, MxDrawPoint pt2 = null, MxDrawResbuf filter = null)
+        public void Select(MCAD_McSelect mode = MCAD_McSelect.mcSelectionSetUserSelect, MxDrawPoint pt1 = null, MxDrawPoint pt2 = null, MxDrawResbuf filter = null)
         {
             L.Clear(); int m = (int)mode;
             if (m == (int)MCAD_McSelect.mcSelectionSetAll) { Keep(All(filter)); return; }

@@ -101,6 +101,31 @@ Namespace Box
         End Function
 
         ''' <summary>
+        ''' As FiltleByBox(minPt, maxPt), only the objects of the given type (or derived from it).
+        ''' </summary>
+        Public Function FiltleByBox(ByVal minPt As MxDrawPoint, ByVal maxPt As MxDrawPoint, ByVal type As Type) As List(Of ApiObject)
+            Return FiltleByBox(minPt, maxPt).Where(Function(o) type.IsInstanceOfType(o)).ToList()
+        End Function
+
+        ''' <summary>
+        ''' Objects not erased of the given type (or derived from it), in the order added.
+        ''' </summary>
+        Public Function GetAll(ByVal type As Type) As List(Of ApiObject)
+            Return mAll.Where(Function(o) Not o.IsErased AndAlso type.IsInstanceOfType(o)).ToList()
+        End Function
+
+        ''' <summary>
+        ''' Drops every object, erased or not; the cells stay for new ones.
+        ''' </summary>
+        Public Sub ClearData()
+            For Each cell In mCells
+                cell.Clear()
+            Next
+            mOutside.Clear()
+            mAll.Clear()
+        End Sub
+
+        ''' <summary>
         ''' All objects in the order added; erased ones only when isContainErased.
         ''' </summary>
         Public Function GetAll(ByVal isContainErased As Boolean) As List(Of ApiObject)

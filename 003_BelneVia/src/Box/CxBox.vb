@@ -42,5 +42,17 @@ Namespace Box
         Public Sub New(ByVal minPt As MxDrawPoint, ByVal maxPt As MxDrawPoint)
             MyBase.New(minPt, maxPt)
         End Sub
+
+        ''' <summary>
+        ''' Set on a box that holds nothing, so that walks over a grid of boxes skip it.
+        ''' </summary>
+        Public Property IsErase As Boolean
+
+        ''' <summary>
+        ''' Grows the box to take in pt.
+        ''' </summary>
+        Public Sub GetMaxBounding(ByVal pt As MxDrawPoint)
+            UnionBox(pt, pt)
+        End Sub
     End Class
 End Namespace

@@ -235,6 +235,16 @@ Namespace Command
         End Function
 
         ''' <summary>
+        ''' 获得正在执行的命令: the first running command of this type (or derived from it); Nothing when none.
+        ''' </summary>
+        Public Shared Function GetRuningExcute(ByVal type As Type) As IExcuteCommand
+            For Each objItem In mCmdMgr.GetRunExcuteDatas()
+                If type.IsInstanceOfType(objItem.ICadCommond) Then Return objItem.ICadCommond
+            Next
+            Return Nothing
+        End Function
+
+        ''' <summary>
         ''' 执行CAD的命令
         ''' </summary> 
         ''' <param name="pICadCommond"></param>

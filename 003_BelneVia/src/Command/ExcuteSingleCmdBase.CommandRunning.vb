@@ -19,6 +19,14 @@ Namespace Command
         End Sub
 
         ''' <summary>
+        ''' As the three-argument constructor; with isPressEscExitExcute the command is marked to end on Esc.
+        ''' </summary>
+        Protected Sub New(ByVal pCadObj As AxMxDrawXLib.AxMxDrawX, ByVal parentExcute As IExcuteCommand, ByVal isStartDyn As Boolean, ByVal isPressEscExitExcute As Boolean)
+            Me.New(pCadObj, parentExcute, isStartDyn)
+            If isPressEscExitExcute Then Param.StartPressEscExitExcute()
+        End Sub
+
+        ''' <summary>
         ''' Nothing for a missing parent, so the main constructor reports that case itself.
         ''' </summary>
         Private Shared Function ParentCadObj(ByVal parentExcute As IExcuteCommand) As AxMxDrawXLib.AxMxDrawX

@@ -122,11 +122,12 @@ Public MustInherit Class CxCurve
         Return DirectCast(Me.mEntity, MxDrawXLib.MxDrawCurve).GetLength2
     End Function
 
-    Public Function GetCloseLength(pt As MxDrawXLib.MxDrawPoint, isExpand As Boolean) As Double
+    ' Left out, isExpand takes the foot on the extended curve: the perpendicular foot by which callers pair parallel edges.
+    Public Function GetCloseLength(pt As MxDrawXLib.MxDrawPoint, Optional isExpand As Boolean = True) As Double
         Dim intersectPt As MxDrawXLib.MxDrawPoint = Me.GetClosePt(pt, isExpand)
         Return intersectPt.DistanceTo(pt)
     End Function
-    Public Function GetClosePt(pt As MxDrawXLib.MxDrawPoint, isExpand As Boolean) As MxDrawXLib.MxDrawPoint
+    Public Function GetClosePt(pt As MxDrawXLib.MxDrawPoint, Optional isExpand As Boolean = True) As MxDrawXLib.MxDrawPoint
         Return DirectCast(Me.mEntity, MxDrawXLib.MxDrawCurve).GetClosestPointTo2(pt, isExpand)
     End Function
     ''' <summary>

@@ -7,6 +7,10 @@ Namespace CxEvent
         Close
         Update
         Refresh
+        ' The names the property panel's handler reads: clear it, reload its grid from XElems, refresh its names.
+        Clear = Close
+        DataGrid = Update
+        Name = Refresh
     End Enum
 
 End Namespace

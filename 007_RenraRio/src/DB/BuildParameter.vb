@@ -128,6 +128,82 @@ Namespace DB
         Board_Thick = 1100003
         Board_BuildRule = 1100004
         Board_BuildWay = 1100005
+        ' The names the recognisers and pick windows of other parts read: where one means a parameter
+        ' above it takes that code, otherwise a new code in its group.
+        '柱子
+        RecoNoNamePole = Column_IsRecoNoName
+        Column_SplitGroupDist = Coumn_SpiltGroup_Dist
+        Column_EageLengthWidthRatio = Column_LengthWidthRatio
+        Column_EageMinPointNum = Column_Eage_MinPointNum
+        Column_EageMaxPointNum = Column_Eage_MaxPointNum
+        Column_DimlineMaxDist = Column_Dimline_MaxDist
+        Column_EageMinArea = Column_MinArea
+        Column_EageMinCircumference = Column_MinCircumference
+        TEXT_TO_RECT_MAX_DIST = Column_EageToDim_MaxDist
+        Column_EageMaxArea = 1042009     '最大面积
+        PROJECT_IS_CAP_VALIDATE = 1042010     '是否用自定义默认柱符号
+        PROJECT_SELF_CALC_CAP = 1042011     '自定义默认柱符号名
+        pcRestraintTol = 1042012     '拾取柱: 约束容差按钮
+        pcRestraintDistance = 1042013     '拾取柱: 约束距离按钮
+        pcTextChange = 1042014     '拾取柱: 文字替换按钮
+        floorNum = 1042015     '拾取柱: 楼层
+        type_arrangeDistance7 = 1042016     '柱边放大找剪力墙的距离
+        type_arrangeDistance8 = 1042017     '柱边放大找砌体墙的距离
+        type_JZTC_BeamArrangeDistance = 1042018     '柱边放大找梁的距离
+        OcrToEage = 1042019     '未识别文字匹配边
+        '独立基础
+        Enum_BuildPara_DLJC1030006 = IF_Thick
+        enum_RebarSys_IsCBPrefix = 1032009     '是否用承台前缀
+        enum_RebarSys_CBPrefix = 1032010     '承台前缀
+        '剪力墙
+        CoreWallDefName = CoreWall_DefualtName
+        INT_BDSYS_DZ_WALL_DIM_DISTANCE = CoreWall_DimLineExpend_MaxDist
+        INT_BDSYS_DZ_WALL_EAVE = 1050009     '识别柱边墙
+        '基础梁
+        识图_梁识图_延伸构件删线以及删梁距离 = FB_DelCurveInPolygonByColumn_ExpendDist
+        识图_梁识图_梁宽度到标注距离 = FB_CTextToCSize_MaxDist
+        识图_梁识图_通过柱定梁跨延伸的距离 = FB_GetSpanByColumn_ExpendDist
+        识图_梁识图_通过承台定梁跨延伸的距离 = FB_GetCurveByIF_ExpendDist
+        识图_梁识图_梁标注最小百分比 = FB_GetDimLineByLayer_MinPercentage
+        识图_梁识图_梁标注文字延伸值 = FB_GetDimLineByText_RLExpendDist
+        识图_梁识图_通过标注识别无标注梁的最大距离 = FB_NodimlineDimToBeam_MaxDist
+        识图_梁识图_利用标注识别无标注梁的最大距离 = FB_DimLineToSpan_MaxDist
+        识图_梁识图_是否要识别无名称梁 = FB_IsGetNoNameBeam
+        识图_梁识图_无名称梁识别类型 = 1062010
+        识图_梁识图_桩承台角度差 = 1062011
+        识图_梁识图_基础图框读取类型 = 1062012
+        '梁
+        AiBeam_DelCurveInPolygonByColumn_Dist = Beam_DelCurveInPolygonByColumn_ExpendDist
+        AiBeam_DelCurveInPolygonByCorewall_Dist = Beam_DelCurveInPolygonByCorewall_ExpendDist
+        AiBeam_CTextToCSize_MinDist = Beam_CTextToCSize_MaxDist
+        AiBeam_GetSpanByColumn_Dist = Beam_GetSpanByColumn_ExpendDist
+        AiBeam_GetSpanByCorewall_Dist = Beam_GetCurveByCorewall_ExpendDist
+        AiBeam_GetDimLineByLayer_MinPercentage = Beam_GetDimLineByLayer_MinPercentage
+        AiBeam_GetDimLineByText_RLDist = Beam_GetDimLineByText_RLExpendDist
+        AiBeam_NodimlineDimToBeamMaxDist = Beam_NodimlineDimToBeam_MaxDist
+        AiBeam_DimLineToSpan_MaxDist = Beam_DimLineToSpan_MaxDist
+        BeamMinWidth_INT = Beam_DefualtSpan_MinWidth
+        BeamMaxWidth_INT = Beam_DefualtSpan_MaxWidth
+        IsGetNoNameBeam_BOOL = Beam_IsGetNoNameBeam
+        IsGetBandBeam_BOOL = Beam_IsGetBendBeam
+        LineToSupport_Width = Beam_EndToColumn_MaxDist
+        AiBeam_BeamSpanMerge_ShortSpanMaxDist = 1072009     '短跨合并最大距离
+        BeamDimLayer_STR = 1072010     '梁标注图层
+        ConcentratedMark = 1072011     '默认集中标注
+        CxmmNoNameBeam = 1072012     '未命名梁用自定义前缀
+        JKCxmmPrefixName = 1072013     '未命名梁自定义前缀
+        FzmmPrefixName = 1072014     '未命名梁默认前缀
+        次梁宽度 = 1072015
+        '砌体墙
+        RecongnizeAccuracy = BrickWall_WidthErrorRange
+        '门窗
+        h_dmdh = 1090007     '门底高
+        h_cthg = 1090008     '窗台高度
+        Mcd_Dim_StartLine_MaxDis = 1090009     '标注到起始线最大距离
+        '板
+        CreateBoardRule = Board_BuildRule
+        BuildWay = Board_BuildWay
+        ExpendLen = 1100006     '板边延伸长度
     End Enum
 
     ''' <summary>

@@ -62,7 +62,7 @@ Namespace DB
         ''' to. For four "C25" bars and eight "C20" bars, zjStr becomes "4C25+8C20" and the list
         ''' starts "2C25", "2C20".
         ''' </summary>
-        Public Function GetListZjName(ByRef isErr As Boolean, ByRef zjStr As String) As List(Of String)
+        Public Function GetListZjName(Optional ByRef isErr As Boolean = False, Optional ByRef zjStr As String = "") As List(Of String)
 
             Dim resValue As New List(Of String)
             Dim tmpListListZj As New List(Of List(Of LongitudinalRebar))
@@ -124,7 +124,7 @@ Namespace DB
         ''' Same grouping for stirrups, with no isjj filter. gjStr carries no counts, so groups "A"
         ''' and "B" give "A+B".
         ''' </summary>
-        Public Function GetListGjName(ByRef isErr As Boolean, ByRef gjStr As String) As List(Of String)
+        Public Function GetListGjName(Optional ByRef isErr As Boolean = False, Optional ByRef gjStr As String = "") As List(Of String)
 
             Dim resValue As New List(Of String)
             Dim tmpListListGj As New List(Of List(Of HoopingRebar))

@@ -92,6 +92,13 @@ Namespace DB
             Return m_DbM.ProjectDefaultDb.DefaultErrorType.GetRecod(type).ErrorLevel
         End Function
 
+        ''' <summary>
+        ''' Marks exactly these errors on the entity (each once), in place of those it had.
+        ''' </summary>
+        Public Shared Sub SetError(ByVal ent As MxDrawEntity, ByVal errors As IEnumerable(Of CptErrorType))
+            SetErrors(ent, errors.Distinct().ToList())
+        End Sub
+
         Private Shared Sub SetErrors(ByVal ent As MxDrawEntity, ByVal list As List(Of CptErrorType))
             Dim cus = TryCast(ent, MxDrawCustomEntity)
             If cus Is Nothing Then Return

@@ -89,6 +89,13 @@ Namespace DB
             myBorder = border
             listComponent.Add(component)
         End Sub
+
+        ''' <summary>
+        ''' The component types this row lists the frame under, joined with ",".
+        ''' </summary>
+        Public Function GetStrComponentTypes() As String
+            Return String.Join(",", listComponent)
+        End Function
     End Class
 
     ''' <summary>

@@ -20,6 +20,13 @@ Namespace XDbInstance
         ''' </summary>
         Protected MustOverride Function CreateXInstanceBaseBeamSpan() As XInstanceBaseBeamSpan
 
+        ''' <summary>
+        ''' The instance's symbol as the beam symbol it is, so that its span members can be read.
+        ''' </summary>
+        Public Shadows Function GetXSymble() As XSymbleBaseBeam
+            Return TryCast(MyBase.GetXSymble(), XSymbleBaseBeam)
+        End Function
+
         '更新梁标注错误
         Public Sub SetErrStr(Optional ByVal isNeedRefresh As Boolean = True)
             Dim pBeamAcm = CType(mXSymble, XSymbleBaseBeam)
