@@ -525,7 +525,7 @@ Public Class CADTextSearchReplaceForm
 
         selectSet.Select(CType(8, MCAD_McSelect), Nothing, Nothing, rbf)
         ' The filter buffer is released as soon as Select has used it.
-        Runtime.InteropServices.Marshal.ReleaseComObject(rbf)
+        Marshal.ReleaseComObject(rbf)
 
         If selectSet.Count = 0 Then
             ' A zero-length array rather than Nothing, so callers can test Length directly.

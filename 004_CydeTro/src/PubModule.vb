@@ -20,6 +20,24 @@ Public Module PubModule
         End Get
     End Property
 
+    ''' <summary>
+    ''' The same session as AppDbManager, under the name the other parts read.
+    ''' </summary>
+    Public ReadOnly Property m_DbM As RenraRio.DbManager
+        Get
+            Return AppDbManager
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The same interface state as AppUiManager, under the name the other parts read.
+    ''' </summary>
+    Public ReadOnly Property m_UiM As AlriDor.UIManager
+        Get
+            Return AppUiManager
+        End Get
+    End Property
+
     Public Sub GetAxisDic()
         ' Each call replaces the dictionary, discarding axis lines collected earlier.
         m_DicAxis = New Dictionary(Of String, MxDrawLine)

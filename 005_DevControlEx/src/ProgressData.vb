@@ -11,6 +11,7 @@ Friend Class ProgressData
     Public Sub New(form As Form, type As Type)
         IsRun = True
         mSplashScreenManager = New SplashScreenManager(form, type, False, False)
+        mSplashScreenManager.ShowWaitForm()
         mForm = form
         mStartTime = Now
     End Sub

@@ -50,4 +50,44 @@ Public Enum EControlName
     ''' 板筋-负筋钢筋绘制
     ''' </summary>
     BarBoardRebarFjDraw = 11
+    ''' <summary>
+    ''' 构件属性停靠面板
+    ''' </summary>
+    UpdataProperty = 12
+    ''' <summary>
+    ''' 构件属性控件
+    ''' </summary>
+    XElementPropertyAttrControl = 13
+    ''' <summary>
+    ''' 构件属性表
+    ''' </summary>
+    pComponentPropertyGrid = 14
+    ''' <summary>
+    ''' 曲线绘制工具条
+    ''' </summary>
+    CurveToolControl = 15
+    ''' <summary>
+    ''' 板绘制选项
+    ''' </summary>
+    BoardOption = 16
+    ''' <summary>
+    ''' 板筋-负筋选择
+    ''' </summary>
+    BoardRebarSelect = 17
+    ''' <summary>
+    ''' 板筋-伸入梁钢筋
+    ''' </summary>
+    CustomBoardRebar = 18
+    ''' <summary>
+    ''' 板筋编辑
+    ''' </summary>
+    EditBoardRebar = 19
+    ''' <summary>
+    ''' 筏板切割
+    ''' </summary>
+    RaftFoundation_ucCutBoard = 20
+    ''' <summary>
+    ''' 项目控件面板
+    ''' </summary>
+    CxDevControlEx = 21
 End Enum

@@ -238,7 +238,7 @@ Public Class ComTableServer
         Next
 
         Dim str = ""
-        For Each text In texts
+        For Each text As TextObjectBlock In texts
             str += text.TextStr
         Next
 

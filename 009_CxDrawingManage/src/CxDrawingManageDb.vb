@@ -125,7 +125,7 @@ Public Class CxDrawingManageDb
 
     Public Function IsContainType(pstr As String) As Boolean
         Dim isIn As Boolean = False
-        For Each item In PubModule.m_DbM.SystemDb.ComponentType.NewGetListType(DbManager.NodeName)
+        For Each item In CydeTro.PubModule.m_DbM.SystemDb.ComponentType.NewGetListType(DbManager.NodeName)
             If item = pstr Then
                 isIn = True
                 Exit For
@@ -144,7 +144,7 @@ Public Class CxDrawingManageDb
             Exit Sub
         End If
         If IsContainType(pstr) Then Exit Sub
-        PubModule.m_DbM.SystemDb.ComponentType.AddComponentType(key, pstr)
+        CydeTro.PubModule.m_DbM.SystemDb.ComponentType.AddComponentType(key, pstr)
     End Sub
 
     '刷新treeList
@@ -1096,7 +1096,7 @@ Public Class CxDrawingManageDb
                 Dim templength As Double = 0.0
                 Dim tempPt As MxDrawPoint = New MxDrawPointClass()
 
-                If PolylineUtil.IsSameClosedPolyline(judgePolyline, tempPloyline, judgePolyline.GetStartPoint(), templength, tempPt) Then
+                If PolylineUtil.IsSameClosedPolyline(judgePolyline, tempPloyline, judgePolyline.GetStartPoint(), templength, False) Then
                     '相同的话就把ent删除
                     tempPloyline.Erase()
                     Exit For

@@ -399,7 +399,7 @@ Public Class DrawingCatalogue
             pBorderName = DrawingCatalogue.GetText()
             If pBorderName <> "" Then
                 Dim dataRecordList As List(Of NewBorder) = tlGJClassify.DataSource
-                For Each data In dataRecordList
+                For Each data As NewBorder In dataRecordList
                     ' Matches by display name, so when several records share the focused node's
                     ' name, only the first one in the list is renamed.
                     If data.Value = tlGJClassify.GetDataRecordByNode(CurrentNode).Value Then

@@ -922,7 +922,7 @@ Public Class DrawingManage
             mrBtrIter.Step(True, True)
         Loop
 
-        Runtime.InteropServices.Marshal.ReleaseComObject(mrBtrIter)
+        Marshal.ReleaseComObject(mrBtrIter)
         Return res
     End Function
 

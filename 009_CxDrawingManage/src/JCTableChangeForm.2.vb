@@ -88,7 +88,7 @@ Partial Public Class JCTableChangeForm
         Return GetType(JCTableChangeForm).ToString
     End Function
 
-    Private Sub TableDlg_Load(sender As Object, e As EventArgs)
+    Private Sub TableDlg_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ManageDeclare.projUiManage.GuidanceTool.SetInfo("简称105")
         GridDestView.OptionsView.ColumnAutoWidth = False
         GridDest.DataSource = filterLisJCData

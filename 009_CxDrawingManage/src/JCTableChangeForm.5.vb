@@ -46,7 +46,7 @@ Partial Public Class JCTableChangeForm
         selNum = pSelNum
         PickBoxChange(pickBox, listPolylineHandle)
     End Sub
-    Private Sub JCTableChangeForm_FormClosed(sender As Object, e As FormClosedEventArgs)
+    Private Sub JCTableChangeForm_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         If Not listHandle Is Nothing Then
             For Each stm In listHandle
                 ' Handles whose objects no longer resolve in the drawing are skipped.

@@ -3,7 +3,7 @@ Imports BelneVia.Geometry
 Imports BelneVia.Command
 Imports MxDrawXLib
 Imports CxFmToolDM.ToolUI
-Imports CxFmCommon.MxDbOperation
+Imports BelneVia.MxDbOperation
 Imports RebarChange
 Imports RaldaZa
 

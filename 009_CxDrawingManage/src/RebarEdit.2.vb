@@ -7,7 +7,7 @@ Imports BelneVia.Command
 Partial Public Class RebarEdit
     Inherits System.Windows.Forms.UserControl
 
-    Private Sub RebarEdit_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub RebarEdit_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         BarZj.Visible = False
         BarGj.Visible = False

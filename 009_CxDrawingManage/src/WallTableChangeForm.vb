@@ -425,7 +425,7 @@ Public Class WallTableChangeForm : Inherits ExcuteFormCmdBase
                 ManageDeclare.projDBManage.SystemDb.RebarStringChange.RebarStringChangeSub(TextObj.TextStr)
                 Dim ibl = False
 
-                For Each val In GraphArryText
+                For Each val As TextObjectBlock In GraphArryText
                     ' The same text found within 2 units of an already collected text is treated
                     ' as a duplicate and skipped.
                     If val.TextStr = TextObj.TextStr AndAlso Math.Abs(val.X - TextObj.X) < 2 AndAlso Math.Abs(val.Y - TextObj.Y) < 2 Then

@@ -252,7 +252,7 @@ Public Class frmDrawingList2
 
             ' Full-width commas and 、 are treated as separators. "A，B、C" becomes "A,B,C". A name
             ' that repeats across edits is queued once per occurrence.
-            Dim listGouJianStr = CType(GridView1.GetRow(e.RowHandle), DrawingType).GouJian.Replace("，", ",").Replace("、", ",").Split({","})
+            Dim listGouJianStr = CType(GridView1.GetRow(e.RowHandle), DrawingType).GouJian.Replace("，", ",").Replace("、", ",").Split({","c})
             Dim goujianBack As String = ""
             For Each gouJiansingle In listGouJianStr
                 If Not dataGouJianList.Contains(gouJiansingle) Then

@@ -16,7 +16,7 @@ Public Class AiRecoAxis
 
     Public Function GetAxisData() As RenraRio.AxisManager
         MyBase.Explode() '先炸开
-        MyBase.RecoAllAxisDimCol()
+        Me.RecoAllAxisDimCol()
         MyBase.RecoPreciseAxisLine()
         MyBase.RecoAxisLine()
         MyBase.FuzzyRecoAxisLine("")

@@ -291,7 +291,7 @@ Public Class BeamInfo
         Public Overrides Sub InitMaxBouding()
             ReNew()
 
-            For Each item In mList
+            For Each item As BeamDim In mList
                 ' Every item needs EntiyPolyline here, or this throws.
                 Dim pts = item.EntiyPolyline.GetBoundingBox2
                 GetMaxBounding(pts.Item(0))
@@ -318,7 +318,7 @@ Public Class BeamInfo
         Public Overrides Sub InitMaxBouding()
             ReNew()
 
-            For Each item In mList
+            For Each item As BeamSituDim In mList
                 Dim pts = CType(item.SizeText, MxDrawText).GetBoundingBox2
                 GetMaxBounding(pts.Item(0))
                 GetMaxBounding(pts.Item(1))

@@ -65,7 +65,7 @@ Public Class BoxItemArrayArry(Of T)
     ''' </summary>
     Public ReadOnly Property IsNothing As Boolean
         Get
-            For Each item In mAllBox
+            For Each item As BoxItemArray(Of T) In mAllBox
                 If item.Count <> 0 Then
                     Return False
                 End If
@@ -167,7 +167,7 @@ Public Class BoxItemArrayArry(Of T)
     '获取所有节点
     Public Function GetAllItems() As List(Of T)
         Dim pRe As New List(Of T)
-        For Each item In mAllBox
+        For Each item As BoxItemArray(Of T) In mAllBox
             If item.IsErase Then
                 Continue For
             End If

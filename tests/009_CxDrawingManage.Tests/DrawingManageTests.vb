@@ -1,0 +1,181 @@
+Imports CxDrawingManage
+Imports RenraRio.DB
+
+' The drawing panel, the automatic split and the detail-table import of 009, on a project of 006's
+' application (with 007's program files beside the tests) and the CAD control stand-in. The part
+' reads the one application through ManageDeclare, so the tests run one after the other.
+<Collection("009 session")>
+Public Class DrawingManageTests
+
+    Private Shared ReadOnly RunTimeFiles As String() = {"SysData.pre", "DefaultProjectDefault.pre", "config.cxbase", "config.cxlib", "config.cdb", "db.xml", "DbData\Rebar.xml", "CacheFiles\Template.mxg"}
+
+    ' A new project with one drawing list, the open application of the session. The keyword table
+    ' of beam tables is set as the program's settings would hold it.
+    Private Shared Function NewApp(ByRef dir As String) As AlriDor.AIApplication
+        dir = Path.Combine(Path.GetTempPath(), "t009_" & Guid.NewGuid().ToString("N"))
+        Dim sysDir = Path.Combine(dir, "sys") & Path.DirectorySeparatorChar
+        Dim projDir = Path.Combine(dir, "proj") & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(projDir)
+        Dim here = Path.GetDirectoryName(GetType(DrawingManageTests).Assembly.Location)
+        For Each f In RunTimeFiles
+            Dim rel = f.Replace("\"c, Path.DirectorySeparatorChar)
+            Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(sysDir, rel)))
+            File.Copy(Path.Combine(here, rel), Path.Combine(sysDir, rel))
+        Next
+        Dim app = AlriDor.AIApplicationCreate.Create(sysDir, projDir, "P")
+        app.UiM.MainForm = New Form()
+        Dim guidance As New DevExpress.XtraBars.Bar()
+        guidance.AddItem(New DevExpress.XtraBars.BarStaticItem())
+        app.UiM.GuidanceTool = New AlriDor.GuidanceTool(guidance)
+        app.DbM.FloorManager = New RenraRio.FloorManager(New List(Of RenraRio.FloorLevel))
+        app.DbM.FloorManager.AddFloor(1, 3000, 2)
+        app.DbM.ProjectDb.Add(New DrawingList("图纸"))
+        Dim keyWords = app.DbM.SystemDb.TableMatchKeyWord.ListType
+        If Not keyWords.Any(Function(k) k.Name = "GIRDER") Then
+            keyWords.Add(New TableMatchKeyWordItem With {.Name = "GIRDER",
+                .Header = "梁名称|楼层号/标高|梁顶相对标高(m)|截面尺寸|截面宽|截面高|上部通长筋|下部通长筋|箍筋|腰筋|拉筋",
+                .KeyWord = "梁号,编号|楼层|标高|截面|宽|高|上部纵筋|下部纵筋|箍筋|腰筋|拉筋"})
+        End If
+        Return app
+    End Function
+
+    ' A drawing file of the stand-in control holding one line, named name.dwg.
+    Private Shared Function WriteDwg(dir As String, name As String) As String
+        Dim cad As New AxMxDrawXLib.AxMxDrawX()
+        cad.DrawLine(0, 0, 1000, 0)
+        Dim file = Path.Combine(dir, name & ".dwg")
+        Assert.True(cad.SaveDwgFile(file))
+        Return file
+    End Function
+
+    <Fact>
+    Public Sub ImportedDrawings_AreAddedToTheTree_AndFoundByName()
+        Dim dir As String = Nothing
+        Dim app = NewApp(dir)
+        Dim panel As New DrawingManage()
+        panel.CreateControl()
+
+        panel.OpenFile(WriteDwg(dir, "一层平面"))
+        panel.OpenFile(WriteDwg(dir, "二层平面"))
+
+        Dim nodes = panel.tvwDrawingList.Nodes(0).Nodes.Cast(Of TreeNode)().ToList()
+        Assert.Equal({"一层平面", "二层平面"}, nodes.Select(Function(n) n.Text).ToArray())
+        Dim second = app.DbM.ProjectDb.GetDrawingByName("二层平面")
+        Assert.NotNull(second)
+        Assert.Equal(CStr(second.GetHashCode()), nodes(1).Name)
+        Assert.Same(nodes(1), panel.tvwDrawingList.SelectedNode)
+        app.DbM.CloseAll()
+    End Sub
+
+    ' A table of lines and texts drawn in the drawing control: rows from the top, cells 1000 wide and
+    ' 400 high, Nothing for a cell left empty. Returns the entities, as a box pick gives them.
+    Private Shared Function DrawTable(cad As AxMxDrawXLib.AxMxDrawX, rows As String()()) As List(Of Object)
+        Dim ids As New List(Of Long)
+        Dim cols = rows(0).Length
+        ' Each cell edge is a line of its own, from grid point to grid point.
+        For r = 0 To rows.Length
+            For c = 0 To cols
+                If c < cols Then ids.Add(cad.DrawLine(1000 * c, -400 * r, 1000 * (c + 1), -400 * r))
+                If r < rows.Length Then ids.Add(cad.DrawLine(1000 * c, -400 * r, 1000 * c, -400 * (r + 1)))
+            Next
+        Next
+        For r = 0 To rows.Length - 1
+            For c = 0 To cols - 1
+                If rows(r)(c) Is Nothing Then Continue For
+                ids.Add(cad.DrawText(1000 * c + 500, -400 * r - 200, rows(r)(c), 150, 0,
+                                     MxDrawXLib.MCAD_McHorizontalAlignment.mcHorizontalAlignmentCenter,
+                                     MxDrawXLib.MCAD_McVerticalAlignment.mcVerticalAlignmentMiddle))
+            Next
+        Next
+        Return ids.Select(Function(id) CObj(cad.ObjectIdToObject(id))).ToList()
+    End Function
+
+    ' Picks the table into the beam table form and returns the rows it shows for import.
+    Private Shared Function ImportBeamTable(app As AlriDor.AIApplication, rows As String()()) As List(Of Object)
+        Dim form As New BeamTableChangeForm()
+        form.Show()
+        Dim pick As New Collection From {DrawTable(app.DrawingCadObj, rows)}
+        form.PickBoxChange(pick, New List(Of String))
+        Dim shown = CType(form.GridDest.DataSource, IList).Cast(Of Object)().ToList()
+        form.Close()
+        Return shown
+    End Function
+
+    <Fact>
+    Public Sub BeamTable_OfLinesAndTexts_BecomesBeamRebarData()
+        Dim dir As String = Nothing
+        Dim app = NewApp(dir)
+
+        Dim beams = ImportBeamTable(app, {
+            New String() {"梁号", "截面", "箍筋"},
+            New String() {"KL1", "300x600", "Φ8@100/200"},
+            New String() {"KL2", "250x500", "Φ8@200"}})
+
+        Assert.Equal(2, beams.Count)
+        ' The stirrups read with their number of legs, two unless the text gives another.
+        Assert.Equal({"KL1", "300x600", "Φ8@100/200-2肢"}, New String() {beams(0).BeamName, beams(0).SectionSize, beams(0).Hooppj})
+        Assert.Equal({"KL2", "250x500", "Φ8@200-2肢"}, New String() {beams(1).BeamName, beams(1).SectionSize, beams(1).Hooppj})
+        app.DbM.CloseAll()
+    End Sub
+
+    <Fact>
+    Public Sub BeamTable_WithAnEmptyCell_KeepsTheOtherValuesInTheirColumns()
+        Dim dir As String = Nothing
+        Dim app = NewApp(dir)
+
+        Dim beams = ImportBeamTable(app, {
+            New String() {"梁号", "截面", "箍筋"},
+            New String() {"KL1", Nothing, "Φ8@100/200"},
+            New String() {"KL2", "250x500", "Φ8@200"}})
+
+        Assert.Equal(2, beams.Count)
+        Assert.Equal("KL1", beams(0).BeamName)
+        Assert.True(String.IsNullOrEmpty(beams(0).SectionSize))
+        Assert.Equal("Φ8@100/200-2肢", beams(0).Hooppj)
+        Assert.Equal("250x500", beams(1).SectionSize)
+        app.DbM.CloseAll()
+    End Sub
+
+    <Fact>
+    Public Sub AutomaticSplit_OfADrawingWithTwoFrames_GivesTwoDrawings()
+        Dim dir As String = Nothing
+        Dim app = NewApp(dir)
+        app.DbM.SystemDb.TuMingMatchKeyWord.ListType.Add(New TuMingMatchKeyWordItem With {.Name = "柜内接线图", .Regex = "平面图", .UnRegex = "", .Sure = "1"})
+        ' Two plans far apart, each a frame of lines with its title under it.
+        Dim cad As New AxMxDrawXLib.AxMxDrawX()
+        For Each plan In {New With {.X = 0.0, .Title = "一层平面图"}, New With {.X = 100000.0, .Title = "二层平面图"}}
+            cad.DrawLine(plan.X, 0, plan.X + 20000, 0)
+            cad.DrawLine(plan.X + 20000, 0, plan.X + 20000, 15000)
+            cad.DrawLine(plan.X + 20000, 15000, plan.X, 15000)
+            cad.DrawLine(plan.X, 15000, plan.X, 0)
+            cad.DrawText(plan.X + 10000, -1000, plan.Title, 500, 0, MxDrawXLib.MCAD_McHorizontalAlignment.mcHorizontalAlignmentCenter, MxDrawXLib.MCAD_McVerticalAlignment.mcVerticalAlignmentMiddle)
+        Next
+        Dim file = Path.Combine(dir, "总图.dwg")
+        Assert.True(cad.SaveDwgFile(file))
+        ' The panel's tree without its Load, whose split handler asks the user first.
+        Dim panel As New DrawingManage()
+        pCxDrawingManageDb.LoadDrawingView(panel.tvwDrawingList)
+        panel.OpenFile(file)
+        ' The split the panel runs once the user chose the region: here the whole drawing with a
+        ' margin (the stand-in's window selection leaves out what touches the window's edge).
+        AddHandler app.DbM.AutomaticSegmentation,
+            Sub(sender, e)
+                Dim bound(3) As Double
+                app.DrawingCadObj.GetMcDbDatabaseBound(bound(0), bound(1), bound(2), bound(3))
+                Dim split As New GetPlanBorder(app.DrawingCadObj, panel.tvwDrawingList, "图纸边界")
+                split.PlaneSegmentation(RaldaZa.MxBase.MxGraphic.GraphicConstruct.ConstructPoint(bound(0) - 100, bound(1) - 100, 0),
+                                        RaldaZa.MxBase.MxGraphic.GraphicConstruct.ConstructPoint(bound(2) + 100, bound(3) + 100, 0))
+                e.IsSuc = True
+            End Sub
+
+        BelneVia.Command.ExcuteCmdManager.Excute(app.DrawingCadObj, GetType(AutoSegmentation))
+        Dim list = Application.OpenForms.OfType(Of frmDrawingList2)().Single()
+        list.SimpleButton6.PerformClick()
+
+        Dim names = app.DbM.ProjectDb.GetDrawingByName("总图").DrawingBorders.Select(Function(b) b.Name).ToArray()
+        Assert.Equal(2, names.Length)
+        Assert.Contains("一层平面图", names)
+        Assert.Contains("二层平面图", names)
+        app.DbM.CloseAll()
+    End Sub
+End Class
