@@ -115,8 +115,7 @@ Public Class FileManager
         Dim stream = New MemoryStream(cptBuffer)
         AddStream("cpt.mxg", stream, True)
 
-        ' The archive at path is built from the "project" folder under the current backup
-        ' directory.
+        ' The archive at path is built from the current project's working folder.
         ProjectCompress(path)
         '拷贝目录
         Dim SrcPath = mDb.GetProjectBakSecondDirectory
@@ -196,8 +195,7 @@ Public Class FileManager
     ''' 工程文件压缩
     ''' </summary>
     Private Sub ProjectCompress(destFilepathName As String)
-        ' The source is always the "project" folder under the backup directory, whatever the
-        ' destination is.
+        ' The source is always the current project's working folder, whatever the destination is.
         Dim bakPath As String = mDb.GetProjectBakSecondDirectory
         If File.Exists(destFilepathName) Then
             File.Delete(destFilepathName)
@@ -209,12 +207,10 @@ Public Class FileManager
         Dim bakPath As String = mDb.GetProjectBakSecondDirectory
         Dim projectPath As String = mDb.GetSrcProjectPath
         ProjectCompress(projectPath)
-        ' A backup copy is made beside the archive, so "a.cdb" becomes "a.bak". True overwrites an
+        ' A backup copy is made beside the archive, so "a.pro" becomes "a.bak". True overwrites an
         ' older backup.
-        Dim newProjectName As String = projectPath.Replace(".cdb", ".bak")
-        If newProjectName <> projectPath Then
-            File.Copy(projectPath, newProjectName, True)
-        End If
+        Dim newProjectName As String = Path.ChangeExtension(projectPath, ".bak")
+        File.Copy(projectPath, newProjectName, True)
     End Sub
 
     Public Sub Close()

@@ -8,6 +8,23 @@ Public Class RegexClassTests
     End Sub
 
     <Fact>
+    Public Sub ConcentratedBeamMarkGivesNameSpanAndSize()
+        Dim name As String = Nothing, spanStr As String = Nothing
+        Dim w As Integer, h As Integer
+        ' A second bracket holding a type code: the name is the text before the span bracket.
+        Assert.True(RegexClass.GetBeamConcentratioMark("WKL1(2)(L) 300x600", name, w, h, spanStr))
+        Assert.Equal("WKL1", name)
+        Assert.Equal("2", spanStr)
+        Assert.Equal(300, w)
+        Assert.Equal(600, h)
+        ' A plain span count: only the size is split off.
+        Assert.True(RegexClass.GetBeamConcentratioMark("KL1(2) 250x500", name, w, h, spanStr))
+        Assert.Equal("KL1(2)", name)
+        Assert.Equal(250, w)
+        Assert.False(RegexClass.GetBeamConcentratioMark("KL", name, w, h, spanStr))
+    End Sub
+
+    <Fact>
     Public Sub SpanNumberFromBracket()
         Assert.Equal(3, RegexClass.GetBracketNum("KL1(3)"))
         ' A cantilever mark is not a plain number.

@@ -3,17 +3,10 @@ Imports BelneVia.Sort
 Public Class SortTests
     <Fact>
     Public Sub NamesSortNaturally()
-        Dim list As New List(Of String) From {"B1", "A10", "A2", "A1B", "A1"}
+        Dim list As New List(Of String) From {"B1", "A10", "12", "A2", "A1B", "3", "A1"}
         Dim ret = SortObjClass.SortObject(list)
         Assert.Same(list, ret)
-        Assert.Equal(New String() {"A1", "A1B", "A2", "A10", "B1"}, list.ToArray())
-    End Sub
-
-    <Fact>
-    Public Sub NumbersBeforeLetters()
-        Dim list As New List(Of String) From {"b", "3", "a", "12"}
-        SortObjClass.SortObject(list)
-        Assert.Equal(New String() {"3", "12", "a", "b"}, list.ToArray())
+        Assert.Equal(New String() {"3", "12", "A1", "A1B", "A2", "A10", "B1"}, list.ToArray())
     End Sub
 
     <Fact>
