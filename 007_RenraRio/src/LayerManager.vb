@@ -26,6 +26,13 @@ Public Class LayerManager
     Private mCadObj As AxMxDrawXLib.AxMxDrawX
     Private mCurrentLays As New List(Of String)
 
+    ''' <summary>
+    ''' Sets the shared layer state before layers are read. The layer names are built from DxConst's
+    ''' prefixes and each LayerManager keeps its own tables, so there is no shared state to set.
+    ''' </summary>
+    Public Shared Sub InitGlobelVar()
+    End Sub
+
     Public Sub New(cadObj As AxMxDrawXLib.AxMxDrawX)
         mCadObj = cadObj
         mCadObj.UpdateDisplay()

@@ -16,16 +16,36 @@ Public Class BeamInfo
         B
         XL
         All
+        ''' <summary>Looked for by its name in a beam's name</summary>
+        悬挑梁
     End Enum
 
     Public Enum ENameMode As Short
         HasName
         NoName
         UserDefine
+        Normal = HasName
+        无名 = NoName
+        NotNumber
+        NoMode
+        [Error]
+        NullName
+        NoNameH
+        NoNameSpan
+        Continuous
+        PingMianLeak
+        NAMEMODE3
+        ECustom
+        EAdd2
     End Enum
 
     Public Class BeamDim
         Implements Box.IGetCxBox
+        ''' <summary>Beam type names kept in BeamType</summary>
+        Public NotInheritable Class CBamStringDefine
+            ''' <summary>Frame beam, the first of the BEAM_TYPE_n kinds</summary>
+            Public Const CBamType_DDL As String = "BEAM_TYPE_1"
+        End Class
         Public Property NameMode As ENameMode = ENameMode.HasName
         ''' <summary>
         ''' revit自带的id

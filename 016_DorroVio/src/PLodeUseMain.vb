@@ -141,6 +141,10 @@ Public Class PlodUseMain
 End Class
 
 Public Class McdDim
+    ''' <summary>Type of a door label, and the key of the door labels</summary>
+    Public Const TEXT_DOOR As String = "TEXT_DOOR"
+    ''' <summary>Type of a window label, and the key of the window labels</summary>
+    Public Const TEXT_WINDOW As String = "TEXT_WINDOW"
     Public Width As Double = 800
     Public Height As Double = 1000
     Public Type As String

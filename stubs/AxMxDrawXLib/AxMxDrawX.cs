@@ -253,6 +253,7 @@ namespace AxMxDrawXLib
                 case "Mx_SetLayerBright": if (!db.Layers.Has(p.AtString(0))) { r.AddString("Failed"); return r; } layerBright[p.AtString(0)] = p.AtDouble(1); break;
                 case "Mx_SetPreviousInputPoint": lastInput = p.Count > 0 ? p.AtPoint(0) : null; break;
                 case "Mx_ClearPreviousInputPoint": lastInput = null; break;
+                case "Mx_GetMcEdJigExitStatus": r.AddString("Ok"); r.AddLong(Prompt.LastExit); return r;
                 case "MxDrawInsertDwg": case "Mx_Marge":
                     if (!MxDrawDatabaseClass.Live.TryGetValue(p.AtObjectId(0), out var src)) { r.AddString("Failed"); return r; }
                     foreach (var l in src.Layers.Recs.Where(x => !x.Erased)) if (!db.Layers.Has(l.Name)) { var nl = (MxDrawLayerTableRecordClass)db.Layers.Add(l.Name); var sl = (MxDrawLayerTableRecordClass)l; nl.Color = sl.Color; nl.IsOff = sl.IsOff; nl.IsLocked = sl.IsLocked; nl.IsFrozen = sl.IsFrozen; }

@@ -28,7 +28,16 @@ namespace MxDrawXLib
     {
         internal static IMxControl Host;
 
-        internal static string Ask(string message) => Host?.Ask(message ?? "");
+        // How the last answer ended a prompt, as the control's "Mx_GetMcEdJigExitStatus" tells it:
+        // 0 a value, 1 Esc (cancelled), 2 Enter (an empty answer).
+        internal static int LastExit;
+
+        internal static string Ask(string message)
+        {
+            var a = Host?.Ask(message ?? "");
+            LastExit = a == null ? 1 : a.Trim() == "" ? 2 : 0;
+            return a;
+        }
 
         internal static bool TryPoint(string s, MxDrawPoint basePt, out MxDrawPointClass p)
         {

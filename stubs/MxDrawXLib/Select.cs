@@ -56,13 +56,25 @@ namespace MxDrawXLib
                 if ((poly[i].y > y) != (poly[j].y > y) && x < (poly[j].x - poly[i].x) * (y - poly[i].y) / (poly[j].y - poly[i].y) + poly[i].x) c = !c;
             return c;
         }
+        // A point on an edge of the polygon (a window takes what lies on its edge).
+        internal static bool OnBorder(MxDrawPoint p, IList<MxDrawPoint> poly)
+        {
+            for (int i = 0, j = poly.Count - 1; i < poly.Count; j = i++)
+            {
+                double dx = poly[i].x - poly[j].x, dy = poly[i].y - poly[j].y, len2 = dx * dx + dy * dy;
+                double t = len2 == 0 ? 0 : Math.Max(0, Math.Min(1, ((p.x - poly[j].x) * dx + (p.y - poly[j].y) * dy) / len2));
+                double ex = poly[j].x + t * dx - p.x, ey = poly[j].y + t * dy - p.y;
+                if (Math.Sqrt(ex * ex + ey * ey) <= 1e-9 * Math.Max(1, Math.Sqrt(len2))) return true;
+            }
+            return false;
+        }
         // window: wholly inside; crossing: inside or touching the boundary.
         internal static bool InPolygon(MxDrawEntityClass e, IList<MxDrawPoint> poly, bool crossing)
         {
             var segs = G.SegsOf(e); var pts = new List<MxDrawPoint>();
             foreach (var s in segs) for (int k = 0; k <= 8; k++) pts.Add(s.At(s.Len * k / 8));
             if (segs.Count == 0) { double x0 = double.MaxValue, y0 = double.MaxValue, x1 = double.MinValue, y1 = double.MinValue; if (!e.Extents(ref x0, ref y0, ref x1, ref y1)) return false; pts.AddRange(new[] { new MxDrawPointClass(x0, y0), new MxDrawPointClass(x1, y0), new MxDrawPointClass(x1, y1), new MxDrawPointClass(x0, y1) }); }
-            bool all = pts.All(p => Inside(p.x, p.y, poly)), any = pts.Any(p => Inside(p.x, p.y, poly));
+            bool all = pts.All(p => Inside(p.x, p.y, poly) || OnBorder(p, poly)), any = pts.Any(p => Inside(p.x, p.y, poly));
             if (!crossing) return all;
             if (any) return true;
             var border = new MxDrawPolylineClass { IsClosedStatus = true }; foreach (var p in poly) border.AddVertexAt(p, 0, 0, 0);

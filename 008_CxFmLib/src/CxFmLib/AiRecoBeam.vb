@@ -7,7 +7,7 @@ Imports RenraRio
 Imports RenraRio.DB
 Imports RenraRio.DB.BuildParameter
 Imports DorroVio
-Imports CxFmFunctionLibrary.BeamInfo
+Imports DorroVio.BeamInfo
 Imports CxFmFunctionLibrary.Datas
 Imports CxFmFunctionLibrary.GriderUtils
 Imports CxFmFunctionLibrary.RecoRule

@@ -1,5 +1,5 @@
 Imports DorroVio
-Imports CxFmFunctionLibrary.BeamInfo
+Imports DorroVio.BeamInfo
 Imports RaldaZa
 Imports RaldaZa.MxBase
 Imports RenraRio.DB

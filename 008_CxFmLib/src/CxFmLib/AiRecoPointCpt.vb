@@ -6,7 +6,7 @@ Imports BelneVia.Box
 Imports BelneVia
 Imports MxDrawXLib
 Imports CxFmCommon.MxDbBase
-Imports CxFmCommon.MxDbOperation
+Imports BelneVia.MxDbOperation
 Imports BelneVia.Geometry
 
 Namespace CxFmLib
@@ -2434,11 +2434,11 @@ Partial Public MustInherit Class AiRecoPointCpt
             MyBase.ScaleBox(2)
         End Sub
 
-        Public Sub Remove(index As Integer)
+        Public Sub Remove(index As Integer) Implements IADUS(Of MxDrawPolyline).Remove
             mList.RemoveAt(index)
         End Sub
 
-        Public Function Item(index As Integer) As MxDrawPolyline
+        Public Function Item(index As Integer) As MxDrawPolyline Implements IADUS(Of MxDrawPolyline).Item
             Return mList.Item(index)
         End Function
     End Class

@@ -1,5 +1,5 @@
 Imports BelneVia
-Imports CxFmFunctionLibrary.BeamInfo
+Imports DorroVio.BeamInfo
 Imports BelneVia.Geometry
 Imports MxDrawXLib
 Imports RaldaZa.MxBase

@@ -94,7 +94,7 @@ Public Class ArrayCxLine
         Return mList
     End Function
 
-    Public Sub Clear() Implements BelneVia.Box.IADUS(Of BelneVia.Geometry.CxLine).Clear
+    Public Sub Clear()
         mList.Clear()
     End Sub
 End Class

@@ -11,7 +11,7 @@ Imports BelneVia.Sort.FMSort
 Imports RenraRio
 Imports RenraRio.DB
 Imports DorroVio
-Imports CxFmFunctionLibrary.BeamInfo
+Imports DorroVio.BeamInfo
 Imports DevControlEx
 Imports MxDrawXLib
 

@@ -554,7 +554,7 @@ Partial Public Class BaseBeamRebarTable
         m_DbM.CptCadObj.DrawEntity(line2)
     End Sub
 
-    Private Sub BtnRefreshZz_Click(sender As Object, e As EventArgs)
+    Private Sub BtnRefreshZz_Click(sender As Object, e As EventArgs) Handles BtnRefreshZz.Click
         ExcuteCmdManager.DoCommand(New RefreshZz(mICmd), New Object() {BtnRefreshZz})
     End Sub
 

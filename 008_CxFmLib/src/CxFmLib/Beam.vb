@@ -4,7 +4,7 @@ Imports BelneVia.Box
 Imports RenraRio
 Imports RenraRio.DB
 Imports DorroVio
-Imports CxFmFunctionLibrary.BeamInfo
+Imports DorroVio.BeamInfo
 Imports AlriDor
 Imports MxDrawXLib
 Imports Reinforce
@@ -155,19 +155,19 @@ Namespace CxFmLib
             Dim IsEndSuppor As Boolean = mListGSA(mListGSA.Count - 1).EndSupport.IsNothing
             Dim cantileverBeam As ECantileverBeam = BeamDim.GetCantileverBeam
             Select Case cantileverBeam
-                Case ECantileverBeam.Normal
+                Case ECantileverBeam.All
                     If IsStartSupport = IsEndSuppor Then
                         AddError(CptErrorType.BeamMissSpan)  '非悬挑梁. 两边都是支座或者两边都不是支座
                     End If
-                Case ECantileverBeam.LeftCantilever
+                Case ECantileverBeam.A
                     If IsStartSupport = False OrElse IsEndSuppor = False Then
                         AddError(CptErrorType.BeamMissSpan)  '左悬挑 两边都是支座
                     End If
-                Case ECantileverBeam.RightCantilever
+                Case ECantileverBeam.A
                     If IsStartSupport = IsEndSuppor Then
                         AddError(CptErrorType.BeamMissSpan)  '右悬挑 两边都不是支座
                     End If
-                Case ECantileverBeam.DoubleCantilever
+                Case ECantileverBeam.B
                     If IsStartSupport OrElse IsEndSuppor Then
                         AddError(CptErrorType.BeamMissSpan)
                     End If

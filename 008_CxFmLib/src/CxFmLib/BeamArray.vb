@@ -42,14 +42,14 @@ Public Class BeamArray
             Select Case nCantilever
                 ' Both ends are cantilevered: a column or core-wall support found at an end is
                 ' cleared.
-                Case BeamInfo.ECantileverBeam.TwoEnd
+                Case BeamInfo.ECantileverBeam.B
                     If pFirst.StartSupport.IsColumnSupport OrElse pFirst.StartSupport.IsCoreWallSupport() Then
                         pFirst.StartSupport.Clear()
                     End If
                     If pFirst.EndSupport.IsColumnSupport OrElse pFirst.EndSupport.IsCoreWallSupport() Then
                         pEnd.EndSupport.Clear()
                     End If
-                Case BeamInfo.ECantileverBeam.Left
+                Case BeamInfo.ECantileverBeam.A
                     If Not pFirst.StartSupport.IsNothing Then
                         If pFirst.EndSupport.IsColumnSupport OrElse pFirst.EndSupport.IsCoreWallSupport() Then
                             pEnd.EndSupport.Clear()
@@ -69,7 +69,7 @@ Public Class BeamArray
                     End If
                 ' Each end that has no support gets the first crossing beam found near it. Both
                 ' ends may be filled.
-                Case BeamInfo.ECantileverBeam.Right
+                Case BeamInfo.ECantileverBeam.A
                     If pFirst.StartSupport.IsNothing Then
                         SetBeamStartSupport(pBeam)
                     End If

@@ -218,8 +218,8 @@ Namespace CxFmLib
         Public Function Clone() As BoxArcArry
             Dim newBoxMgr As New BoxArcArry
 
-            For Each box In Me.mListBox
-                newBoxMgr.mListBox.Add(box.Clone)
+            For Each pBox In Me.mListBox
+                newBoxMgr.mListBox.Add(pBox.Clone)
             Next
             Return newBoxMgr
         End Function

@@ -14,14 +14,14 @@ Public MustInherit Class CptListBase
         ' This runs before the derived constructor body, so overrides must not read derived
         ' instance state.
         Dim strs = GetNewName(-1)
-        For Each str In strs
+        For Each strName In strs
             ' Axis names never get an entry.
-            If str = DbAxis.TableName Then
+            If strName = DbAxis.TableName Then
                 Continue For
             End If
-            Dim item As ToolStripItem = cmTreeList.Items.Add(str)
+            Dim item As ToolStripItem = cmTreeList.Items.Add(strName)
             AddHandler item.Click, AddressOf Click
-            Dim psubitem = New DevExpress.XtraBars.BarButtonItem() With {.Caption = str}
+            Dim psubitem = New DevExpress.XtraBars.BarButtonItem() With {.Caption = strName}
             PopMenuCreate.AddItem(psubitem)
             AddHandler psubitem.ItemClick, AddressOf ItemClick
         Next

@@ -6,7 +6,7 @@ Imports MxDrawXLib
 Imports CxFmUI.MainFm
 Imports ZenriRen.ChangeLib.ChangeFun
 Imports RaldaZa.MxBase
-Imports CxFmCommon.RegexClass
+Imports BelneVia.RegexClass
 Imports RaldaZa.MxBase.Layer
 
 Namespace CxFmLib

@@ -63,7 +63,7 @@ Public Class DoorWindowHoleHandle
         Return pDoorWindowHole
     End Function
 
-    Public Overrides Sub CopyEntityToFloorNum(mxCadObj As AxMxDrawXLib.AxMxDrawX, param As BelneVia.Component.CopyInfoParam)
+    Public Overrides Sub CopyEntityToFloorNum(mxCadObj As AxMxDrawXLib.AxMxDrawX, param As CopyInfoParam)
         Dim pParamClassbase = New RenraRio.XDbInstance.InsParamDoorWindowHole(param.FloorId)
         ' All openings on the target floor are deleted first, so repeating a copy replaces them
         ' rather than adding more.

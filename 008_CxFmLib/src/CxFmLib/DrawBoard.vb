@@ -23,7 +23,7 @@ Imports CxFmUIDM
 Imports CxFmUIDM.XUiDrawParam
 Imports MxDrawXLib
 Imports AxMxDrawXLib
-Imports MxDrawXLib.MxDrawPoint
+Imports MxDrawXLib.MxDrawPointClass
 Namespace CxFmLib
 Public Class DrawBoard
     Inherits ExcuteMixedBase

@@ -239,8 +239,8 @@ Public Class RecoResult
             If errs.Count = 0 Then
                 Continue For
             End If
-            For Each err In errs
-                Dim level = m_DbM.ProjectDefaultDb.DefaultErrorType.GetRecod(err).ErrorLevel
+            For Each pErr In errs
+                Dim level = m_DbM.ProjectDefaultDb.DefaultErrorType.GetRecod(pErr).ErrorLevel
                 If Not result.Contains(CInt(level)) Then
                     result.Add(CInt(level))
                 End If

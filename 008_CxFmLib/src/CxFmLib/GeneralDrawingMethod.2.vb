@@ -208,7 +208,7 @@ Partial Public Class GeneralDrawingMethod
                                             isDraw = True
                                         End If
 
-                                        Dim setClose As New GeneralDrawingMethod.SetClose
+                                        Dim setClose As New SetClose
                                         setClose.SetCloseBeam(mx_Entity)
                                     End If
                                 End If
@@ -227,7 +227,7 @@ Partial Public Class GeneralDrawingMethod
                                             isDraw = True
                                         End If
 
-                                        Dim setClose As New GeneralDrawingMethod.SetClose
+                                        Dim setClose As New SetClose
                                         setClose.SetCloseCoreWall(mx_Entity)
                                     End If
                                 End If
@@ -247,7 +247,7 @@ Partial Public Class GeneralDrawingMethod
                                             isDraw = True
                                         End If
 
-                                        Dim setClose As New GeneralDrawingMethod.SetClose
+                                        Dim setClose As New SetClose
                                         setClose.SetCloseBrickWall(mx_Entity)
                                     End If
                                 End If

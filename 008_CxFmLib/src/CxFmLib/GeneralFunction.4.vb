@@ -10,7 +10,7 @@ Namespace CxFmLib
     Partial Public Class GeneralFunction
 
         Private Partial Class Deviation
-            Inherits Command.ExcuteMixedBase
+            Inherits BelneVia.Command.ExcuteMixedBase
 
             Dim copyEntity As MxDrawEntity
 
@@ -84,7 +84,7 @@ Namespace CxFmLib
                 MyBase.Param.StartPressExcuteExitExcute()
                 ' The key behaviours are registered before DoCommand, so they apply from the first
                 ' input.
-                Command.ExcuteCmdManager.DoCommand(Me, True)
+                BelneVia.Command.ExcuteCmdManager.DoCommand(Me, True)
                 Return True
             End Function
         End Class
@@ -131,7 +131,7 @@ Namespace CxFmLib
 
 #Region "更换部件"
         Private Class PickReplace
-            Inherits Command.ExcuteSingleCmdBase
+            Inherits BelneVia.Command.ExcuteSingleCmdBase
 
             ''' <summary>
             ''' Collects components of one type and hands them to FzComponent for replacement.
@@ -211,7 +211,7 @@ Namespace CxFmLib
         ''' component. That component is rotated parallel to the base line and then moved onto it.
         ''' </summary>
         Private Class Alignment
-            Inherits Command.ExcuteSingleCmdBase
+            Inherits BelneVia.Command.ExcuteSingleCmdBase
             '基线
             Private baseLineHandle As String
             Private form As GeneralFunction
@@ -411,7 +411,7 @@ Namespace CxFmLib
             End Function
         End Class
         Private Partial Class Alignments
-            Inherits Command.ExcuteSingleCmdBase
+            Inherits BelneVia.Command.ExcuteSingleCmdBase
             '基线
             Private baseLineHandle As String
             Private form As GeneralFunction

@@ -426,7 +426,7 @@ Partial Public Class GeneralFunction
                                 ' The refresh runs per beam, after every selected entity has been
                                 ' mirrored and had its attributes created.
                                 For Each Instance In InstanceList
-                                    Call RebarChange.CustomRebarFun.RefreshZzFun(Instance, False, False)
+                                    Call CustomRebarFun.RefreshZzFun(Instance, False, False)
                                 Next
 
                                 ' Clearing both points makes the next round start again at the

@@ -316,13 +316,13 @@ Partial Public Class GeneralFunction
                 ' types keep the current color.
                 Dim code = RenraRio.XComponentParam.GetComponentType(m_DbM.CptCadObj, pyEntity.ObjectID)
                 If code = ECategoryCode.g_FoundationBeam Then
-                    pDraw.SetColorIndex(Global.CxFmCommon.ColorClass.GetMxColorByColor(m_DbM.SystemDb.GjColor.GetGjColorItemByType(code).GetColor).colorIndex)
+                    pDraw.SetColorIndex(BelneVia.ColorClass.GetMxColorByColor(m_DbM.SystemDb.GjColor.GetGjColorItemByType(code).GetColor).colorIndex)
                 ElseIf code = ECategoryCode.g_Beam Then
-                    pDraw.SetColorIndex(Global.CxFmCommon.ColorClass.GetMxColorByColor(m_DbM.SystemDb.GjColor.GetGjColorItemByType(code).GetColor).colorIndex)
+                    pDraw.SetColorIndex(BelneVia.ColorClass.GetMxColorByColor(m_DbM.SystemDb.GjColor.GetGjColorItemByType(code).GetColor).colorIndex)
                 ElseIf code = ECategoryCode.g_CoreWall Then
-                    pDraw.SetColorIndex(Global.CxFmCommon.ColorClass.GetMxColorByColor(m_DbM.SystemDb.GjColor.GetGjColorItemByType(code).GetColor).colorIndex)
+                    pDraw.SetColorIndex(BelneVia.ColorClass.GetMxColorByColor(m_DbM.SystemDb.GjColor.GetGjColorItemByType(code).GetColor).colorIndex)
                 ElseIf code = ECategoryCode.g_BrickWall Then
-                    pDraw.SetColorIndex(Global.CxFmCommon.ColorClass.GetMxColorByColor(m_DbM.SystemDb.GjColor.GetGjColorItemByType(code).GetColor).colorIndex)
+                    pDraw.SetColorIndex(BelneVia.ColorClass.GetMxColorByColor(m_DbM.SystemDb.GjColor.GetGjColorItemByType(code).GetColor).colorIndex)
                 End If
 
                 '绘制填充

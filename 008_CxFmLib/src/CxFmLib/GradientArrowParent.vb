@@ -11,7 +11,7 @@ Imports RenraRio.XDbTemp
 
 Namespace CxFmLib
 Public Class GradientArrowParent
-    Inherits Command.ExcuteMixedBase
+    Inherits BelneVia.Command.ExcuteMixedBase
 
     Private FirstFloorNum As Integer = PubModule.m_UiM.ActivityFloor
     Private TopElevation As Double = PubModule.m_UiM.ActivityFloorNode.FloorLevel.TopLevel
@@ -217,7 +217,7 @@ LineEnd:
     ''' Hands the command to the command manager and always reports success.
     ''' </summary>
     Protected Overrides Function Executing(pCadObj As AxMxDrawXLib.AxMxDrawX, ParamArray inargs() As Object) As Boolean
-        Command.ExcuteCmdManager.DoCommand(Me)
+        BelneVia.Command.ExcuteCmdManager.DoCommand(Me)
         Return True
     End Function
 

@@ -18,7 +18,7 @@ Namespace CxFmLib
     Public ReadOnly Property Id As Long
 
 
-    Public Property DimNotSure As Boolean Implements IGriderDim.DimNotSure
+    Public Property DimNotSure As Boolean
 
     Public Property StartPt As MxDrawPoint
     Public Property EndPt As MxDrawPoint
@@ -193,7 +193,7 @@ Namespace CxFmLib
     ''' 从第一个基于顺序插入段筋
     ''' </summary>
     ''' <param name="pGp"></param>
-    Public Sub Add(pGp As GriderParagraph)
+    Public Sub Add(pGp As GriderParagraph) Implements IADUS(Of GriderParagraph).Add
       If Not mHasId.Contains(pGp.Id) Then
         mHasId.Add(pGp.Id)
       End If
@@ -268,7 +268,7 @@ Namespace CxFmLib
       ' segments that are off that line. IsMaxPt compares the projections with a tolerance of 2.
       sPt = mLeveLine.GetClosePt(sGp.EndPt, True)
       ePt = mLeveLine.GetClosePt(eGp.EndPt, True)
-      Return OrderClass.IsMaxPt(sPt, ePt, 2)
+      Return BelneVia.Sort.OrderClass.IsMaxPt(sPt, ePt, 2)
     End Function
 
 

@@ -228,7 +228,7 @@ Public Class GroupGriderParagraphManager
             Dim t As GriderParagraph = pggp.Item(count)
             Dim inlin As MxDrawXLib.MxDrawPolyline = t.ToPolyline
             Dim pts As MxDrawXLib.MxDrawPoints = Nothing
-            If IsEntityInserct(line, inlin, MxDrawXLib.MCAD_McExtendOption.mcExtendNone, pts) Then
+            If RaldaZa.MxBase.MxMath.GeometryMath.IsEntityInserct(line, inlin, MxDrawXLib.MCAD_McExtendOption.mcExtendNone, pts) Then
                 If IsContains(inlin, scaledPolyline) Then
                     SetGriderParagraphBeamDim(t, drawGp)
                     Return

@@ -37,9 +37,9 @@ Namespace CxFmLib
                 mSymbleDic.Clear()
                 Return
             End If
-            For Each item In listXSymble
-                If mSymbleDic.ContainsKey(item.FullName) = False Then
-                    mSymbleDic.Add(item.FullName, item)
+            For Each pItem In listXSymble
+                If mSymbleDic.ContainsKey(pItem.FullName) = False Then
+                    mSymbleDic.Add(pItem.FullName, pItem)
                 End If
             Next
         End Sub

@@ -76,7 +76,7 @@ Namespace CxFmLib
         ''' <summary>
         ''' A Nothing list is ignored. Each item goes through Add, so the layer filter applies.
         ''' </summary>
-        Public Sub AddRange(list As IEnumerable(Of CxMcd)) Implements BelneVia.Box.IADUS(Of CxMcd).AddRange
+        Public Sub AddRange(list As IEnumerable(Of CxMcd))
             If list Is Nothing Then
                 Return
             End If

@@ -121,17 +121,17 @@ Public Class PickAxisForm
     Private Sub RefreshData()
         m_DbM.CptCadObj.MakeCurrentOcx()
         Dim activityLayerRegion As New List(Of DrawingRegion)
-        For Each region In m_DbM.LayerManage.DrawingRegionDic
-            If (Not region.Value.Floors.Contains(m_UiM.ActivityFloor)) Then
+        For Each pRegion In m_DbM.LayerManage.DrawingRegionDic
+            If (Not pRegion.Value.Floors.Contains(m_UiM.ActivityFloor)) Then
                 Continue For
             End If
-            If (Not region.Value.HasData) Then
+            If (Not pRegion.Value.HasData) Then
                 Continue For
             End If
-            If (Not region.Value.IsShow) Then
+            If (Not pRegion.Value.IsShow) Then
                 Continue For
             End If
-            activityLayerRegion.Add(region.Value)
+            activityLayerRegion.Add(pRegion.Value)
         Next
         Dim filterStr As String = ""
         For Each activeRegion In activityLayerRegion
@@ -248,8 +248,8 @@ Public Class PickAxisForm
         ExNothing(pSLayer)
         If pSLayer.pHandle.Count > 0 Then
             '根据handle查找实体
-            For Each handle In pSLayer.pHandle
-                Dim entity = m_DbM.CptCadObj.HandleToObject(handle)
+            For Each pHandleStr In pSLayer.pHandle
+                Dim entity = m_DbM.CptCadObj.HandleToObject(pHandleStr)
                 If entity IsNot Nothing Then
                     Dim mxEntity = CType(entity, MxDrawEntity)
                     If mxEntity IsNot Nothing Then

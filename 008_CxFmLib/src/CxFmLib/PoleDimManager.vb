@@ -1,6 +1,6 @@
 Imports CxFmCommon.Constant
 Imports BelneVia.Geometry
-Imports CxFmFunctionLibrary.BeamInfo
+Imports DorroVio.BeamInfo
 
 Namespace CxFmLib
 ''' <summary>

@@ -1,6 +1,6 @@
 Imports RaldaZa.MxBase.MxGraphic
 Imports RaldaZa.MxBase.MxMath.PolylineUtil
-Imports CxFmCommon.MxDbOperation
+Imports BelneVia.MxDbOperation
 Imports RenraRio
 Imports RenraRio.XDbSymble
 Imports MxDrawXLib

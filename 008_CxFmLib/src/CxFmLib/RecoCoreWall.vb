@@ -15,7 +15,7 @@ Imports MxBase.MxGraphic
 Imports BelneVia
 Imports BelneVia.Geometry
 Imports BelneVia.Box
-Imports CxFmCommon.GraphicFilterTagged
+Imports BelneVia.GraphicFilterTagged
 Namespace CxFmLib
 Public Class RecoCoreWall
     Inherits BaseWall

@@ -4,7 +4,7 @@ Namespace CxFmLib
     Public MustInherit Class SupportBase
         Inherits BelneVia.Geometry.ApiObject
         Dim ListAngle As New List(Of Double)
-        Public MustOverride Function Copy() As SupportBase
+        Public MustOverride Overloads Function Copy() As SupportBase
         Public Sub AddAngle(pang As Double)
             ' Duplicates are rejected only on exact equality, while ContainsAngle matches within
             ' tolerance 1 through IsSameAngle.

@@ -1790,7 +1790,7 @@ cNext:
         ' Searches for text in a 600 extension on one side of the name's centre line. If nothing
         ' qualifies, the other side is searched.
         Dim pPs As MxDrawPoints = RaldaZa.MxBase.MxMath.GeometryMath.GetLineBoundPoints(nameTextLine.StartPoint, nameTextLine.EndPoint, 0, 0, 600, 0)
-        Dim listGz As List(Of MxDrawEntity) = RaldaZa.MxBase.MxGraphic.GraphicFilter.GetEntityOfPs(pPs, "", Common.Constant.ConstStr.MxDraw.Filter.TEXT, True, False)
+        Dim listGz As List(Of MxDrawEntity) = RaldaZa.MxBase.MxGraphic.GraphicFilter.GetEntityOfPs(pPs, "", ConstStr.MxDraw.Filter.TEXT, True, False)
         '获取开始的梁 bz线
         Dim pPolyline As MxDrawPolyline = New MxDrawPolyline
         Dim isFindFirstIdx As Boolean = False
@@ -1828,7 +1828,7 @@ cNext:
         End If
         If Not isFindFirstIdx Then
             pPs = RaldaZa.MxBase.MxMath.GeometryMath.GetLineBoundPoints(nameTextLine.StartPoint, nameTextLine.EndPoint, 600, 0, 0, 0)
-            listGz = RaldaZa.MxBase.MxGraphic.GraphicFilter.GetEntityOfPs(pPs, "", Common.Constant.ConstStr.MxDraw.Filter.TEXT, True, False)
+            listGz = RaldaZa.MxBase.MxGraphic.GraphicFilter.GetEntityOfPs(pPs, "", ConstStr.MxDraw.Filter.TEXT, True, False)
             If listGz.Count > 0 Then
                 For Itemi As Integer = 0 To listGz.Count - 1
                     If TypeOf listGz(Itemi) Is MxDrawText Then

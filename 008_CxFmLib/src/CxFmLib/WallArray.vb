@@ -23,7 +23,7 @@ Namespace CxFmLib
 
         Public Property WallLayerColor As New CalLayerColor
 
-        Public Function Item(index As Integer) As Wall
+        Public Function Item(index As Integer) As Wall Implements IADUS(Of Wall).Item
             Return mWallList(index)
         End Function
 

@@ -10,7 +10,7 @@ Imports RaldaZa.MxBase.MxGraphic
 Imports RaldaZa.MxBase
 Imports ZenriRen
 
-Namespace TalbeTra
+Namespace CxFmLib
 Public Class AiPickPole
     Inherits ExcuteFormCmdBase
 

@@ -8,7 +8,7 @@ Imports RenraRio.XDbInstance
 Imports CxFmFunctionLib.MathBase
 Imports CxFmFunctionLib
 
-Namespace TalbeTra
+Namespace CxFmLib
 Partial Public Class BaseBeamRebarTable
     Inherits System.Windows.Forms.UserControl
 
@@ -16,14 +16,6 @@ Partial Public Class BaseBeamRebarTable
     Partial Public Class BDSpanRebarData
 
 
-        Public mXInstanceBaseBeam As XDbInstance.XInstanceBaseBeam
-        Public mSpan As XDbInstance.XInstanceBaseBeamSpan
-        ''' <summary>
-        ''' Chooses where every property of this row reads and writes: true targets the beam's own
-        ''' symbol, false targets the single span in mSpan. Only the object on the chosen side needs
-        ''' to be set.
-        ''' </summary>
-        Public isBaseBeam As Boolean
         Public Property mBrace As String
             Set(ByVal value As String)
                 ' An empty string is the only way to clear the value, because the matcher step

@@ -8,17 +8,15 @@ Imports DevExpress.XtraGrid.Views.BandedGrid
 Imports DevExpress.XtraVerticalGrid
 Imports DevExpress.XtraVerticalGrid.Rows
 
-Namespace TalbeTra
+Namespace CxFmLib
 Partial Class BaseBeamRebarTable
     Inherits System.Windows.Forms.UserControl
 
-    Friend WithEvents SbPick As DevExpress.XtraEditors.SimpleButton
     Friend WithEvents SbApplicationSameName As DevExpress.XtraEditors.SimpleButton
     Friend WithEvents SbDeleteColumn As DevExpress.XtraEditors.SimpleButton
     Friend WithEvents SpPutSpanData As DevExpress.XtraEditors.SimpleButton
     Friend WithEvents SbCopySpanData As SimpleButton
     Friend WithEvents GridControl1 As GridControl
-    Friend WithEvents BandedGridView1 As BandedGridView
     Friend WithEvents BandedGridColumn1 As BandedGridColumn
     Friend WithEvents BandedGridColumn2 As BandedGridColumn
     Friend WithEvents BandedGridColumn3 As BandedGridColumn
@@ -37,16 +35,11 @@ Partial Class BaseBeamRebarTable
     Friend WithEvents BandedGridColumn16 As BandedGridColumn
     Friend WithEvents SbApplicationColumn As SimpleButton
     Friend WithEvents PanelControl1 As PanelControl
-    Friend WithEvents SbSign As SimpleButton
-    Friend WithEvents SbNoSign As SimpleButton
     Friend WithEvents BandedGridColumn17 As BandedGridColumn
     Friend WithEvents Label1 As Label
     Friend WithEvents CEAllVisible As CheckEdit
-    Friend WithEvents TEBeamRebarTextHeight As TextEdit
     Friend WithEvents CEShowBeamRebarEdit As CheckEdit
     Friend WithEvents BtnCheckRebarText As SimpleButton
     Friend WithEvents BtnRecoOriRebar As SimpleButton
-    Friend WithEvents BtnDeleteZZ As SimpleButton
-    Friend WithEvents BtnFindZZ As SimpleButton
 End Class
 End Namespace

@@ -1,4 +1,4 @@
-Namespace TalbeTra
+Namespace CxFmLib
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class BaseBeamRebarTable
     Inherits System.Windows.Forms.UserControl
@@ -22,7 +22,6 @@ Partial Public Class BaseBeamRebarTable
     'Windows 窗体设计器所必需的
     Private components As System.ComponentModel.IContainer
 
-    Friend WithEvents BtnRefreshZz As DevExpress.XtraEditors.SimpleButton
     Friend WithEvents BtnExitBeamRebarTable As DevExpress.XtraEditors.SimpleButton
     Friend WithEvents GridBand1 As DevExpress.XtraGrid.Views.BandedGrid.GridBand
     Friend WithEvents gridBand2 As DevExpress.XtraGrid.Views.BandedGrid.GridBand
@@ -42,16 +41,11 @@ Partial Public Class BaseBeamRebarTable
     ''' control. Dispose does not clear it.
     ''' </summary>
     Private Shared mBaseBeamRebarTable As BaseBeamRebarTable
-    Private mXInstanceBaseBeam As RenraRio.XDbInstance.XInstanceBaseBeam
-    Private listBDSpanRebarData As List(Of BDSpanRebarData)
     Private pCopyData As BDSpanRebarData
-    Private tempHatchId As Long
-    Private isFirst As Boolean
     ''' <summary>
     ''' This field is Public, so code outside the panel can replace or clear the edit window without
     ''' the panel knowing.
     ''' </summary>
     Public pBeamRebarEdit As BeamRebarEditForm
-    Private mICmd As FenreNexCommon.Command.IExcuteCommand
 End Class
 End Namespace

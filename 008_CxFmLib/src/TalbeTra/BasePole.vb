@@ -9,7 +9,7 @@ Imports BelneVia.Geometry
 Imports BelneVia.Box
 Imports MxDrawXLib
 
-Namespace TalbeTra
+Namespace CxFmLib
     Partial Public MustInherit Class BasePole
         Inherits RecoBase
 

@@ -1,16 +1,16 @@
-Imports FenreNexCommon
-Imports FenreNexCommon.Box
-Imports FenreNexCommon.Geometry
-Imports FenreNexCommon.Sort
+Imports BelneVia
+Imports BelneVia.Box
+Imports BelneVia.Geometry
+Imports BelneVia.Sort
 Imports MxDrawXLib
 Imports RaldaZa
 Imports RaldaZa.MxBase
 Imports RaldaZa.MxBase.MxMath
-Namespace TalbeTra
+Namespace CxFmLib
 Public Class BeamSpan
     Implements IGetCxBox
 
-    Public Property BeamDim As FenreNexFunctionLibrary.BeamInfo.BeamDim
+    Public Property BeamDim As DorroVio.BeamInfo.BeamDim
 
     Private pBox As New CxBox
     Public Width As Double

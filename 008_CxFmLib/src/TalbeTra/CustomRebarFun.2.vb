@@ -3,7 +3,7 @@ Imports RaldaZa.MxBase
 Imports RenraRio
 Imports FenreNexFun
 
-Namespace TalbeTra
+Namespace CxFmLib
 Partial Public Class CustomRebarFun
     ''' <summary>
     ''' 刷新梁竖向加强筋

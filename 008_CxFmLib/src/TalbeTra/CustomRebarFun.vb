@@ -1,14 +1,14 @@
 Imports System.Text.RegularExpressions
-Imports FenreNexCommon
+Imports BelneVia
 Imports FenreNexDBDM
 Imports FenreNexFunctionLibraryDM
 Imports FenreNexToolDM
 Imports FenreNexUIDM
-Imports TalbeTra
+Imports CxFmLib
 Imports MxDrawXLib
 Imports CadLib
 
-Namespace TalbeTra
+Namespace CxFmLib
     Partial Public Class CustomRebarFun
         ''' <summary>
         ''' Returns True only when JudgeSettle accepts the text and the first pattern below that

@@ -1,4 +1,4 @@
-Namespace TalbeTra
+Namespace CxFmLib
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Class DropListControl
     Inherits System.Windows.Forms.UserControl

@@ -1,6 +1,6 @@
-Imports FenreNexCommon
+Imports BelneVia
 Imports RenraRio.XDbSymble
-Imports TalbeTra.GeneralFunction
+Imports CxFmLib.GeneralFunction
 Imports FenreNexUI
 Imports DevExpress.XtraEditors
 Imports System.Windows.Forms
@@ -8,7 +8,7 @@ Imports System.Windows.Forms
 Imports RaldaZa.Constant
 Imports RaldaZa.MxBase
 
-Namespace TalbeTra
+Namespace CxFmLib
 Public Class DropListControl
     Public Xsymble As XSymble
     Public MainForm As UserControl

@@ -1,6 +1,6 @@
 Imports DevExpress
 
-Namespace TalbeTra
+Namespace CxFmLib
 Public Class EditBoardForm
     ''' <summary>
     ''' Buttons exist only after InitializeComponent, so put setup after it.

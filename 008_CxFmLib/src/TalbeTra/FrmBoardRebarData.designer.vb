@@ -1,4 +1,4 @@
-Namespace TalbeTra
+Namespace CxFmLib
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Class FrmBoardRebarData
     Inherits System.Windows.Forms.Form

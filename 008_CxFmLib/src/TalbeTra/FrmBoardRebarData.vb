@@ -1,10 +1,10 @@
 Imports RenraRio.XDbInstance
-Imports FenreNexCommon.Geometry
+Imports BelneVia.Geometry
 Imports RenraRio
 Imports FenreNexCommon.TreeList
 Imports DevExpress.XtraTreeList
 Imports DevExpress.Data
-Namespace TalbeTra
+Namespace CxFmLib
 Public Class FrmBoardRebarData
     Public currId As Long = 0
 

@@ -2,7 +2,7 @@ Imports RaldaZa.MxBase
 Imports RaldaZa.MxBase.Layer
 Imports BelneVia.Command
 
-Namespace TalbeTra
+Namespace CxFmLib
 Partial Public Class GeneralDrawingMethod
 
 #Region "画板-圆弧"
@@ -13,14 +13,6 @@ Partial Public Class GeneralDrawingMethod
     Partial Public Class DrawingBoardArc
         Inherits ExcuteSingleSubCmdBase
 
-        ''' <summary>
-        ''' 颜色
-        ''' </summary>
-        Dim pColor As MxDrawXLib.MxDrawMcCmColor
-        ''' <summary>
-        ''' 记录点
-        ''' </summary>
-        Dim listPt As List(Of MxDrawXLib.MxDrawPoint)
 
         ''' <summary>
         ''' 命令执行

@@ -1,10 +1,10 @@
 Imports RenraRio
 Imports RenraRio.XDbInstance
-Imports FenreNexCommon.Command
+Imports BelneVia.Command
 Imports MxDrawXLib
 Imports RaldaZa.MxBase
 
-Namespace TalbeTra
+Namespace CxFmLib
 Partial Public Class GeneralFunction
 
     ''' <summary>

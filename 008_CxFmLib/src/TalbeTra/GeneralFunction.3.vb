@@ -1,10 +1,10 @@
 Imports RaldaZa.MxBase
 Imports System.Windows.Forms
-Imports FenreNexCommon.Command
+Imports BelneVia.Command
 Imports FenreNexFunctionLibraryDM.CxStr
 Imports DevExpress.XtraBars
 
-Imports FenreNexCommon
+Imports BelneVia
 Imports RaldaZa.MxDrawMath
 Imports RaldaZa.MxBase.MxGraphic
 Imports CrossingLib.Wall3dCrossingFun.clsWall3dCrossingFun
@@ -16,14 +16,11 @@ Imports Base3dLib.cls3dLine
 Imports Base3dLib.Base3dDraw
 Imports ChangeCadSymble
 
-Namespace TalbeTra
+Namespace CxFmLib
 Partial Public Class GeneralFunction
     Partial Private Class Alignments
         Inherits ExcuteSingleCmdBase
 
-        Private baseLineHandle As String
-        Private form As GeneralFunction
-        Private pCadObj As AxMxDrawXLib.AxMxDrawX
 
         ''' <summary>
         ''' While the cursor moves, the base line of the entity under it is drawn thicker in yellow
@@ -396,8 +393,6 @@ Partial Public Class GeneralFunction
     Partial Private Class CopyFun
         Inherits ExcuteSingleCmdBase
 
-        Private basePt As MxDrawXLib.MxDrawPoint = Nothing
-        Private ConstructBlock As MxDrawXLib.MxDrawBlockReference
 
         Public Sub New()
             Me.ConstructBlock = New MxDrawXLib.MxDrawBlockReference

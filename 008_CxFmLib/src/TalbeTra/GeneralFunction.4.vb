@@ -1,4 +1,4 @@
-Imports FenreNexCommon.Command
+Imports BelneVia.Command
 Imports FenreNexCommon.UI
 Imports FenreNexCommon.UI.BarExtension
 Imports RenraRio.XDbSymble
@@ -8,7 +8,7 @@ Imports DevExpress.XtraBars
 Imports MxDrawXLib
 
 Imports System.Windows.Forms
-Imports FenreNexCommon
+Imports BelneVia
 Imports RenraRio.UI
 Imports NetExtension
 
@@ -16,12 +16,10 @@ Imports CadEnumType
 Imports RaldaZa.MxBase
 Imports ZenriRen
 
-Namespace TalbeTra
+Namespace CxFmLib
 Partial Public Class GeneralFunction
     Partial Private Class MirroFun
         Inherits ExcuteSingleCmdBase
-        Dim basePt, basePt1 As MxDrawPoint
-        Dim ConstructBlock As MxDrawBlockReference
         Protected Overrides Sub DynWorldDrawing(e As AxMxDrawXLib._DMxDrawXEvents_DynWorldDrawEvent)
 
             If basePt IsNot Nothing AndAlso ConstructBlock IsNot Nothing Then

@@ -5,7 +5,7 @@ Imports RaldaZa.MxBase.MxGraphic
 Imports MxDrawXLib
 Imports System.Math
 
-Namespace TalbeTra
+Namespace CxFmLib
 Partial Public Class GeneralFunction
 
 	''' <summary>

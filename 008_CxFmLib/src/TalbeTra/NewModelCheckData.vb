@@ -2,17 +2,17 @@ Imports System.Text.RegularExpressions
 Imports Raldaza.MxBase
 Imports RaldaZa.MxBase.MxGraphic
 Imports RaldaZa.MxBase.MxGraphic.GraphicFilter
-Imports FenreNexCommon
-Imports FenreNexCommon.Sort
+Imports BelneVia
+Imports BelneVia.Sort
 Imports RenraRio
 Imports RenraRio.DB
 Imports RenraRio.XDbInstance
-Imports FenreNexFunctionLibrary
-Imports FenreNexFunctionLibrary.BeamInfo
-Imports FenreNexFunctionLibrary.ComponentStrUtil
+Imports DorroVio
+Imports DorroVio.BeamInfo
+Imports DorroVio.ComponentStrUtil
 Imports MxDrawXLib
 
-Namespace TalbeTra
+Namespace CxFmLib
     Public Class NewModelCheckData
         Public FloorNum As Integer
         Protected Property mSameTextEntityCalss As SameTextEntityCalss

@@ -13,7 +13,7 @@ Imports MxDrawXLib
 Imports RaldaZa.MxBase.MxGraphic.GraphicFilter
 Imports RaldaZa.MxBase.MxMath.GeometryMath
 
-Namespace TalbeTra
+Namespace CxFmLib
 Public Class OverlapCheckTable
 
     ''' <summary>
@@ -212,7 +212,7 @@ Public Class OverlapCheckTable
 
                     Dim selectItems As New List(Of MxDrawEntity)
                     selectItems.Add(Instance)
-                    Dim selectGeometryBoxPoints As MxDrawPoints = GetMaxBoundingBox(selectItems)
+                    Dim selectGeometryBoxPoints As MxDrawPoints = BelneVia.Geometry.FMMath.GetMaxBoundingBox(selectItems)
                     Dim minValue As MxDrawPoint = selectGeometryBoxPoints.Item(0)
                     Dim maxValue As MxDrawPoint = selectGeometryBoxPoints.Item(1)
                     ScaleBoudingBox(minValue, maxValue, 2000)
@@ -230,7 +230,7 @@ Public Class OverlapCheckTable
 
                     Dim selectItems As New List(Of MxDrawEntity)
                     selectItems.Add(Instance)
-                    Dim selectGeometryBoxPoints As MxDrawPoints = GetMaxBoundingBox(selectItems)
+                    Dim selectGeometryBoxPoints As MxDrawPoints = BelneVia.Geometry.FMMath.GetMaxBoundingBox(selectItems)
                     Dim minValue As MxDrawPoint = selectGeometryBoxPoints.Item(0)
                     Dim maxValue As MxDrawPoint = selectGeometryBoxPoints.Item(1)
                     ScaleBoudingBox(minValue, maxValue, 2000)

@@ -1,4 +1,4 @@
-Namespace TalbeTra
+Namespace CxFmLib
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class PickBeamForm
     Inherits BelneVia.Command.ExcuteFormCmdBase

@@ -1,5 +1,5 @@
 Imports DorroVio
-Imports CxFmFunctionLibrary.BeamInfo
+Imports DorroVio.BeamInfo
 Imports BelneVia
 Imports BelneVia.Geometry
 Imports RenraRio
@@ -7,17 +7,17 @@ Imports RenraRio.DB
 Imports RenraRio.XDbOperation
 Imports RenraRio.XDbBaseBeamOperation
 Imports RenraRio.DbAttributeName
-Imports CxFmCommon.RegexClass
+Imports BelneVia.RegexClass
 Imports System.Text.RegularExpressions
-Imports CxFmCommon.MxDbOperation
+Imports BelneVia.MxDbOperation
 Imports RaldaZa.MxBase
 Imports RaldaZa.MxBase.MxConvert
 Imports RenraRio.XDbXrecordOperation
 Imports CxFmFunctionLibrary.BeamMarkManager
 
-Namespace TalbeTra
+Namespace CxFmLib
 Public Class PickBeamForm
-    Inherits Command.ExcuteFormCmdBase
+    Inherits BelneVia.Command.ExcuteFormCmdBase
 
     Private mFilterClass As FilterClass
     ''' <summary>
@@ -55,9 +55,9 @@ Public Class PickBeamForm
     End Class
 
     Private Class PickUpClass
-        Inherits Command.ExcuteSingleSubCmdBase
+        Inherits BelneVia.Command.ExcuteSingleSubCmdBase
 
-        Public Sub New(ByVal parentExcute As Command.IExcuteCommand)
+        Public Sub New(ByVal parentExcute As BelneVia.Command.IExcuteCommand)
             MyBase.New(parentExcute, False)
         End Sub
 
@@ -117,9 +117,9 @@ Public Class PickBeamForm
 
     '** 内部点选类'
     Private Class DselectClass
-        Inherits Command.ExcuteSingleSubCmdBase
+        Inherits BelneVia.Command.ExcuteSingleSubCmdBase
 
-        Public Sub New(ByVal parentExcute As Command.IExcuteCommand)
+        Public Sub New(ByVal parentExcute As BelneVia.Command.IExcuteCommand)
             MyBase.New(parentExcute, False)
         End Sub
 
@@ -215,9 +215,9 @@ Public Class PickBeamForm
     End Class
 
     Private Class KselectClass
-        Inherits Command.ExcuteSingleSubCmdBase
+        Inherits BelneVia.Command.ExcuteSingleSubCmdBase
 
-        Public Sub New(ByVal parentExcute As Command.IExcuteCommand)
+        Public Sub New(ByVal parentExcute As BelneVia.Command.IExcuteCommand)
             MyBase.New(parentExcute, False)
         End Sub
 
@@ -589,11 +589,11 @@ Public Class PickBeamForm
     End Sub
 
     Private Sub SimpleButton3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SimpleButton3.Click
-        Command.ExcuteCmdManager.DoCommand(New DselectClass(Me), Me)
+        BelneVia.Command.ExcuteCmdManager.DoCommand(New DselectClass(Me), Me)
     End Sub
 
     Private Sub SimpleButton4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SimpleButton4.Click
-        Command.ExcuteCmdManager.DoCommand(New KselectClass(Me), Me)
+        BelneVia.Command.ExcuteCmdManager.DoCommand(New KselectClass(Me), Me)
     End Sub
 
     Private Sub SimpleButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SimpleButton2.Click
@@ -620,7 +620,7 @@ Public Class PickBeamForm
     End Function
 
     Private Sub SimpleButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SimpleButton1.Click
-        Command.ExcuteCmdManager.DoCommand(New PickUpClass(Me), Me)
+        BelneVia.Command.ExcuteCmdManager.DoCommand(New PickUpClass(Me), Me)
     End Sub
 
     ''' <summary>

@@ -3,7 +3,7 @@ Imports BelneVia
 Imports BelneVia.Box
 Imports BelneVia.Geometry
 
-Namespace TalbeTra
+Namespace CxFmLib
 Public Class RecoBrickWall
     Inherits BaseWall
 

@@ -1,4 +1,4 @@
-Namespace TalbeTra
+Namespace CxFmLib
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Class SelectCopyForm
     Inherits BelneVia.Command.ExcuteFormCmdBase

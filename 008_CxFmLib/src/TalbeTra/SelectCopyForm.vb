@@ -7,7 +7,7 @@ Imports DevControlEx
 Imports RenraRio.CxEvent
 Imports BelneVia.Hook
 
-Namespace TalbeTra
+Namespace CxFmLib
 Public Class SelectCopyForm
     Inherits ExcuteFormCmdBase
 
@@ -79,7 +79,7 @@ Public Class SelectCopyForm
             End If
         Next
         MsgBox("复制完成", MsgBoxStyle.OkOnly, "提示")
-        Me.m_DbM.RaiseAddInstanceEnd(Me, New AddInstanceEndEventArgs)
+        m_DbM.RaiseAddInstanceEnd(Me, New AddInstanceEndEventArgs)
         m_DbM.CptCadObj.UpdateDisplay()
 
     End Sub

@@ -1,12 +1,12 @@
-Imports FenreNexCommon
+Imports BelneVia
 Imports FenreNexUI
 Imports RaldaZa.MxBase.MxMath
 Imports RaldaZa.MxBase.MxMath.GeometryMath
 Imports RaldaZa.MxBase.MxMath.PolylineUtil
-Imports TalbeTra.CalcLib.CalcBeamSpanJoint
+Imports CxFmLib.CalcLib.CalcBeamSpanJoint
 Imports RenraRio.XComponentParam
 
-Namespace TalbeTra
+Namespace CxFmLib
 Partial Public Class SetClose
 
     Private Sub CoverJudge(crossBeams As List(Of RenraRio.XDbInstance.XInstanceBeam), selPolyline As MxDrawXLib.MxDrawPolyline,

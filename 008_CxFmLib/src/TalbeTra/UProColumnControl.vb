@@ -3,10 +3,10 @@ Imports RenraRio.CxDbDefine
 Imports RenraRio.CxEvent
 Imports RenraRio.XComponentParam
 Imports RenraRio.XDbSymble
-Imports TalbeTra.PubModule
+Imports CxFmLib.PubModule
 Imports RaldaZa.MxBase.MxMath
 Imports MxDrawXLib
-Namespace TalbeTra
+Namespace CxFmLib
 Public Class UProColumnControl
     Implements QuickUpdata.IUpdataProperty
 #Region "字段"

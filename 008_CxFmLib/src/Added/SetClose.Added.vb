@@ -1,0 +1,21 @@
+' Written for 008: the component-type names SetClose reads unqualified (m_jzX columns, m_jzS shear
+' walls, m_jzL beams, m_jzQ brick walls; ComponentType.*), joined to 007's table, and the entity type
+' the components are drawn as.
+Imports RenraRio
+
+Namespace CxFmLib
+    Partial Public Class SetClose
+        Private Const m_jzX As String = ComponentNameType.ColunmType
+        Private Const m_jzS As String = ComponentNameType.CorewallType
+        Private Const m_jzL As String = ComponentNameType.BeamType
+        Private Const m_jzQ As String = ComponentNameType.BrickwallType
+        ''' <summary>Components are custom entities.</summary>
+        Private Const ChangeAsstName As String = ConstantDef.McDbTextString定制实体隔间名字
+
+        Private NotInheritable Class ComponentType
+            Public Const CoreWall As String = ComponentNameType.CorewallType
+            Public Const Beam As String = ComponentNameType.BeamType
+            Public Const BrickWall As String = ComponentNameType.BrickwallType
+        End Class
+    End Class
+End Namespace
