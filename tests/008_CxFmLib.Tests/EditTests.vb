@@ -1,0 +1,65 @@
+Imports AxMxDrawXLib
+Imports BelneVia.Command
+Imports MxDrawXLib
+Imports CxFmLib
+
+' The edit commands of GeneralFunction on the component drawing, answered through the stand-in's
+' command line. The entities are picked first, as with grips, so no selection prompt is asked;
+' the empty answer at the end closes the selection the command asks for next.
+Public Class EditTests
+
+    Private Shared Function Session(ByRef cad As AxMxDrawX) As AlriDor.AIApplication
+        Dim app = RebarTextTests.OpenSession("E")
+        Dim bar As New DevExpress.XtraBars.Bar()
+        bar.AddItem(New DevExpress.XtraBars.BarStaticItem())
+        app.UiM.GuidanceTool = New AlriDor.GuidanceTool(bar)
+        cad = app.CptCadObj
+        cad.MakeCurrentOcx()
+        ExcuteCmdManager.InitDta()
+        Return app
+    End Function
+
+    Private Shared Function Ends(cad As AxMxDrawX, id As Long) As String
+        Dim ln = CType(cad.ObjectIdToObject(id), MxDrawLine)
+        Return String.Format("{0:0},{1:0}-{2:0},{3:0}", ln.StartPoint.x, ln.StartPoint.y, ln.EndPoint.x, ln.EndPoint.y)
+    End Function
+
+    <Fact>
+    Public Sub Move_FromABasePointToAnother_ShiftsThePickedEntity()
+        Dim cad As AxMxDrawX = Nothing
+        Dim app = Session(cad)
+        Dim id = cad.DrawLine(0, 0, 100, 0)
+        cad.AddCurrentSelect(id, True, False)
+        cad.SendStringToExecute("0,0" & vbLf & "50,20" & vbLf & vbLf)
+        GeneralFunction.GetMove(cad, Nothing)
+        Assert.Equal("50,20-150,20", Ends(cad, id))
+        app.DbM.CloseAll()
+    End Sub
+
+    <Fact>
+    Public Sub Rotate_ByTheAngleOfTheSecondPoint_TurnsThePickedEntity()
+        Dim cad As AxMxDrawX = Nothing
+        Dim app = Session(cad)
+        Dim id = cad.DrawLine(0, 0, 100, 0)
+        cad.AddCurrentSelect(id, True, False)
+        cad.SendStringToExecute("0,0" & vbLf & "0,10" & vbLf & vbLf)
+        GeneralFunction.GetRotate(cad, Nothing)
+        Assert.Equal("0,0-0,100", Ends(cad, id))
+        app.DbM.CloseAll()
+    End Sub
+
+    <Fact>
+    Public Sub Delete_ErasesThePickedEntity_AndLeavesTheOthers()
+        Dim cad As AxMxDrawX = Nothing
+        Dim app = Session(cad)
+        Dim gone = cad.DrawLine(0, 0, 100, 0)
+        Dim kept = cad.DrawLine(0, 50, 100, 50)
+        cad.AddCurrentSelect(gone, True, False)
+        cad.SendStringToExecute(vbLf)
+        GeneralFunction.GetDelete(cad, Nothing)
+        Dim all As New MxDrawSelectionSet
+        all.AllSelect()
+        Assert.Equal({kept}, Enumerable.Range(0, all.Count).Select(Function(i) all.Item(i).ObjectID).ToArray())
+        app.DbM.CloseAll()
+    End Sub
+End Class
