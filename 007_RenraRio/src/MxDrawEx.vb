@@ -1508,51 +1508,51 @@ Public Class MxDrawEx
         ' Adds one root node with parent -1, then the sorted definitions as its children, keyed by
         ' GetHashCode. Root ids are fixed per kind. An unrecognised component adds nothing at all.
         Dim listGj As New List(Of XDbSymble.XSymble)
-        If component = ComponentNameType.DljcType Then
-            listGj = GetXSymbleOfType(ComponentNameType.DljcType, currFloor)
+        If component = FenreNexCommon.ComponentNameType.DljcType Then
+            listGj = GetXSymbleOfType(FenreNexCommon.ComponentNameType.DljcType, currFloor)
             currParentID = 0
-            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, ComponentNameType.DoorType, 3, Nothing))
-        ElseIf component = ComponentNameType.JclType Then
-            listGj = GetXSymbleOfType(ComponentNameType.JclType, currFloor)
+            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, FenreNexCommon.ComponentNameType.DoorType, 3, Nothing))
+        ElseIf component = FenreNexCommon.ComponentNameType.JclType Then
+            listGj = GetXSymbleOfType(FenreNexCommon.ComponentNameType.JclType, currFloor)
             currParentID = 1
-            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, ComponentNameType.JclType, 4, Nothing))
-        ElseIf component = ComponentNameType.ColunmType Then
-            listGj = GetXSymbleOfType(ComponentNameType.ColunmType, currFloor)
+            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, FenreNexCommon.ComponentNameType.JclType, 4, Nothing))
+        ElseIf component = FenreNexCommon.ComponentNameType.ColunmType Then
+            listGj = GetXSymbleOfType(FenreNexCommon.ComponentNameType.ColunmType, currFloor)
             currParentID = 2
-            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, ComponentNameType.ColunmType, 5, Nothing))
-        ElseIf component = ComponentNameType.BeamType Then
-            listGj = GetXSymbleOfType(ComponentNameType.BeamType, currFloor)
+            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, FenreNexCommon.ComponentNameType.ColunmType, 5, Nothing))
+        ElseIf component = FenreNexCommon.ComponentNameType.BeamType Then
+            listGj = GetXSymbleOfType(FenreNexCommon.ComponentNameType.BeamType, currFloor)
             currParentID = 3
-            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, ComponentNameType.BeamType, 6, Nothing))
-        ElseIf component = ComponentNameType.CorewallType Then
-            listGj = GetXSymbleOfType(ComponentNameType.CorewallType, currFloor)
+            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, FenreNexCommon.ComponentNameType.BeamType, 6, Nothing))
+        ElseIf component = FenreNexCommon.ComponentNameType.CorewallType Then
+            listGj = GetXSymbleOfType(FenreNexCommon.ComponentNameType.CorewallType, currFloor)
             currParentID = 4
-            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, ComponentNameType.CorewallType, 7, Nothing))
-        ElseIf component = ComponentNameType.BrickwallType Then
-            listGj = GetXSymbleOfType(ComponentNameType.BrickwallType, currFloor)
+            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, FenreNexCommon.ComponentNameType.CorewallType, 7, Nothing))
+        ElseIf component = FenreNexCommon.ComponentNameType.BrickwallType Then
+            listGj = GetXSymbleOfType(FenreNexCommon.ComponentNameType.BrickwallType, currFloor)
             currParentID = 5
-            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, ComponentNameType.BrickwallType, 7, Nothing))
-        ElseIf component = ComponentNameType.BoardType Then
+            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, FenreNexCommon.ComponentNameType.BrickwallType, 7, Nothing))
+        ElseIf component = FenreNexCommon.ComponentNameType.BoardType Then
             ' Boards build three roots. Mj, dj and kbmj rebar go under 8 and bfj under 9, and the
             ' method returns without running the common tail below.
-            list.Add(New GJListBdData.NewXSymbleOfType(6, -1, ComponentNameType.BoardType, 8, Nothing))
+            list.Add(New GJListBdData.NewXSymbleOfType(6, -1, FenreNexCommon.ComponentNameType.BoardType, 8, Nothing))
             list.Add(New GJListBdData.NewXSymbleOfType(8, -1, "面筋", 8, Nothing)) '面筋(历史原因，写法如此：里的为主概念，外面的为从)
             list.Add(New GJListBdData.NewXSymbleOfType(9, -1, "底筋", 8, Nothing)) '底筋(历史原因，写法如此：里的为主概念，外面的为从)
             '筋作为父节点，它的子节点需要递归查看----另行处理
-            GetComponent(ComponentNameType.BoardType, currFloor, 6, list)
-            GetComponent(ComponentNameType.BoardmjType, currFloor, 8, list)
-            GetComponent(ComponentNameType.BoarddjType, currFloor, 8, list)
-            GetComponent(ComponentNameType.BoardkbmjType, currFloor, 8, list)
-            GetComponent(ComponentNameType.BoardbfjType, currFloor, 9, list)
+            GetComponent(FenreNexCommon.ComponentNameType.BoardType, currFloor, 6, list)
+            GetComponent(FenreNexCommon.ComponentNameType.BoardmjType, currFloor, 8, list)
+            GetComponent(FenreNexCommon.ComponentNameType.BoarddjType, currFloor, 8, list)
+            GetComponent(FenreNexCommon.ComponentNameType.BoardkbmjType, currFloor, 8, list)
+            GetComponent(FenreNexCommon.ComponentNameType.BoardbfjType, currFloor, 9, list)
             Return
-        ElseIf component = ComponentNameType.WallholeType Then
-            listGj = GetXSymbleOfType(ComponentNameType.WallholeType, currFloor)
+        ElseIf component = FenreNexCommon.ComponentNameType.WallholeType Then
+            listGj = GetXSymbleOfType(FenreNexCommon.ComponentNameType.WallholeType, currFloor)
             currParentID = 7
             list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, "墙洞", 9, Nothing))
-        ElseIf component = ComponentNameType.RaftFoundationBoardType Then
-            listGj = GetXSymbleOfType(ComponentNameType.RaftFoundationBoardType, currFloor)
+        ElseIf component = FenreNexCommon.ComponentNameType.RaftFoundationBoardType Then
+            listGj = GetXSymbleOfType(FenreNexCommon.ComponentNameType.RaftFoundationBoardType, currFloor)
             currParentID = 10 '设置父ID为10，以区分筏板
-            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, ComponentNameType.RaftFoundationBoardType, 10, Nothing))
+            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, FenreNexCommon.ComponentNameType.RaftFoundationBoardType, 10, Nothing))
         End If
 
         '找到子类 更符合需求

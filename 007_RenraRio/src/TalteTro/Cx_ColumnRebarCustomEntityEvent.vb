@@ -23,7 +23,7 @@ Friend Class Cx_ColumnRebarCustomEntityEvent
 
         ' The stored name picks what is drawn; a name matching no branch draws nothing.
         Dim cxName = cusEntity.GetString(DbRegionBase.PropertyName_mCxName)
-        If cxName = PubString.m_cRegionLine Then
+        If cxName = BelneVia.PubString.m_cRegionLine Then
 
             Dim objColumnRebar = XElementCreate.CreateXInstanceColumnRebar(cusEntity)
 
@@ -77,10 +77,10 @@ Friend Class Cx_ColumnRebarCustomEntityEvent
             DrawDim(outLine, pDraw)
 
 
-        ElseIf cxName = PubString.m_cName Then
+        ElseIf cxName = BelneVia.PubString.m_cName Then
             ' Each label entity has no geometry of its own. It reads its column through the parent
             ' handle, and an empty handle or an object that cannot be found draws nothing.
-            Dim handlestr = cusEntity.GetString(PubString.m_cEntFatherHandle)
+            Dim handlestr = cusEntity.GetString(BelneVia.PubString.m_cEntFatherHandle)
 
 
             If String.IsNullOrEmpty(handlestr) = True Then
@@ -107,7 +107,7 @@ Friend Class Cx_ColumnRebarCustomEntityEvent
 
 
         ElseIf cxName = PubString.m_sDbjgjbxxbg Then
-            Dim handlestr = cusEntity.GetString(PubString.m_cEntFatherHandle)
+            Dim handlestr = cusEntity.GetString(BelneVia.PubString.m_cEntFatherHandle)
 
 
             If String.IsNullOrEmpty(handlestr) = True Then
@@ -131,7 +131,7 @@ Friend Class Cx_ColumnRebarCustomEntityEvent
             pDraw.DrawEntity(pText)
 
         ElseIf cxName = PubString.m_sDbjgjbxxzj Then
-            Dim handlestr = cusEntity.GetString(PubString.m_cEntFatherHandle)
+            Dim handlestr = cusEntity.GetString(BelneVia.PubString.m_cEntFatherHandle)
 
 
             If String.IsNullOrEmpty(handlestr) = True Then
@@ -165,7 +165,7 @@ Friend Class Cx_ColumnRebarCustomEntityEvent
             pDraw.DrawEntity(pText)
 
         ElseIf cxName = PubString.m_sDbjgjbxxgj Then
-            Dim handlestr = cusEntity.GetString(PubString.m_cEntFatherHandle)
+            Dim handlestr = cusEntity.GetString(BelneVia.PubString.m_cEntFatherHandle)
 
 
             If String.IsNullOrEmpty(handlestr) = True Then
@@ -198,7 +198,7 @@ Friend Class Cx_ColumnRebarCustomEntityEvent
             pDraw.DrawEntity(pText)
 
         ElseIf cxName = PubString.m_sDbjgjbxxbhqy Then
-            Dim handlestr = cusEntity.GetString(PubString.m_cEntFatherHandle)
+            Dim handlestr = cusEntity.GetString(BelneVia.PubString.m_cEntFatherHandle)
 
             If String.IsNullOrEmpty(handlestr) = True Then
                 Return

@@ -9,7 +9,7 @@ Public Class XSymbleAxis
 
     Public Overrides ReadOnly Property ComponentTypeOutSide As String
         Get
-            Return CommonDef.Axis
+            Return FenreNexCommon.CommonDef.Axis
         End Get
     End Property
 
@@ -29,7 +29,7 @@ Public Class XSymbleAxis
         mCus.SetLong(XConstKey.EndShow, pShowName)
 
         ' for update base
-        mCus.SetString(XConstKey.Component, CommonDef.Axis)
+        mCus.SetString(XConstKey.Component, FenreNexCommon.CommonDef.Axis)
         ' FullName must be written after Name, because GetFullName derives it from Name.
         mCus.SetString(XConstKey.FullName, GetFullName())
     End Sub

@@ -11,8 +11,8 @@ Namespace CxFmLib
         ''' <summary>XData application of the marking tags the foundation recogniser reads.</summary>
         Private Const LAYER_BIAOJI_X As String = "LAYER_BIAOJI_X"
         ''' <summary>The component type the recogniser makes, and the foundation kind of one without a table entry.</summary>
-        Private Const STRTYPE_IF As String = RenraRio.ComponentNameType.DljcType
-        Private Const STRTYPE_IF_DEF As String = RenraRio.ComponentNameType.DljcType
+        Private Const STRTYPE_IF As String = BelneVia.ComponentNameType.DljcType
+        Private Const STRTYPE_IF_DEF As String = BelneVia.ComponentNameType.DljcType
 
         Private NotInheritable Class ParameterName
             Public Shared ReadOnly Property PARAMNAME_OcrToEage As BuildParameter

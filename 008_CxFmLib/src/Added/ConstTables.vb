@@ -1,66 +1,67 @@
 ' Written for 008: the holders of component-type, layer and key names its files read under some
-' twenty names. Component types are joined to 007's table (RenraRio.ComponentNameType), the one the
+' twenty names. Component types are joined to 003's table (BelneVia.ComponentNameType), the one the
 ' data layer files symbols and instances under; layers and keys to 007's where it has them. Prompt and
 ' message tables are string tables whose texts are hidden: they hold no text (String.Empty).
 Imports RenraRio
+Imports BelneVia
 
 Namespace CxFmLib
 
     Friend NotInheritable Class ComponentName
-        Public Const 梁 As String = ComponentNameType.BeamType
+        Public Const 梁 As String = BelneVia.ComponentNameType.BeamType
         ''' <summary>"mcname" of the cut-line entity of a raft foundation (CutBoard).</summary>
         Public Const RaftFoundationCutData As String = "RaftFoundationCutData"
     End Class
 
     Friend NotInheritable Class ComponentConst
-        Public Const CoreWall As String = ComponentNameType.CorewallType
+        Public Const CoreWall As String = BelneVia.ComponentNameType.CorewallType
     End Class
 
     Friend NotInheritable Class ComponentTypeDefine
         Public Const Door As String = XDbInstance.EComponentType.Door
         Public Const Window As String = XDbInstance.EComponentType.Window
-        Public Const BrickWall As String = ComponentNameType.BrickwallType
+        Public Const BrickWall As String = BelneVia.ComponentNameType.BrickwallType
         ''' <summary>The tag of the walls the brick-wall handle draws.</summary>
-        Public Const CxWall As String = ComponentNameType.BrickwallType
-        Public Const DoorWindowHole As String = ComponentNameType.WallholeType
+        Public Const CxWall As String = BelneVia.ComponentNameType.BrickwallType
+        Public Const DoorWindowHole As String = BelneVia.ComponentNameType.WallholeType
     End Class
 
     Friend NotInheritable Class XComponentName
-        Public Const Column As String = ComponentNameType.ColunmType
-        Public Const Beam As String = ComponentNameType.BeamType
-        Public Const Board As String = ComponentNameType.BoardType
-        Public Const CoreWall As String = ComponentNameType.CorewallType
+        Public Const Column As String = BelneVia.ComponentNameType.ColunmType
+        Public Const Beam As String = BelneVia.ComponentNameType.BeamType
+        Public Const Board As String = BelneVia.ComponentNameType.BoardType
+        Public Const CoreWall As String = BelneVia.ComponentNameType.CorewallType
         Public Const BoardDim As String = "BoardDim"
     End Class
 
     Friend NotInheritable Class DrawNameDefine
-        Public Const XComponentRaftFoundationBoard As String = ComponentNameType.RaftFoundationBoardType
-        Public Const XComponentIndependentFoundation As String = ComponentNameType.DljcType
-        Public Const XComponentFoundationBeam As String = ComponentNameType.JclType
-        Public Const XComponentCoreWall As String = ComponentNameType.CorewallType
-        Public Const XComponentBrickWall As String = ComponentNameType.BrickwallType
+        Public Const XComponentRaftFoundationBoard As String = BelneVia.ComponentNameType.RaftFoundationBoardType
+        Public Const XComponentIndependentFoundation As String = BelneVia.ComponentNameType.DljcType
+        Public Const XComponentFoundationBeam As String = BelneVia.ComponentNameType.JclType
+        Public Const XComponentCoreWall As String = BelneVia.ComponentNameType.CorewallType
+        Public Const XComponentBrickWall As String = BelneVia.ComponentNameType.BrickwallType
         ''' <summary>XData under which a wall's outline keeps the wall width.</summary>
         Public Const XDateWidth As String = "Width"
     End Class
 
     ''' <summary>The types CxDrawHandle.CreateHandle makes a handle for.</summary>
     Friend NotInheritable Class CptNames
-        Public Const ColumnName As String = ComponentNameType.ColunmType
-        Public Const BeamName As String = ComponentNameType.BeamType
-        Public Const ArchName As String = ComponentNameType.JclType
-        Public Const DLJC As String = ComponentNameType.DljcType
-        Public Const BoardName As String = ComponentNameType.BoardType
-        Public Const BrickName As String = ComponentNameType.BrickwallType
-        Public Const CoreWallName As String = ComponentNameType.CorewallType
-        Public Const DorAndWinHoleName As String = ComponentNameType.WallholeType
+        Public Const ColumnName As String = BelneVia.ComponentNameType.ColunmType
+        Public Const BeamName As String = BelneVia.ComponentNameType.BeamType
+        Public Const ArchName As String = BelneVia.ComponentNameType.JclType
+        Public Const DLJC As String = BelneVia.ComponentNameType.DljcType
+        Public Const BoardName As String = BelneVia.ComponentNameType.BoardType
+        Public Const BrickName As String = BelneVia.ComponentNameType.BrickwallType
+        Public Const CoreWallName As String = BelneVia.ComponentNameType.CorewallType
+        Public Const DorAndWinHoleName As String = BelneVia.ComponentNameType.WallholeType
     End Class
 
     ''' <summary>The label kinds whose name/size display the system settings switch (CustomRebarFun).</summary>
     Friend NotInheritable Class CxEnumCptType
-        Public Const BeamName As String = ComponentNameType.BeamType
-        Public Const ColumnName As String = ComponentNameType.ColunmType
-        Public Const SlabName As String = ComponentNameType.BoardType
-        Public Const WallName As String = ComponentNameType.CorewallType
+        Public Const BeamName As String = BelneVia.ComponentNameType.BeamType
+        Public Const ColumnName As String = BelneVia.ComponentNameType.ColunmType
+        Public Const SlabName As String = BelneVia.ComponentNameType.BoardType
+        Public Const WallName As String = BelneVia.ComponentNameType.CorewallType
         Public Const CasingColumnName As String = XSymbleNames.暗柱
         Public Const BeamBasicBarTotalName As String = "BeamBasicBarTotal"
         Public Const BeamStirrupTotalName As String = "BeamStirrupTotal"
@@ -68,53 +69,53 @@ Namespace CxFmLib
     End Class
 
     Friend NotInheritable Class PublicComponentType
-        Public Const Board As String = ComponentNameType.BoardType
-        Public Const RaftFoundationBoard As String = ComponentNameType.RaftFoundationBoardType
+        Public Const Board As String = BelneVia.ComponentNameType.BoardType
+        Public Const RaftFoundationBoard As String = BelneVia.ComponentNameType.RaftFoundationBoardType
         ''' <summary>The three-point tilt's command and ribbon button name.</summary>
         Public Const ThreePointScript As String = "BtnThreePointTilt"
     End Class
 
     Friend NotInheritable Class ComponentTypeStr
-        Public Const RaftFoundationBoard As String = ComponentNameType.RaftFoundationBoardType
+        Public Const RaftFoundationBoard As String = BelneVia.ComponentNameType.RaftFoundationBoardType
     End Class
 
     Friend NotInheritable Class RenraRioConstant
         Friend NotInheritable Class SlabBoardConst
-            Public Const ComponentType As String = ComponentNameType.BoardType
+            Public Const ComponentType As String = BelneVia.ComponentNameType.BoardType
         End Class
     End Class
 
     Friend NotInheritable Class BuildPLAN_TYPE
-        Public Const BUILDPLAN_STRUCT_POLE As String = ComponentNameType.ColunmType
+        Public Const BUILDPLAN_STRUCT_POLE As String = BelneVia.ComponentNameType.ColunmType
     End Class
 
     Friend NotInheritable Class ComponentTypeEnum
-        Public Const JCL As String = ComponentNameType.JclType
-        Public Const Axis As String = CommonDef.Axis
+        Public Const JCL As String = BelneVia.ComponentNameType.JclType
+        Public Const Axis As String = BelneVia.CommonDef.Axis
     End Class
 
     Friend NotInheritable Class BeamSymble
-        Public Const CLASS_TYPE As String = ComponentNameType.BeamType
+        Public Const CLASS_TYPE As String = BelneVia.ComponentNameType.BeamType
     End Class
 
     Friend NotInheritable Class CorewallSymble
-        Public Const CLASS_TYPE As String = ComponentNameType.CorewallType
+        Public Const CLASS_TYPE As String = BelneVia.ComponentNameType.CorewallType
     End Class
 
     ''' <summary>Component types as XComponentParam.GetComponentType returns them (preview colours).</summary>
     Friend NotInheritable Class ECategoryCode
-        Public Const g_FoundationBeam As String = ComponentNameType.JclType
-        Public Const g_Beam As String = ComponentNameType.BeamType
-        Public Const g_CoreWall As String = ComponentNameType.CorewallType
-        Public Const g_BrickWall As String = ComponentNameType.BrickwallType
+        Public Const g_FoundationBeam As String = BelneVia.ComponentNameType.JclType
+        Public Const g_Beam As String = BelneVia.ComponentNameType.BeamType
+        Public Const g_CoreWall As String = BelneVia.ComponentNameType.CorewallType
+        Public Const g_BrickWall As String = BelneVia.ComponentNameType.BrickwallType
     End Class
 
     ''' <summary>Component types of the system colour table (GjColor).</summary>
     Friend NotInheritable Class GjColorSobstanceEnum
-        Public Const GJ_DATABEAM As String = ComponentNameType.JclType
-        Public Const GJ_BEAM As String = ComponentNameType.BeamType
-        Public Const GJ_CORWALL As String = ComponentNameType.CorewallType
-        Public Const GJ_BRICKWALL As String = ComponentNameType.BrickwallType
+        Public Const GJ_DATABEAM As String = BelneVia.ComponentNameType.JclType
+        Public Const GJ_BEAM As String = BelneVia.ComponentNameType.BeamType
+        Public Const GJ_CORWALL As String = BelneVia.ComponentNameType.CorewallType
+        Public Const GJ_BRICKWALL As String = BelneVia.ComponentNameType.BrickwallType
     End Class
 
     Friend NotInheritable Class ComponetTypeDefine
@@ -122,11 +123,11 @@ Namespace CxFmLib
     End Class
 
     Friend NotInheritable Class XObjectType
-        Public Const Beam As String = ComponentNameType.BeamType
+        Public Const Beam As String = BelneVia.ComponentNameType.BeamType
     End Class
 
     Friend NotInheritable Class TableStr
-        Public Const column As String = ComponentNameType.ColunmType
+        Public Const column As String = BelneVia.ComponentNameType.ColunmType
     End Class
 
     Friend NotInheritable Class TypeStr
@@ -135,14 +136,14 @@ Namespace CxFmLib
 
     ''' <summary>The board-rebar kinds FrmBoardRebarData lists.</summary>
     Friend NotInheritable Class FloorComponentTypeEnum
-        Public Const LBSGJ As String = ComponentNameType.BoardmjType
-        Public Const DMSGJ As String = ComponentNameType.BoarddjType
-        Public Const XMSGJ As String = ComponentNameType.BoardkbmjType
-        Public Const BOARDPG As String = ComponentNameType.BoardbfjType
+        Public Const LBSGJ As String = BelneVia.ComponentNameType.BoardmjType
+        Public Const DMSGJ As String = BelneVia.ComponentNameType.BoarddjType
+        Public Const XMSGJ As String = BelneVia.ComponentNameType.BoardkbmjType
+        Public Const BOARDPG As String = BelneVia.ComponentNameType.BoardbfjType
     End Class
 
     Friend NotInheritable Class ConstantDef
-        Public Const McDbTextStringLayerCxBrickWall As String = ComponentNameType.BrickwallType
+        Public Const McDbTextStringLayerCxBrickWall As String = BelneVia.ComponentNameType.BrickwallType
         ''' <summary>Entity type name of the custom entities components are drawn as.</summary>
         Public Const McDbTextString定制实体隔间名字 As String = "McDbCustomEntity"
     End Class
@@ -158,8 +159,8 @@ Namespace CxFmLib
     ''' <summary>Instance layers: prefix, floor, then component type (007's XSymble.GetInstanceLayer).</summary>
     Friend NotInheritable Class XStructGraphy
         Public Const GraphyPreName As String = XDbSymble.DxConst.xInstanceLay
-        Public Const Pole As String = ComponentNameType.ColunmType
-        Public Const BrickWall As String = ComponentNameType.BrickwallType
+        Public Const Pole As String = BelneVia.ComponentNameType.ColunmType
+        Public Const BrickWall As String = BelneVia.ComponentNameType.BrickwallType
     End Class
 
     ''' <summary>
@@ -200,7 +201,7 @@ Namespace CxFmLib
 
     ''' <summary>Keys of the axis-recognition samples kept in the project (PickAxisForm).</summary>
     Friend NotInheritable Class GeneralDefinition
-        Public Const ReBarLayerName As String = CommonDef.Axis
+        Public Const ReBarLayerName As String = BelneVia.CommonDef.Axis
         Public Const Layer_Sign As String = "Sign"
         Public Const Layer_Side As String = "Side"
         Public Const LayerName_ReBar As String = "ReBar"
@@ -236,11 +237,11 @@ Namespace CxFmLib
         Public Const Cx_rangePolyline As String = "rangePolyline"
         Public Const Cx_Layer_rangePolyline As String = "Layer_rangePolyline"
         Public Const Cx_Floor_HeadString As String = XDbSymble.DxConst.xInstanceLay
-        Public Const Cx_Layer_Beam As String = ComponentNameType.BeamType
-        Public Const Cx_Layer_CoreWall As String = ComponentNameType.CorewallType
-        Public Const Cx_b_Board As String = ComponentNameType.BoardType
-        Public Const Cx_jx_BeamMember As String = ComponentNameType.BeamType
-        Public Const Cx_jx_CoreWallMember As String = ComponentNameType.CorewallType
+        Public Const Cx_Layer_Beam As String = BelneVia.ComponentNameType.BeamType
+        Public Const Cx_Layer_CoreWall As String = BelneVia.ComponentNameType.CorewallType
+        Public Const Cx_b_Board As String = BelneVia.ComponentNameType.BoardType
+        Public Const Cx_jx_BeamMember As String = BelneVia.ComponentNameType.BeamType
+        Public Const Cx_jx_CoreWallMember As String = BelneVia.ComponentNameType.CorewallType
         ' The names the running board-rebar commands report (GetName); BoardRebarDrawSlj reports
         ' the same name as BoardRebarDrawFj, and only one of them runs at a time.
         Public Const Cx_DrawBoardRebar As String = "BoardRebarDrawFj"
@@ -272,8 +273,8 @@ Namespace CxFmLib
     Friend NotInheritable Class Const_Strings
         ''' <summary>The command's and its ribbon button's name.</summary>
         Public Const StrGradientArrowParent As String = "BtnGradientArrow"
-        Public Const StrRaftFoundationBlock As String = ComponentNameType.RaftFoundationBoardType
-        Public Const StrCommon_20 As String = ComponentNameType.BoardType
+        Public Const StrRaftFoundationBlock As String = BelneVia.ComponentNameType.RaftFoundationBoardType
+        Public Const StrCommon_20 As String = BelneVia.ComponentNameType.BoardType
         ''' <summary>Count and points of a board outline stored on its entity.</summary>
         Public Const StrBoardPlList As String = BoardOutlineKeys.PointCount
         Public Const StrBoardPlListActingPointName As String = BoardOutlineKeys.PointPrefix
@@ -363,7 +364,7 @@ End Namespace
 Namespace RenraRio
     ''' <summary>The foundation type DLJCHandle files its symbols under (callers name it in RenraRio).</summary>
     Friend NotInheritable Class EnumCptType
-        Public Const eDLJC As String = ComponentNameType.DljcType
+        Public Const eDLJC As String = BelneVia.ComponentNameType.DljcType
     End Class
 
     Namespace XDbInstance
@@ -378,10 +379,10 @@ Namespace My
     ''' <summary>The slab kinds the custom three-point slope works on (CustomizeThreePoints).</summary>
     Friend NotInheritable Class UnitAPI
         Friend NotInheritable Class Board
-            Public Const BoardType As String = RenraRio.ComponentNameType.BoardType
+            Public Const BoardType As String = BelneVia.ComponentNameType.BoardType
         End Class
         Friend NotInheritable Class BasePlate
-            Public Const BasePlateType As String = RenraRio.ComponentNameType.RaftFoundationBoardType
+            Public Const BasePlateType As String = BelneVia.ComponentNameType.RaftFoundationBoardType
         End Class
         Friend NotInheritable Class CustomizedProductData
             Public Const PtCount As String = Global.CxFmLib.BoardOutlineKeys.PointCount
@@ -393,38 +394,38 @@ Namespace CxFmLib
     ' The component tables the component list's "新建" menu offers (CptListBase and the Cpt* lists):
     ' TableName is the menu entry, LayerName the layer the draw tool writes a table's texts on.
     Friend NotInheritable Class DbAxis
-        Public Const TableName As String = CommonDef.Axis
+        Public Const TableName As String = BelneVia.CommonDef.Axis
     End Class
     Friend NotInheritable Class DbBeam
-        Public Const TableName As String = ComponentNameType.BeamType
+        Public Const TableName As String = BelneVia.ComponentNameType.BeamType
     End Class
     Friend NotInheritable Class DbColunmRect
-        Public Const TableName As String = "矩形" & ComponentNameType.ColunmType
+        Public Const TableName As String = "矩形" & BelneVia.ComponentNameType.ColunmType
     End Class
     Friend NotInheritable Class DbColunmCircle
-        Public Const TableName As String = "圆形" & ComponentNameType.ColunmType
+        Public Const TableName As String = "圆形" & BelneVia.ComponentNameType.ColunmType
     End Class
     Friend NotInheritable Class DbTextColunm
-        Public Const TableName As String = ComponentNameType.ColunmType & "文字"
+        Public Const TableName As String = BelneVia.ComponentNameType.ColunmType & "文字"
         Public Const LayerName As String = "ColumnText"
     End Class
     Friend NotInheritable Class DbCoreWall
-        Public Const TableName As String = ComponentNameType.CorewallType
+        Public Const TableName As String = BelneVia.ComponentNameType.CorewallType
     End Class
     Friend NotInheritable Class DbBrickWall
-        Public Const TableName As String = ComponentNameType.BrickwallType
+        Public Const TableName As String = BelneVia.ComponentNameType.BrickwallType
     End Class
     Friend NotInheritable Class DbDLJC
-        Public Const TableName As String = ComponentNameType.DljcType
+        Public Const TableName As String = BelneVia.ComponentNameType.DljcType
     End Class
     Friend NotInheritable Class DbDLJCText
-        Public Const TableName As String = ComponentNameType.DljcType & "文字"
+        Public Const TableName As String = BelneVia.ComponentNameType.DljcType & "文字"
         Public Const LayerName As String = "DLJCText"
     End Class
     Friend NotInheritable Class DbFBJC
-        Public Const TableName As String = ComponentNameType.RaftFoundationBoardType
+        Public Const TableName As String = BelneVia.ComponentNameType.RaftFoundationBoardType
     End Class
     Friend NotInheritable Class DbJCL
-        Public Const TableName As String = ComponentNameType.JclType
+        Public Const TableName As String = BelneVia.ComponentNameType.JclType
     End Class
 End Namespace

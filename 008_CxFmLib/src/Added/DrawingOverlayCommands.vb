@@ -42,7 +42,7 @@ Namespace CxFmLib
             Dim wanted As Boolean = (param IsNot Nothing AndAlso param.IsShowAxisReferce) OrElse RenraRio.AxisManager.CreateAxisManager(target).IsNull
             If Not wanted Then Return
             For Each info In list
-                If info.ComponentType.Contains(RenraRio.CommonDef.Axis) Then
+                If info.ComponentType.Contains(BelneVia.CommonDef.Axis) Then
                     info.IsAxisRefer = True
                     Return
                 End If

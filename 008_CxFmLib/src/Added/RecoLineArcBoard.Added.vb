@@ -9,12 +9,12 @@ Namespace CxFmLib
         ''' <summary>XData application of the tags on lines already taken.</summary>
         Private Const CstrCHO15_2 As String = "CstrCHO15"
         ''' <summary>The component type whose recognition filters brick-wall lines.</summary>
-        Private Const CstrCtivNameCWQt As String = ComponentNameType.BrickwallType
+        Private Const CstrCtivNameCWQt As String = BelneVia.ComponentNameType.BrickwallType
     End Class
 
     Partial Public Class RecoBoard
         ''' <summary>The component type the board recogniser makes.</summary>
-        Private Const LAYER_BOARD As String = ComponentNameType.BoardType
+        Private Const LAYER_BOARD As String = BelneVia.ComponentNameType.BoardType
         ''' <summary>Prefix of the board layer filter ("MxFunc=" floor type).</summary>
         Private Const MxFunc As String = "MxFunc"
         ''' <summary>Boards are custom entities.</summary>

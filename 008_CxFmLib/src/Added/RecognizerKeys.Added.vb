@@ -12,12 +12,12 @@ Namespace CxFmLib
 
     ''' <summary>The members whose outlines the foundation-beam recogniser takes as supports and walls.</summary>
     Friend NotInheritable Class 通用常量_柱
-        Public Const ZZ_Layer As String = ComponentNameType.ColunmType
-        Public Const JCL_Layer As String = ComponentNameType.DljcType
+        Public Const ZZ_Layer As String = BelneVia.ComponentNameType.ColunmType
+        Public Const JCL_Layer As String = BelneVia.ComponentNameType.DljcType
     End Class
 
     Friend NotInheritable Class 通用常量_墙
-        Public Const QT_Layer As String = ComponentNameType.CorewallType
+        Public Const QT_Layer As String = BelneVia.ComponentNameType.CorewallType
     End Class
 
     Partial Public Class AiRecoCoreWall

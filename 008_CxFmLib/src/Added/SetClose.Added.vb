@@ -5,17 +5,17 @@ Imports RenraRio
 
 Namespace CxFmLib
     Partial Public Class SetClose
-        Private Const m_jzX As String = ComponentNameType.ColunmType
-        Private Const m_jzS As String = ComponentNameType.CorewallType
-        Private Const m_jzL As String = ComponentNameType.BeamType
-        Private Const m_jzQ As String = ComponentNameType.BrickwallType
+        Private Const m_jzX As String = BelneVia.ComponentNameType.ColunmType
+        Private Const m_jzS As String = BelneVia.ComponentNameType.CorewallType
+        Private Const m_jzL As String = BelneVia.ComponentNameType.BeamType
+        Private Const m_jzQ As String = BelneVia.ComponentNameType.BrickwallType
         ''' <summary>Components are custom entities.</summary>
         Private Const ChangeAsstName As String = ConstantDef.McDbTextString定制实体隔间名字
 
         Private NotInheritable Class ComponentType
-            Public Const CoreWall As String = ComponentNameType.CorewallType
-            Public Const Beam As String = ComponentNameType.BeamType
-            Public Const BrickWall As String = ComponentNameType.BrickwallType
+            Public Const CoreWall As String = BelneVia.ComponentNameType.CorewallType
+            Public Const Beam As String = BelneVia.ComponentNameType.BeamType
+            Public Const BrickWall As String = BelneVia.ComponentNameType.BrickwallType
         End Class
     End Class
 End Namespace

@@ -173,8 +173,8 @@ Namespace CxFmLib
 
     ''' <summary>Component types and layer parts of the beam pick form.</summary>
     Friend NotInheritable Class DBLayerHelper
-        Public Const PROP_BEAM As String = RenraRio.ComponentNameType.BeamType
-        Public Const PoleColumnLayer As String = RenraRio.ComponentNameType.ColunmType
+        Public Const PROP_BEAM As String = BelneVia.ComponentNameType.BeamType
+        Public Const PoleColumnLayer As String = BelneVia.ComponentNameType.ColunmType
     End Class
 
     Friend NotInheritable Class TipBox
@@ -194,7 +194,7 @@ Namespace CxFmLib
 
     Friend NotInheritable Class XDb
         Friend NotInheritable Class XDbSymbleType
-            Public Const 基础梁 As String = RenraRio.ComponentNameType.JclType
+            Public Const 基础梁 As String = BelneVia.ComponentNameType.JclType
         End Class
     End Class
 

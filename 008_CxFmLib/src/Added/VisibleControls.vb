@@ -11,9 +11,9 @@ Namespace CxFmLib
         Private Shared mInstance As ComponentVisibleControl
         Private ReadOnly mList As New CheckedListBox With {.Dock = DockStyle.Fill, .CheckOnClick = True}
         Private ReadOnly mTypes As String() = {
-            RenraRio.ComponentNameType.ColunmType, RenraRio.ComponentNameType.BeamType, RenraRio.ComponentNameType.CorewallType,
-            RenraRio.ComponentNameType.BrickwallType, RenraRio.ComponentNameType.WallholeType, RenraRio.ComponentNameType.BoardType,
-            RenraRio.ComponentNameType.DljcType, RenraRio.ComponentNameType.JclType, RenraRio.ComponentNameType.RaftFoundationBoardType}
+            BelneVia.ComponentNameType.ColunmType, BelneVia.ComponentNameType.BeamType, BelneVia.ComponentNameType.CorewallType,
+            BelneVia.ComponentNameType.BrickwallType, BelneVia.ComponentNameType.WallholeType, BelneVia.ComponentNameType.BoardType,
+            BelneVia.ComponentNameType.DljcType, BelneVia.ComponentNameType.JclType, BelneVia.ComponentNameType.RaftFoundationBoardType}
         Private mFilling As Boolean
 
         Public Sub New()

@@ -211,11 +211,11 @@ Namespace CxFmLib
         End Sub
 
         Public Shared Function NewBrickWall(pt1 As MxDrawPoint, pt2 As MxDrawPoint, width As Double, bulge As Double) As CxWall
-            Return NewWall(pt1, pt2, width, bulge, New WallDim(RenraRio.ComponentNameType.BrickwallType))
+            Return NewWall(pt1, pt2, width, bulge, New WallDim(BelneVia.ComponentNameType.BrickwallType))
         End Function
 
         Public Shared Function NewCoreWall(pt1 As MxDrawPoint, pt2 As MxDrawPoint, width As Double, name As String, bulge As Double) As CxWall
-            Dim wallDim As New WallDim(RenraRio.ComponentNameType.CorewallType)
+            Dim wallDim As New WallDim(BelneVia.ComponentNameType.CorewallType)
             If Not String.IsNullOrEmpty(name) Then wallDim.Name = name
             Return NewWall(pt1, pt2, width, bulge, wallDim)
         End Function

@@ -71,12 +71,12 @@ End Class
 ''' <summary>The component types symbols are kept under (MxDrawEx.GetXSymbleOfType).</summary>
 Public NotInheritable Class XSymbleCode
     ''' <summary>Doors, windows and holes.</summary>
-    Public Const XDoorWindowHoleSymbol As String = RenraRio.ComponentNameType.WallholeType
+    Public Const XDoorWindowHoleSymbol As String = BelneVia.ComponentNameType.WallholeType
 End Class
 
 Public NotInheritable Class DrawingToolName
     ''' <summary>Isolated footings.</summary>
-    Public Const IndependentFoundation As String = RenraRio.ComponentNameType.DljcType
+    Public Const IndependentFoundation As String = BelneVia.ComponentNameType.DljcType
 End Class
 
 ''' <summary>
