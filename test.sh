@@ -10,7 +10,7 @@ rm -rf tests/results; mkdir -p tests/results
 for proj in $(grep -o 'tests[\\/][^"]*\.[cv][sb]proj' AlvoRa.sln | tr '\\' '/'); do
   name="$(basename "$proj" | sed 's/\.[cv][sb]proj$//')"
   dll="$(dirname "$proj")/bin/Debug/net48/$name.dll"
-  MONO_IOMAP=all xvfb-run -a mono "$runner" "$dll" -noshadow -noappdomain -xml "tests/results/$name.xml" || status=1
+  MONO_IOMAP=all timeout 900 xvfb-run -a mono "$runner" "$dll" -noshadow -noappdomain -xml "tests/results/$name.xml" || status=1
   if [ -f "tests/results/$name.xml" ]; then
     p=$(grep -o 'passed="[0-9]*"' "tests/results/$name.xml" | head -1 | grep -o '[0-9]*')
     f=$(grep -o 'failed="[0-9]*"' "tests/results/$name.xml" | head -1 | grep -o '[0-9]*')

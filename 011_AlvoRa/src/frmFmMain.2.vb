@@ -14,7 +14,7 @@ Imports DevControlEx
 Partial Public Class frmFmMain
     Inherits DevExpress.XtraBars.Ribbon.RibbonForm
 
-    Private Sub frmFmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub frmFmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         RegisterMx.RegisterControl()
         Try
             If m_App Is Nothing Then
@@ -90,7 +90,7 @@ Partial Public Class frmFmMain
 
     End Sub
 
-    Private Sub frmFmMain_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub frmFmMain_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         Dim MxCmdName As String = Nothing
         Dim LockFile As String
         If m_App Is Nothing Then Exit Sub
@@ -123,7 +123,7 @@ Partial Public Class frmFmMain
                         CxDrawingManageDb.GetCxDrawingManageDb.deleteLineCoor()
                         ' A new work has no file yet, so it goes through SaveWork, which asks for
                         ' a path.
-                        If Init.IsNewWork Then
+                        If CxFmRevitLib.Init.IsNewWork Then
                             SaveWork()
                         Else
                             Call ProjectSave.Save()
@@ -184,7 +184,7 @@ Partial Public Class frmFmMain
             m_App.DbM.RaiseChangeWorkName()
             Me.Text = saveFileDialog1.FileName
             ' The new path is recorded before SaveAs writes the project.
-            Init.SaveNewWork(saveFileDialog1.FileName)
+            CxFmRevitLib.Init.SaveNewWork(saveFileDialog1.FileName)
             ProjectSave.SaveAs()
 
         Else
@@ -194,7 +194,7 @@ Partial Public Class frmFmMain
     End Function
 
 
-    Private Sub RibbonControl1_SelectedPageChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub RibbonControl1_SelectedPageChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MainRibbonControl.SelectedPageChanged
         If m_App Is Nothing Then Exit Sub
         ' Page changes during initial loading are ignored.
         If m_App.UiM.IsInitLoading Then Exit Sub
@@ -213,14 +213,14 @@ Partial Public Class frmFmMain
 
     End Sub
 
-    Private Sub RibbonControl1_ShowCustomizationMenu(ByVal sender As Object, ByVal e As DevExpress.XtraBars.Ribbon.RibbonCustomizationMenuEventArgs)
+    Private Sub RibbonControl1_ShowCustomizationMenu(ByVal sender As Object, ByVal e As DevExpress.XtraBars.Ribbon.RibbonCustomizationMenuEventArgs) Handles MainRibbonControl.ShowCustomizationMenu
         e.ShowCustomizationMenu = False
     End Sub
     ''' <summary>
     ''' The timer is turned off during the save and turned back on only when SaveProject returns
     ''' True.
     ''' </summary>
-    Private Sub tmrAutoSave_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tmrAutoSave_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrAutoSave.Tick
         If m_App.DbM Is Nothing Then Exit Sub
         ' Line coordinates are removed before saving and drawn again afterwards, as in the save
         ' and save-as handlers.
@@ -242,10 +242,10 @@ Partial Public Class frmFmMain
         End If
     End Sub
 
-    Private Sub barBtnSave_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub barBtnSave_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles barBtnSave.ItemClick
         CxDrawingManageDb.GetCxDrawingManageDb.deleteLineCoor()
         If ProjectSave.Save Then
-            If Init.IsNewWork Then
+            If CxFmRevitLib.Init.IsNewWork Then
                 ' Cancelling the file dialog returns here, skipping the redraw and the history
                 ' backup below.
                 If Not SaveWork() Then Exit Sub
@@ -269,7 +269,7 @@ Partial Public Class frmFmMain
         m_App.DbM.ActivityCadObj.SendStringToExecute(DicKey(""))
     End Sub
 
-    Private Sub barBtnGraphTopmost_ItemClick_1(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub barBtnGraphTopmost_ItemClick_1(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles barBtnGraphTopmost.ItemClick
         m_App.DbM.ActivityCadObj.SendStringToExecute(DicKey(""))
     End Sub
 
@@ -277,7 +277,7 @@ Partial Public Class frmFmMain
         m_App.DbM.ActivityCadObj.SendStringToExecute(DicKey(""))
     End Sub
 
-    Private Sub BarChangeWindow_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BarChangeWindow_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarChangeWindow.ItemClick
         Dim tagTabName As String = DicKey("")
         ' Toggles between the two tabs. If the first one is already showing, the second is
         ' selected.
@@ -348,7 +348,7 @@ Partial Public Class frmFmMain
             ' A non-Nothing sender makes Load skip the user info dialog, so it only appears on the
             ' first load.
             frmFmMain_Load(New Boolean(), Nothing)
-            Init.SaveNewWork(fiPath)
+            CxFmRevitLib.Init.SaveNewWork(fiPath)
             m_App.DbM.ProjectDb.IsNewProject = False
             m_App.UiM.BarItemManage.FloorChanged()
 

@@ -113,47 +113,47 @@ Partial Public Class frmFmMain
     End Sub
 
     '点语句跳转到上方
-    Private Sub barBtnLookUpText_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub barBtnLookUpText_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BtnLookUpText.ItemClick
         Command.ExcuteCmdManager.Excute(m_App.DbM.ActivityCadObj, GetType(CydeTro.CADTextSearchReplaceForm))
     End Sub
 
     '分解块
-    Private Sub BtnExplosionBlockTool_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BtnExplosionBlockTool_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BtnExplosionBlockTool.ItemClick
         ' While the block tool window is open, a second click does nothing, so only one
         ' instance runs.
         If CxDrawingManage.BlockSelect.isOpen Then Exit Sub
         Command.ExcuteCmdManager.Excute(m_App.DbM.ActivityCadObj, GetType(CxDrawingManage.BlockSelect))
     End Sub
 
-    Private Sub BtnDwgManage_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BtnDwgManage_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BtnDwgManage.ItemClick
         FrmFmMainUser.DpDrawingManager.Visible = Not FrmFmMainUser.DpDrawingManager.Visible
     End Sub
 
-    Private Sub barBtnCad1_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub barBtnCad1_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BtnCad1.ItemClick
         m_App.DrawingCadObj.ShowToolBars = Not m_App.DrawingCadObj.ShowToolBars
         ' TXToolShow copies the new state of all toolbars, which overwrites the state
         ' BarButtonItem27 keeps for its own named toolbar.
         TXToolShow = m_App.DrawingCadObj.ShowToolBars
     End Sub
 
-    Private Sub barBtnCad6_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub barBtnCad6_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BtnCad6.ItemClick
         m_App.DrawingCadObj.ShowCommandWindow = Not m_App.DrawingCadObj.ShowCommandWindow
     End Sub
 
     '根据所选实体隐藏图层
-    Private Sub BtnLayerVisible_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BtnLayerVisible_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BtnLayerVisible.ItemClick
         m_App.UiM.GuidanceTool.SetInfo("请选择实体来获取图层")
         Command.ExcuteCmdManager.Excute(m_App.DbM.DrawingCadObj, GetType(PickEntityLayer), Me)
     End Sub
 
     '实体隐藏
-    Private Sub BtnEntityVisible_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BtnEntityVisible_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BtnEntityVisible.ItemClick
         m_App.UiM.GuidanceTool.SetInfo("请选择需要隐藏的实体")
         Command.ExcuteCmdManager.Excute(m_App.DbM.DrawingCadObj, GetType(PickEntity), Me)
     End Sub
 
     '显示恢复
-    Private Sub BtnVisibleRecovery_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BtnVisibleRecovery_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BtnVisibleRecovery.ItemClick
         ' Turns back on every layer hidden by PickEntityLayer and every entity hidden by
         ' PickEntity since the last restore. Both lists are cleared afterwards, so a second
         ' click changes nothing until more items are hidden.
@@ -174,17 +174,17 @@ Partial Public Class frmFmMain
     End Sub
 
     '导出到revit
-    Private Sub BtnExportDwgToRevit_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BtnExportDwgToRevit_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BtnExportDwgToRevit.ItemClick
         ' The isOpen guard keeps a second overlay window from opening.
         If DrawingOverlayFrm.isOpen Then Exit Sub
         Command.ExcuteCmdManager.Excute(m_App.DbM.DrawingCadObj, GetType(DrawingOverlayFrm))
     End Sub
 
-    Private Sub btnOpenDM_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub btnOpenDM_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles btnOpenDM.ItemClick
     End Sub
 
     '标注转换工具里面
-    Private Sub BarButtonItem2_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BarButtonItem2_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem2.ItemClick
         Try
             ' The document path is built from the folder of the running assembly, not the
             ' working directory.
@@ -199,7 +199,7 @@ Partial Public Class frmFmMain
     End Sub
 
     '保存项目文件
-    Private Sub BarButtonItem7_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BarButtonItem7_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem7.ItemClick
         ' The line coordinates are removed before saving and drawn again at the end of this
         ' method.
         CxDrawingManage.CxDrawingManageDb.GetCxDrawingManageDb.deleteLineCoor()
@@ -217,7 +217,7 @@ Partial Public Class frmFmMain
     End Sub
 
     '打开项目文件
-    Private Sub BarButtonItem10_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BarButtonItem10_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem10.ItemClick
         CxDrawingManage.CxDrawingManageDb.GetCxDrawingManageDb.deleteLineCoor()
         ' If SaveWork returns False, the title is not updated and the line coordinates are not
         ' drawn again.
@@ -227,23 +227,23 @@ Partial Public Class frmFmMain
     End Sub
 
     '底图版本叠加对比画框
-    Private Sub BarButtonItem11_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BarButtonItem11_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem11.ItemClick
         ' The trailing space ends the command string, as Enter would on the CAD command line.
         m_App.DbM.ActivityCadObj.SendStringToExecute("RectContrast ")
     End Sub
 
     '底图版本叠加对比擦除
-    Private Sub BarButtonItem12_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BarButtonItem12_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem12.ItemClick
         m_App.DbM.ActivityCadObj.SendStringToExecute("ClearContrast ")
     End Sub
 
     '链接成片文件（从Revit获取的图元）
-    Private Sub BarButtonItem14_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BarButtonItem14_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem14.ItemClick
         m_App.DbM.ActivityCadObj.SendStringToExecute("SetOverlayDwg ")
     End Sub
 
     '文件目录树
-    Private Sub BarButtonItem15_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BarButtonItem15_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem15.ItemClick
         ' Only the Visible and Hidden states are toggled; any other DockVisibility value, such
         ' as AutoHide, is left unchanged.
         If m_FrmMain.FrmFmMainUser.DpDrawingManager.Visibility = DevExpress.XtraBars.Docking.DockVisibility.Visible Then
@@ -254,22 +254,22 @@ Partial Public Class frmFmMain
     End Sub
 
     '文字查找替换（搜索框）
-    Private Sub BarButtonItem16_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BarButtonItem16_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem16.ItemClick
         Command.ExcuteCmdManager.Excute(m_App.DbM.ActivityCadObj, GetType(CydeTro.CADTextSearchFrm))
     End Sub
 
     '图层查找替换（搜索框）
-    Private Sub BarButtonItem18_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BarButtonItem18_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem18.ItemClick
         Command.ExcuteCmdManager.Excute(m_App.DbM.ActivityCadObj, GetType(CydeTro.LayerSearchFrm))
     End Sub
 
     '图块查找替换（搜索框）
-    Private Sub BarButtonItem19_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BarButtonItem19_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem19.ItemClick
         Command.ExcuteCmdManager.Excute(m_App.DbM.ActivityCadObj, GetType(CydeTro.FillSearchFrm))
     End Sub
 
     '设置图框
-    Private Sub BarButtonItem21_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BarButtonItem21_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem21.ItemClick
         ' This uses the same no-drawing check as the split button before the frame command
         ' runs.
         If m_App.DbM.ProjectDb.GetDrawings.Count = 0 Then '没有底图时提示相见情况并更新文件目录树
@@ -284,7 +284,7 @@ Partial Public Class frmFmMain
     End Sub
 
     '自动分段
-    Private Sub BarButtonItem22_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BarButtonItem22_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem22.ItemClick
         ' Segmentation needs at least one drawing; otherwise the file list is reloaded and the
         ' command is not started.
         If m_App.DbM.ProjectDb.GetDrawings.Count = 0 Then
@@ -296,28 +296,28 @@ Partial Public Class frmFmMain
     End Sub
 
     '底图档案管理器
-    Private Sub BarButtonItem23_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BarButtonItem23_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem23.ItemClick
         m_App.DbM.ActivityCadObj.SendStringToExecute("CxDrawingManage ")
     End Sub
 
     '段落标注
-    Private Sub BarButtonItem28_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BarButtonItem28_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem28.ItemClick
         m_App.DbM.ActivityCadObj.SendStringToExecute("CxPMText ")
     End Sub
 
 
     'CAD序号管理工具
-    Private Sub BarButtonItem29_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BarButtonItem29_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem29.ItemClick
         m_App.DbM.ActivityCadObj.SendStringToExecute("CxLableTool ")
     End Sub
 
     '导入点数
-    Private Sub BarButtonItem32_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BarButtonItem32_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem32.ItemClick
         m_App.DbM.ActivityCadObj.SendStringToExecute("CxPointNum ")
     End Sub
 
     '导出点数
-    Private Sub BarButtonItem33_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BarButtonItem33_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem33.ItemClick
         m_App.DbM.ActivityCadObj.SendStringToExecute("CxExportPointNum ")
     End Sub
 
@@ -337,12 +337,12 @@ Partial Public Class frmFmMain
     End Sub
 
     '开孔统计
-    Private Sub BarButtonItem31_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BarButtonItem31_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem31.ItemClick
         m_App.DbM.ActivityCadObj.SendStringToExecute("CxHoleStatistics ")
     End Sub
 
     '天银工具栏
-    Private Sub BarButtonItem27_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BarButtonItem27_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem27.ItemClick
         ' The stored flag, not a query of the control, decides whether the toolbar is hidden
         ' or shown on this click.
         If TXToolShow Then
@@ -354,7 +354,7 @@ Partial Public Class frmFmMain
         End If
     End Sub
 
-    Private Sub BarButtonItem30_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub BarButtonItem30_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem30.ItemClick
         Dim frm As AboutForm = New AboutForm
         frm.ShowDialog()
     End Sub

@@ -201,15 +201,13 @@ Partial Public Class frmFmMain
     ''' </summary>
     Public FrmFmMainUser As frmFmMainUser
     ''' <summary>
-    ''' listLayer starts as Nothing, not as an empty list. Calling Add or iterating it before
-    ''' assignment throws a NullReferenceException.
+    ''' The layers PickEntityLayer hid, which BtnVisibleRecovery shows again; empty at first.
     ''' </summary>
-    Private listLayer As List(Of String)
+    Private listLayer As New List(Of String)
     ''' <summary>
-    ''' Like listLayer, this list is Nothing until assigned. Code that only reads it has to handle
-    ''' Nothing as well as an empty list.
+    ''' The entities PickEntity hid, which BtnVisibleRecovery shows again; empty at first.
     ''' </summary>
-    Private listEntity As List(Of MxDrawXLib.MxDrawEntity)
+    Private listEntity As New List(Of MxDrawXLib.MxDrawEntity)
     ''' <summary>
     ''' As a public Boolean field, TXToolShow starts False. Any code, anywhere, can change it
     ''' without raising an event, so readers see only its current value.

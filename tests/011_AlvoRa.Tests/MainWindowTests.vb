@@ -1,0 +1,125 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports AlvoRa
+
+' The program behind its licence check (the licence stand-in refuses, so the start itself never gets
+' here): the application made for a project folder the test makes, and the main window opened on it,
+' as MyApplication.InitData does after a successful check.
+Public Class MainWindowTests
+
+    ''' <summary>The fault a window's handler raised last (Mono would show it in a dialog).</summary>
+    Private Shared mFault As Exception
+
+    Shared Sub New()
+        AddHandler Application.ThreadException, Sub(s, e) mFault = e.Exception
+    End Sub
+
+    Private Shared ReadOnly RunTimeFiles As String() = {"SysData.pre", "DefaultProjectDefault.pre", "config.cxbase", "config.cxlib", "config.cdb", "db.xml", "DbData\Rebar.xml", "CacheFiles\Template.mxg"}
+
+    ''' <summary>Opens the main window on a new project in a new folder; returns the window.</summary>
+    Private Shared Function OpenMainWindow() As frmFmMain
+        Dim root = Path.Combine(Path.GetTempPath(), "t011_" & Guid.NewGuid().ToString("N"))
+        Dim sysDir = Path.Combine(root, "sys") & Path.DirectorySeparatorChar
+        Dim projDir = Path.Combine(root, "proj") & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(projDir)
+        Dim here = Path.GetDirectoryName(GetType(MainWindowTests).Assembly.Location)
+        For Each f In RunTimeFiles
+            Dim rel = f.Replace("\"c, Path.DirectorySeparatorChar)
+            Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(sysDir, rel)))
+            File.Copy(Path.Combine(here, rel), Path.Combine(sysDir, rel))
+        Next
+
+        m_App = AlriDor.AIApplicationCreate.Create(sysDir, projDir, "P")
+        m_App.DbM.ReadData(True)
+        ' The project's list of drawings, the root of the drawing tree (the template makes none).
+        m_App.DbM.ProjectDb.Add(New RenraRio.DB.DrawingList("P"))
+        m_FrmMain = New frmFmMain()
+        m_FrmMain.FrmFmMainUser = New frmFmMainUser()
+        m_App.DbM.FloorManager = New RenraRio.FloorManager(New List(Of RenraRio.FloorLevel))
+        CxFmRevitLib.Init.Init(sysDir)
+        ' Load joins the window to the session, then installs the Windows keyboard hook, which
+        ' Mono does not have: Load ends there.
+        mFault = Nothing
+        m_FrmMain.Show()
+        Assert.IsType(Of EntryPointNotFoundException)(mFault)
+        Return m_FrmMain
+    End Function
+
+    <Fact>
+    Public Sub MainWindow_OpensWithItsRibbonDrawingPanelAndCadControls()
+        Dim frm = OpenMainWindow()
+        Try
+            Assert.Same(frm, m_App.UiM.MainForm)
+            Assert.Contains(frm.RbpDrawingManage, frm.MainRibbonControl.Pages)
+            Assert.Contains(frm.RibbonPage1, frm.MainRibbonControl.Pages)
+            Assert.Same(frm.PanelControl2, frm.FrmFmMainUser.Parent)
+            Assert.Same(frm.FrmFmMainUser.DpDrawingManager, frm.FrmFmMainUser.pDrawingInfoControl.Parent.Parent)
+            Assert.Same(frm, m_App.DrawingCadObj.FindForm())
+            Assert.Same(frm, m_App.CptCadObj.FindForm())
+            Assert.IsType(Of DevExpress.XtraBars.Docking.DockPanel)(m_App.UiM.ControlManage.GetItem(AlriDor.EControlName.UpdataProperty))
+
+            ' The command page works in the component CAD control, which comes to the front.
+            frm.MainRibbonControl.SelectedPage = frm.RibbonPage1
+            Assert.Same(m_App.CptCadObj, m_App.DbM.ActivityCadObj)
+            Assert.Equal(0, m_App.CptCadObj.Parent.Controls.GetChildIndex(m_App.CptCadObj))
+        Finally
+            frm.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SaveButton_WritesTheProject()
+        Dim frm = OpenMainWindow()
+        Try
+            ' As after opening a project: the work has its file, so saving asks for none.
+            Dim projectFile = m_App.DbM.GetSrcProjectPath()
+            CxFmRevitLib.Init.SaveNewWork(projectFile)
+            File.Delete(projectFile)
+
+            frm.BarButtonItem7.PerformClick()
+
+            Assert.True(File.Exists(projectFile))
+        Finally
+            frm.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RecognitionButton_StartsItsCommand()
+        Dim frm = OpenMainWindow()
+        Dim started As New List(Of BelneVia.Command.IExcuteCommand)
+        Dim onStart As BelneVia.Command.ExcuteCmdManager.OnStartEventHandler = Sub(c) started.Add(c)
+        AddHandler BelneVia.Command.ExcuteCmdManager.OnStart, onStart
+        Try
+            ' Recognition reads the drawing regions, which the session keeps once drawings were overlaid.
+            m_App.DbM.RefreshLayerManage()
+
+            frm.BtnSupplementRecoPole.PerformClick()
+
+            Assert.IsType(Of CxFmLib.ExcuteFunRecoColumn)(started.Single())
+        Finally
+            RemoveHandler BelneVia.Command.ExcuteCmdManager.OnStart, onStart
+            frm.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EscapeKey_EndsTheRunningCommand()
+        Dim frm = OpenMainWindow()
+        Dim closed As New List(Of BelneVia.Command.IExcuteCommand)
+        Dim onClosed As BelneVia.Command.ExcuteCmdManager.OnClosedEventHandler = Sub(c) closed.Add(c)
+        AddHandler BelneVia.Command.ExcuteCmdManager.OnClosed, onClosed
+        Try
+            frm.BtnExplosionBlockTool.PerformClick()
+            Dim esc As New BelneVia.Hook.KeyBoardEventArgs(CInt(Keys.Escape), New BelneVia.Hook.HistroyShortcutkey, False)
+
+            Call New KeyBoardManager(m_App.UiM).HookKeyDown(esc)
+
+            Assert.IsType(Of CxDrawingManage.BlockSelect)(closed.Single())
+        Finally
+            RemoveHandler BelneVia.Command.ExcuteCmdManager.OnClosed, onClosed
+            frm.Dispose()
+        End Try
+    End Sub
+
+End Class
