@@ -72,12 +72,3 @@ Namespace RaldaZa
         End Function
     End Class
 End Namespace
-
-Namespace btFy13pd5uf4WC4h18
-    ''' <summary>The obfuscator's string decoder (DrawingOverlay, SetClose); decodes nothing.</summary>
-    Friend NotInheritable Class kgbOBx7BanbFa22Hp9
-        Public Shared Function ol99ukmDA(ByVal index As Integer) As String
-            Return String.Empty
-        End Function
-    End Class
-End Namespace

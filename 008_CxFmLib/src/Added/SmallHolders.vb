@@ -61,17 +61,6 @@ Namespace CxFmLib
         Public Const CirCular As MCAD_DynamicInputType = MCAD_DynamicInputType.mcDynInputDistance Or MCAD_DynamicInputType.mcDynInputAngle
     End Class
 
-    Friend NotInheritable Class CustomClass
-        ''' <summary>The windows owner owns (or holds as MDI children) whose caption or name is text.</summary>
-        Public Shared Function GetFrmChilds(owner As Form, text As String) As List(Of Form)
-            Dim result As New List(Of Form)
-            If owner Is Nothing Then Return result
-            For Each f As Form In owner.OwnedForms.Concat(owner.MdiChildren)
-                If (f.Text = text OrElse f.Name = text) AndAlso Not result.Contains(f) Then result.Add(f)
-            Next
-            Return result
-        End Function
-    End Class
 
     ''' <summary>XData of a door/window entity: its symbol's handle and its host wall's handle.</summary>
     Friend NotInheritable Class CxCptData
