@@ -114,7 +114,9 @@ namespace MxDrawXLib
             return any;
         }
         public virtual MxDrawResbuf Explode() => new MxDrawResbufClass();
-        public MxDrawEntity Copy() => (MxDrawEntity)Clone();
+        // Copy puts the copy into the drawing beside the source (same owner), as the program's callers
+        // read it (they use the copy's handle, or only set its layer); Clone gives one outside the drawing.
+        public MxDrawEntity Copy() { var c = (MxDrawEntity)Clone(); (Owner as MxDrawBlockTableRecordClass)?.AddEntity(c); return c; }
         internal IEnumerable<G.Seg> Segs() => this is MxDrawCurveClass c ? c.Segments() : Enumerable.Empty<G.Seg>();
     }
 

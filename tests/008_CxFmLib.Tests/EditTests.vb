@@ -62,4 +62,35 @@ Public Class EditTests
         Assert.Equal({kept}, Enumerable.Range(0, all.Count).Select(Function(i) all.Item(i).ObjectID).ToArray())
         app.DbM.CloseAll()
     End Sub
+
+    ' The copy stays where the entity was and the entity goes to the new point; a second round picks
+    ' the copy and the empty answer at its base point ends the command.
+    <Fact>
+    Public Sub Copy_FromABasePointToAnother_LeavesACopyBehind()
+        Dim cad As AxMxDrawX = Nothing
+        Dim app = Session(cad)
+        Dim id = cad.DrawLine(0, 0, 100, 0)
+        cad.AddCurrentSelect(id, True, False)
+        cad.SendStringToExecute("0,0" & vbLf & "50,20" & vbLf & "100,0" & vbLf & vbLf & vbLf)
+        GeneralFunction.GetCopy(cad, Nothing)
+        Dim all As New MxDrawSelectionSet
+        all.AllSelect()
+        Dim lines = Enumerable.Range(0, all.Count).Select(Function(i) all.Item(i)).OfType(Of MxDrawLine)()
+        Assert.Equal({"0,0-100,0", "50,20-150,20"}, lines.Select(Function(l) Ends(cad, l.ObjectID)).OrderBy(Function(t) t).ToArray())
+        app.DbM.CloseAll()
+    End Sub
+
+    ' The first click takes the base line, the second the component's edge: the component turns
+    ' parallel to the base line about the foot of the click and moves onto the line.
+    <Fact>
+    Public Sub Align_TurnsAComponentParallelToTheBaseLine_AndPutsItOnIt()
+        Dim cad As AxMxDrawX = Nothing
+        Dim app = Session(cad)
+        cad.DrawLine(0, 0, 1000, 0)
+        Dim id = cad.DrawLine(500, 100, 500 + 100 * Math.Cos(Math.PI / 6), 100 + 100 * Math.Sin(Math.PI / 6))
+        cad.SendStringToExecute("10,0" & vbLf & "500,100" & vbLf & vbLf)
+        Call New GeneralFunction().GetAlignment(cad, Nothing)
+        Assert.Equal("500,0-600,0", Ends(cad, id))
+        app.DbM.CloseAll()
+    End Sub
 End Class

@@ -442,7 +442,7 @@ Partial Public Class GeneralFunction
 				Dim tempDis = GeometryMath.CalcDistance(pointB, pPedalB, False)
 				If tempDis < dis Then
 					dataB.basePoint = pPedalB
-					dataB.baseLine = line
+					dataB.baseLine = GraphicConstruct.ConstructLine(line.StartPoint, line.EndPoint)
 					getBasePoint = True
 				End If
 			End If

@@ -95,12 +95,12 @@ Namespace MxGraphic
 
         Public Function ClonePolyline(source As MxDrawPolyline) As MxDrawPolyline
             If source Is Nothing Then Return Nothing
-            Return CType(source.Copy(), MxDrawPolyline)
+            Return CType(source.Clone(), MxDrawPolyline)
         End Function
 
         Public Function CloneCurve(source As MxDrawCurve) As MxDrawCurve
             If source Is Nothing Then Return Nothing
-            Return CType(source.Copy(), MxDrawCurve)
+            Return CType(source.Clone(), MxDrawCurve)
         End Function
 
         ''' <summary>
@@ -127,7 +127,7 @@ Namespace MxGraphic
             mat.Translation(ConstructVector3d(-basePt.x, -basePt.y, -basePt.z))
             For Each ent In entities
                 If ent Is Nothing Then Continue For
-                Dim copy As MxDrawEntity = ent.Copy()
+                Dim copy As MxDrawEntity = ent.Clone()
                 copy.TransformBy(mat)
                 rec.AddEntity(copy)
                 If isEraseSource Then ent.Erase()

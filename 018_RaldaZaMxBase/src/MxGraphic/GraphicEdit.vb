@@ -31,7 +31,7 @@ Namespace MxGraphic
             mat.Translation(offset)
             For Each ent In entities
                 If ent Is Nothing Then Continue For
-                Dim copy As MxDrawEntity = ent.Copy()
+                Dim copy As MxDrawEntity = ent.Clone()
                 copy.TransformBy(mat)
                 moved.Add(copy)
             Next

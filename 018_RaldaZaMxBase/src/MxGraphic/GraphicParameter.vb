@@ -16,7 +16,7 @@ Namespace MxGraphic
         ''' upper-right, upper-left as read along the text.
         ''' </summary>
         Public Function GetTextBoundPts(text As MxDrawText) As MxDrawPoint()
-            Dim flat As MxDrawText = CType(text.Copy(), MxDrawText)
+            Dim flat As MxDrawText = CType(text.Clone(), MxDrawText)
             flat.Rotation = 0
             Dim minPt As MxDrawPoint = Nothing, maxPt As MxDrawPoint = Nothing
             flat.GetBoundingBox(minPt, maxPt)
