@@ -37,6 +37,9 @@ Public Class AIApplication
         DbM.DrawingCadObj = DrawingCadObj
         DbM.CptCadObj = CptCadObj
         DbM.ActivityCadObj = DrawingCadObj
+        ' The program's entities in both controls are drawn, gripped and moved by 007's handlers.
+        RenraRio.TalteTro.CxCustomEntityEvent.CreateDrawing(DbM, DrawingCadObj)
+        RenraRio.TalteTro.CxCustomEntityEvent.CreateDrawing(DbM, CptCadObj)
         DbM.FileManager.OpenDrawingManagerMxg(DrawingCadObj)
         DbM.FileManager.OpenModeManagerMxg(CptCadObj)
         DbM.NewMxDrawEx(CptCadObj)

@@ -84,6 +84,60 @@ Public Class MainWindowTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Runs click while a timer of the window's thread answers each modal window it opens: a message
+    ''' box with its default button, the file dialog (Mono's own window, which opens on a Desktop
+    ''' folder that need not exist) with the folder of file and then file. After 20 s every modal
+    ''' window is closed and the test fails, so none can hold the run.
+    ''' </summary>
+    Private Shared Sub AnswerDialogs(file As String, click As Action)
+        Dim answered As New HashSet(Of Form)
+        Dim watch = Stopwatch.StartNew()
+        Dim timedOut = False
+        Using timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick,
+                Sub()
+                    For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                        If watch.Elapsed.TotalSeconds > 20 Then timedOut = True : f.Close() : Continue For
+                        If Not answered.Add(f) Then Continue For
+                        Dim ok = CType(f.AcceptButton, Button)
+                        Dim name = f.Controls.OfType(Of ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                        ' Answered after the tick: a click that opens another modal window must not hold the timer.
+                        f.BeginInvoke(New Action(
+                            Sub()
+                                If name IsNot Nothing Then name.Text = Path.GetDirectoryName(file) : ok.PerformClick() : name.Text = file
+                                ok.PerformClick()
+                            End Sub))
+                    Next
+                End Sub
+            timer.Start()
+            click()
+        End Using
+        Assert.False(timedOut, "a window was left unanswered")
+    End Sub
+
+    <Fact>
+    Public Sub ImportThroughTheSplitButton_PutsTheDrawingInTheTree()
+        Dim frm = OpenMainWindow()
+        Try
+            ' A drawing file of the CAD control, one line in it.
+            Dim cad As New AxMxDrawXLib.AxMxDrawX()
+            cad.DrawLine(0, 0, 1000, 0)
+            Dim dwg = Path.Combine(m_App.DbM.ProjectPath, "in", "F1.dwg")
+            Directory.CreateDirectory(Path.GetDirectoryName(dwg))
+            Assert.True(cad.SaveDwgFile(dwg))
+
+            ' With no drawing yet, the split asks for the drawings to import.
+            AnswerDialogs(dwg, AddressOf frm.BtnDrawingSplitAuto.PerformClick)
+
+            Dim tree = frm.FrmFmMainUser.pDrawingInfoControl.pDrawingManage.tvwDrawingList
+            Assert.Equal("F1", tree.Nodes(0).Nodes.Cast(Of TreeNode)().Single().Text)
+            Assert.Equal("F1", m_App.DbM.ProjectDb.GetDrawings().Single().Name)
+        Finally
+            frm.Dispose()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub RecognitionButton_StartsItsCommand()
         Dim frm = OpenMainWindow()
