@@ -125,6 +125,8 @@ namespace MxDrawXLib
             foreach (var s in Segments()) { var e = s.ToEntity(); e.CopyLook(this); r.AddObject(e); }
             return r;
         }
+        // "UNIONBLOCKDATA": the polyline's pieces (lines and arcs), as Explode gives them.
+        internal override MxDrawResbuf Computed(string name) => name == "UNIONBLOCKDATA" ? Explode() : base.Computed(name);
         internal override void Write(Dictionary<string, string> d) { d["closed"] = closed ? "1" : "0"; d["v"] = string.Join(";", Vs.Select(v => G.Ps(v.P) + "|" + G.Num(v.B) + "|" + G.Num(v.W0) + "|" + G.Num(v.W1))); }
         internal override void Read(Dictionary<string, string> d)
         {

@@ -13,7 +13,7 @@ namespace MxDrawXLib
             var l = db.Layers.GetAt(e.Layer) as MxDrawLayerTableRecordClass;
             return l == null || !l.IsOff && !l.IsFrozen;
         }
-        // Codes: 0/5020 type name (or custom entity guid, or block name), 8 layer, 2 block name, 62 colour,
+        // Codes: 0/5020 type name or class name (or custom entity guid, or block name), 8 layer, 2 block name, 62 colour,
         // 1001 xdata application, 1000 xdata string; values may hold wildcards and comma lists.
         internal static bool Match(MxDrawEntityClass e, MxDrawResbuf filter)
         {
@@ -25,7 +25,7 @@ namespace MxDrawXLib
                 switch (kv.Key)
                 {
                     case 0: case 5020:
-                        var names = new List<string> { e.DxfName };
+                        var names = new List<string> { e.DxfName, e.GetType().Name }; // also the class name TypeName() gives
                         if (e is MxDrawBlockReferenceClass br) { names.Add("BLOCKREFERENCE"); names.Add(br.block); }
                         if (e is MxDrawCustomEntityClass ce) { names.Add(ce.Guid); names.Add("ACAD_PROXY_ENTITY"); }
                         if (e is MxDrawPolylineClass) names.Add("POLYLINE");
