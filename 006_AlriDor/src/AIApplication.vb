@@ -43,6 +43,8 @@ Public Class AIApplication
         DbM.FileManager.OpenDrawingManagerMxg(DrawingCadObj)
         DbM.FileManager.OpenModeManagerMxg(CptCadObj)
         DbM.NewMxDrawEx(CptCadObj)
+        ' The drawing regions and component layers of the project just read.
+        DbM.RefreshLayerManage()
 
         UiM = New UIManager(DbM)
         App = Me

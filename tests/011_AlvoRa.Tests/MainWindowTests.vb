@@ -145,9 +145,6 @@ Public Class MainWindowTests
         Dim onStart As BelneVia.Command.ExcuteCmdManager.OnStartEventHandler = Sub(c) started.Add(c)
         AddHandler BelneVia.Command.ExcuteCmdManager.OnStart, onStart
         Try
-            ' Recognition reads the drawing regions, which the session keeps once drawings were overlaid.
-            m_App.DbM.RefreshLayerManage()
-
             frm.BtnSupplementRecoPole.PerformClick()
 
             Assert.IsType(Of CxFmLib.ExcuteFunRecoColumn)(started.Single())
