@@ -31,6 +31,8 @@ Partial Public Class frmFmMain
             m_App.UiM.MainRibbonControl = MainRibbonControl
 
             m_App.UiM.InitBoundingData()
+            ' The active floor (the bottom one while none was chosen) gives the model commands its levels.
+            m_App.UiM.ActivityFloorNode.SetActivityFloor(m_App.DbM.FloorManager.GetFloorLevelByFloorId(m_App.UiM.ActivityFloor), False)
             MxCadSystemVar.SetBlnSysVar(m_App.DbM.CptCadObj, MxCadSystemVar.MxblnSysVarName.FilterNoCommand, False)
             Me.Text = m_App.DbM.ProjectSrcPath & m_App.DbM.ProjectName
             Me.WindowState = FormWindowState.Maximized
@@ -43,6 +45,7 @@ Partial Public Class frmFmMain
         End Try
         ' The drawing CAD object is active by default. Switching ribbon pages changes this.
         m_App.DbM.ActivityCadObj = m_App.DbM.DrawingCadObj
+        m_App.DbM.ActivityCadObj.MakeCurrentOcx()
         m_App.UiM.GuidanceTool = New GuidanceTool(GuidanceToolBar)
         ' The interval is in milliseconds, and Windows Forms rejects values below 1.
         ' AutoSaveTimeChanged screens out such values, but this line does not.

@@ -17,7 +17,7 @@ Public Class MainWindowTests
     Private Shared ReadOnly RunTimeFiles As String() = {"SysData.pre", "DefaultProjectDefault.pre", "config.cxbase", "config.cxlib", "config.cdb", "db.xml", "DbData\Rebar.xml", "CacheFiles\Template.mxg"}
 
     ''' <summary>Opens the main window on a new project in a new folder; returns the window.</summary>
-    Private Shared Function OpenMainWindow() As frmFmMain
+    Friend Shared Function OpenMainWindow() As frmFmMain
         Dim root = Path.Combine(Path.GetTempPath(), "t011_" & Guid.NewGuid().ToString("N"))
         Dim sysDir = Path.Combine(root, "sys") & Path.DirectorySeparatorChar
         Dim projDir = Path.Combine(root, "proj") & Path.DirectorySeparatorChar
@@ -145,6 +145,7 @@ Public Class MainWindowTests
         Dim onStart As BelneVia.Command.ExcuteCmdManager.OnStartEventHandler = Sub(c) started.Add(c)
         AddHandler BelneVia.Command.ExcuteCmdManager.OnStart, onStart
         Try
+            ' Recognition reads the drawing regions, which the session builds when it opens.
             frm.BtnSupplementRecoPole.PerformClick()
 
             Assert.IsType(Of CxFmLib.ExcuteFunRecoColumn)(started.Single())
