@@ -139,18 +139,33 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub RecognitionButton_StartsItsCommand()
+    Public Sub BrickWallButton_RecognisesTheWallOfTheActiveFloor()
         Dim frm = OpenMainWindow()
-        Dim started As New List(Of BelneVia.Command.IExcuteCommand)
-        Dim onStart As BelneVia.Command.ExcuteCmdManager.OnStartEventHandler = Sub(c) started.Add(c)
-        AddHandler BelneVia.Command.ExcuteCmdManager.OnStart, onStart
         Try
-            ' Recognition reads the drawing regions, which the session builds when it opens.
-            frm.BtnSupplementRecoPole.PerformClick()
+            ' A drawing region of floor 1 for brick walls, as the catalogue files a project border.
+            Dim region As New RenraRio.DB.Border With {.ID = 7, .Name = "B", .XMin = -5000, .YMin = -5000, .XMax = 20000, .YMax = 20000}
+            region.FloorNums.Add(1)
+            region.ComponentTypes.Add("砌体墙")
+            Dim dwg As New RenraRio.DB.Drawing("D")
+            dwg.Add(region)
+            Dim list As New RenraRio.DB.DrawingList("L")
+            list.Add(dwg)
+            m_App.DbM.ProjectDb.Add(list)
+            ' Two wall lines 200 apart, a brick wall width of the project.
+            Dim cad = m_App.CptCadObj
+            cad.LayerName = "WALL"
+            cad.DrawLine(0, 0, 6000, 0)
+            cad.DrawLine(0, 200, 6000, 200)
+            m_App.DbM.RefreshLayerManage()
 
-            Assert.IsType(Of CxFmLib.ExcuteFunRecoColumn)(started.Single())
+            frm.BtnSupplementRecoBrickWall.PerformClick()
+
+            Dim all As New MxDrawXLib.MxDrawSelectionSet
+            all.AllSelect()
+            Dim wall = Enumerable.Range(0, all.Count).Select(Function(i) all.Item(i)).OfType(Of MxDrawXLib.MxDrawCustomEntity)().Single(Function(w) w.GetLong("nCount") = 2)
+            Assert.Equal({100.0, 100.0}, {wall.GetPoint("ptVertex1").y, wall.GetPoint("ptVertex2").y})
+            Assert.Equal("砌体墙", m_App.UiM.ActivityType)
         Finally
-            RemoveHandler BelneVia.Command.ExcuteCmdManager.OnStart, onStart
             frm.Dispose()
         End Try
     End Sub

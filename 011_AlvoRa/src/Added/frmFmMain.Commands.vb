@@ -68,40 +68,40 @@ Partial Public Class frmFmMain
 
 #Region "识别命令"
     Private Sub BtnSupplementRecoPole_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BtnSupplementRecoPole.ItemClick
-        StartReco(GetType(ExcuteFunRecoColumn), "柱")
+        StartReco("柱")
     End Sub
 
     Private Sub BtnSupplementRecoIFB_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BtnSupplementRecoIFB.ItemClick
-        StartReco(GetType(ExcuteFunRecoIF), "基础")
+        StartReco("基础")
     End Sub
 
     Private Sub BtnSupplementRecoBeam_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BtnSupplementRecoBeam.ItemClick
-        StartReco(GetType(ExcuteFunRecoBeam), "梁")
+        StartReco("梁")
     End Sub
 
     Private Sub BtnSupplementRecoCoreWall_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BtnSupplementRecoCoreWall.ItemClick
-        StartReco(GetType(ExcuteFunRecoCoreWall), "剪力墙")
+        StartReco("剪力墙")
     End Sub
 
     Private Sub BtnSupplementRecoBrickWall_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BtnSupplementRecoBrickWall.ItemClick
-        StartReco(GetType(ExcuteFunRecoBrickWall), "砌体墙")
+        StartReco("砌体墙")
     End Sub
 
     Private Sub BtnSupplementRecoMcd_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BtnSupplementRecoMcd.ItemClick
-        StartReco(GetType(ExcuteFunRecoDoorWindowHole), "门窗洞")
+        StartReco("门窗洞")
     End Sub
 
     Private Sub BtnSupplementRecoDljc_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BtnSupplementRecoDljc.ItemClick
-        StartReco(GetType(ExcuteFunRecoFoundationBeam), "基础梁")
+        StartReco("基础梁")
     End Sub
 
     ''' <summary>
-    ''' Starts the recognition command of the component type on the active floor, as 008's
-    ''' RecoComponentUtil.RecoCurrentCpt starts it for the chosen type.
+    ''' Makes componentType the chosen type and starts its recognition on the active floor
+    ''' (008's RecoComponentUtil.RecoCurrentCpt).
     ''' </summary>
-    Private Sub StartReco(ByVal commandType As Type, ByVal componentType As String)
-        Dim recoSord As New RecoSord(m_App.DbM, New List(Of String) From {componentType}, New List(Of Integer) From {m_App.UiM.ActivityFloor})
-        ExcuteCmdManager.Excute(m_App.DbM.CptCadObj, commandType, {recoSord})
+    Private Sub StartReco(ByVal componentType As String)
+        m_App.UiM.ActivityType = componentType
+        RecoComponentUtil.RecoCurrentCpt()
     End Sub
 
     Private Sub BtnPickTableDljc_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BtnPickTableDljc.ItemClick
