@@ -92,15 +92,17 @@ Public NotInheritable Class BaseCxAxis
 End Class
 
 ''' <summary>
-''' Keys and kinds of the curve entities (CustomEntityEx).
+''' Keys and kinds of the curve entities (CustomEntityEx). The outline's count, vertices and bulges are
+''' the keys DrawXInstance writes ("nCount", "ptVertex" + n, "dBulge" + n); an opening's point is the
+''' one DrawDoorWindowHole writes.
 ''' </summary>
 Public NotInheritable Class DataResName
-    Public Const ENTITY_CURVE_VER_LENGTH As String = "ENTITY_CURVE_VER_LENGTH"
-    Public Const ENTITY_CURVE_VER_POINT As String = "ENTITY_CURVE_VER_POINT"
-    Public Const ENTITY_CURVE_VER_BULGE As String = "ENTITY_CURVE_VER_BULGE"
+    Public Const ENTITY_CURVE_VER_LENGTH As String = "nCount"
+    Public Const ENTITY_CURVE_VER_POINT As String = "ptVertex"
+    Public Const ENTITY_CURVE_VER_BULGE As String = "dBulge"
     Public Const ENTITY_CURVE_NEXT_POINT As String = "ENTITY_CURVE_NEXT_POINT"
     Public Const ENTITY_CURVE_BACK_POINT As String = "ENTITY_CURVE_BACK_POINT"
-    Public Const ENTITY_DP_POINT As String = "ENTITY_DP_POINT"
+    Public Const ENTITY_DP_POINT As String = DoorWindowHoleKeys.埃服服服
     Public Const CURVE_BEAM_COMPONENT As String = ComponentNameType.BeamType
     Public Const CURVE_BASEPLATE_COMPONENT As String = ComponentNameType.JclType
 End Class
@@ -137,12 +139,13 @@ Public NotInheritable Class ConstCxMath
 End Class
 
 ''' <summary>
-''' Keys of the outline a handler explodes to a hatch, and the flag property of that hatch.
+''' Keys of the outline a handler explodes to a hatch (the curve entity's, as in DataResName), and the
+''' flag property of that hatch.
 ''' </summary>
 Public NotInheritable Class PubGreffDef
-    Public Const gstrCusPointCount As String = XDbSymble.DxConst.NumVerts
-    Public Const gstrCusPoint As String = XDbSymble.DxConst.Point
-    Public Const gstrCusBulge As String = XDbSymble.DxConst.BulgeNum
+    Public Const gstrCusPointCount As String = DataResName.ENTITY_CURVE_VER_LENGTH
+    Public Const gstrCusPoint As String = DataResName.ENTITY_CURVE_VER_POINT
+    Public Const gstrCusBulge As String = DataResName.ENTITY_CURVE_VER_BULGE
     Public Const gstrGreffEntityFlagExpName As String = "GreffEntityFlag"
 End Class
 
