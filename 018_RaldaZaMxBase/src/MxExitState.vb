@@ -33,7 +33,9 @@ Public Enum MxExitState As UShort
     ''' <summary>
     ''' Names other parts use for the states above. States the control does not report (picks
     ''' of an edit session, keywords, tab or double clicks) get values of their own from 7 on,
-    ''' so they never match a reported state.
+    ''' so they never match a reported state. A selection ended normally leaves Enter (or Blank),
+    ''' as GraphicFilter.GetEntityByUser reads it, so EnterUp, on which the edit commands leave
+    ''' their selection, is not Enter; a selection left with Esc picked nothing (EntSel_IsNothing).
     ''' </summary>
     AllSuccess = 0
     mxetOk = 0
@@ -57,7 +59,7 @@ Public Enum MxExitState As UShort
     ExcuteExit = 1
     CloseACADEnter = 1
     PressCtrlC = 1
-    EnterUp = 2
+    EntSel_IsNothing = 1
     KeyReturn = 2
     McEnterState = 2
     mxetReturn = 2
@@ -86,10 +88,10 @@ Public Enum MxExitState As UShort
     DoubleClick = 13
     EntSel_IsCustom = 14
     EntSel_IsInvalid = 15
-    EntSel_IsNothing = 16
     CategoryExit = 17
     ExitEntEdit = 18
     mxetCancelContinue = 19
     mxetCancelReturn = 20
     mxetReturnContinue = 21
+    EnterUp = 22
 End Enum

@@ -103,7 +103,7 @@ namespace MxDrawXLib
                 {
                     if (HasDefault) { Number = Default; return MCAD_McUiPrStatus.mcOk; }
                     if (DefaultText != null) { Picked = DefaultText; return MCAD_McUiPrStatus.mcKeyWord; }
-                    return AllowNone ? MCAD_McUiPrStatus.mcNone : MCAD_McUiPrStatus.mcCancel;
+                    return MCAD_McUiPrStatus.mcNone; // an empty answer ends the input; only Esc cancels
                 }
                 var k = Prompt.Keyword(Message, a); if (k != null) { Picked = k; return MCAD_McUiPrStatus.mcKeyWord; }
                 if (accept(a)) { Preview(); return MCAD_McUiPrStatus.mcOk; }
