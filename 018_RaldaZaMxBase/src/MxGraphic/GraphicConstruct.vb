@@ -3,7 +3,8 @@ Imports RaldaZa.MxBase.MxMath
 
 Namespace MxGraphic
     ''' <summary>
-    ''' Builds drawing objects that are not yet in a database (block references excepted).
+    ''' Builds drawing objects that are not yet in a database (block references that replace their
+    ''' sources excepted).
     ''' Angles are radians.
     ''' </summary>
     Public Module GraphicConstruct
@@ -105,9 +106,11 @@ Namespace MxGraphic
 
         ''' <summary>
         ''' Puts copies of the entities into a block definition, placed so that a reference at
-        ''' basePt shows them where they are, and inserts that reference into the current space.
-        ''' An empty or (with isUniqueName) used name gets a new numbered name; otherwise the
-        ''' definition of that name is extended. isEraseSource erases the given entities.
+        ''' basePt shows them where they are, and gives that reference. An empty or (with
+        ''' isUniqueName) used name gets a new numbered name; otherwise the definition of that name
+        ''' is extended. isEraseSource erases the given entities, and the reference takes their place
+        ''' in the current space; without it the reference stays out of the drawing, as the other
+        ''' constructs do (the edit commands and the rebar editor draw it as their preview).
         ''' </summary>
         Public Function ConstructBlockReference(cadObj As AxMxDrawXLib.AxMxDrawX, entities As IEnumerable(Of MxDrawEntity), basePt As MxDrawPoint, blockName As String, isEraseSource As Boolean, isUniqueName As Boolean) As MxDrawBlockReference
             Dim db As MxDrawDatabase = cadObj.GetDatabase()
@@ -132,7 +135,11 @@ Namespace MxGraphic
                 rec.AddEntity(copy)
                 If isEraseSource Then ent.Erase()
             Next
-            Return db.CurrentSpace().InsertBlock(basePt.x, basePt.y, name, 1.0, 0.0)
+            Dim ref As MxDrawBlockReference = db.CurrentSpace().InsertBlock(basePt.x, basePt.y, name, 1.0, 0.0)
+            If isEraseSource OrElse ref Is Nothing Then Return ref
+            Dim construct As MxDrawBlockReference = CType(ref.Clone(), MxDrawBlockReference)
+            ref.Erase()
+            Return construct
         End Function
 
     End Module

@@ -39,6 +39,7 @@ Namespace MxGraphic
                 targetCad.AddLayer(layerName)
             End If
             Dim blockRef As MxDrawBlockReference = GraphicConstruct.ConstructBlockReference(targetCad, moved, GraphicConstruct.ConstructPoint(0, 0), blockName, False, True)
+            If blockRef IsNot Nothing Then targetCad.DrawEntity(blockRef)
             If blockRef IsNot Nothing AndAlso Not String.IsNullOrEmpty(layerName) Then blockRef.Layer = layerName
             Return blockRef
         End Function
