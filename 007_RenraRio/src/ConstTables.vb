@@ -72,7 +72,7 @@ Public NotInheritable Class PropertyNameMap
 End Class
 
 ''' <summary>
-''' The instance kinds of ComponentParam (XDbInstance) and the axis instance's own name key.
+''' The instance kinds of ComponentParam (XDbInstance) and the axis instance's own name key (DrawXInstance.DrawAxis writes it).
 ''' </summary>
 Public NotInheritable Class DBString
     Public Const XTypeColumn As String = "Column"
@@ -84,7 +84,7 @@ Public NotInheritable Class DBString
     Public Const XTypeCoreWall As String = "CoreWall"
     Public Const XTypeBoard As String = "Board"
     Public Const XTypeXLJ As String = "XLJ"
-    Public Const Symbles_DiyName As String = "&DiyName&"
+    Public Const Symbles_DiyName As String = "name"
 End Class
 
 ''' <summary>
@@ -133,14 +133,15 @@ Public NotInheritable Class XDataBase
 End Class
 
 ''' <summary>
-''' Layer and custom-entity type name of the axis grid.
+''' Layer and custom-entity type name of the axis grid, as DrawXInstance.DrawAxis writes them: the instance
+''' layer of the axis symbol (floor 1, type CommonDef.Axis: MxDrawEx.CreateXSymbleAxis) and the axis entity type.
 ''' </summary>
 Public NotInheritable Class CxString
-    Public Const LIINETAG_AXIS As String = "MxCAD_Axis"
+    Public Const LIINETAG_AXIS As String = XDbSymble.DxConst.xInstanceLay & "1" & FenreNexCommon.CommonDef.Axis
 End Class
 
 Public NotInheritable Class CADHelper
-    Public Const XTYPECUSTOMSTANDARDAXIS As String = "XAxis"
+    Public Const XTYPECUSTOMSTANDARDAXIS As String = mcsMxCadObjType_CXML_MXDrawAxis
 End Class
 
 ''' <summary>

@@ -91,16 +91,17 @@ namespace MxDrawXLib
         public void Clear() => L.Clear();
         public void Free() => L.Clear();
         MxDrawDatabaseClass Db => Prompt.Db;
-        IEnumerable<MxDrawEntityClass> All(MxDrawResbuf filter) => Db == null ? Enumerable.Empty<MxDrawEntityClass>() : ((MxDrawBlockTableRecordClass)Db.CurrentSpace()).Entities().Where(e => Filter.Usable(Db, e) && Filter.Match(e, filter));
+        // Select-all (hidden: true) takes hidden entities and those on layers that are off or frozen, as the control does.
+        IEnumerable<MxDrawEntityClass> All(MxDrawResbuf filter, bool hidden = false) => Db == null ? Enumerable.Empty<MxDrawEntityClass>() : ((MxDrawBlockTableRecordClass)Db.CurrentSpace()).Entities().Where(e => (hidden ? !e.Erased : Filter.Usable(Db, e)) && Filter.Match(e, filter));
         void Keep(IEnumerable<MxDrawEntityClass> es) { foreach (var e in es) if (!L.Contains(e)) L.Add(e); }
         static List<MxDrawPoint> Box(MxDrawPoint a, MxDrawPoint b) => new List<MxDrawPoint> {
             new MxDrawPointClass(Math.Min(a.x, b.x), Math.Min(a.y, b.y)), new MxDrawPointClass(Math.Max(a.x, b.x), Math.Min(a.y, b.y)),
             new MxDrawPointClass(Math.Max(a.x, b.x), Math.Max(a.y, b.y)), new MxDrawPointClass(Math.Min(a.x, b.x), Math.Max(a.y, b.y)) };
-        public void AllSelect(MxDrawResbuf filter = null) { L.Clear(); Keep(All(filter)); }
+        public void AllSelect(MxDrawResbuf filter = null) { L.Clear(); Keep(All(filter, true)); }
         public void Select(MCAD_McSelect mode = MCAD_McSelect.mcSelectionSetUserSelect, MxDrawPoint pt1 = null, MxDrawPoint pt2 = null, MxDrawResbuf filter = null)
         {
             L.Clear(); int m = (int)mode;
-            if (m == (int)MCAD_McSelect.mcSelectionSetAll) { Keep(All(filter)); return; }
+            if (m == (int)MCAD_McSelect.mcSelectionSetAll) { Keep(All(filter, true)); return; }
             if ((m == 0 || m == 1) && pt1 != null && pt2 != null) { var box = Box(pt1, pt2); Keep(All(filter).Where(e => Filter.InPolygon(e, box, m == 1))); return; }
             if (pt1 != null && pt2 == null) { SelectAtPoint(pt1, filter); return; }
             UserSelect(filter);

@@ -39,6 +39,22 @@ Public Class XSymbleAxis
     End Function
 
     ''' <summary>
+    ''' The floor and type are read back under the keys the constructor writes them to (XConstKey.Floor and
+    ''' XConstKey.Component), so the axis lies on its own instance layer (CxString.LIINETAG_AXIS).
+    ''' </summary>
+    Public Overrides ReadOnly Property FloorId As Integer
+        Get
+            Return mCus.GetLong(XConstKey.Floor)
+        End Get
+    End Property
+
+    Public Overrides ReadOnly Property ComponentType As String
+        Get
+            Return mCus.GetString(XConstKey.Component)
+        End Get
+    End Property
+
+    ''' <summary>
     ''' 是否显示
     ''' </summary>
     ''' <returns></returns>
