@@ -200,11 +200,11 @@ Friend NotInheritable Class gc
     Public Const NumRegex As String = "\d+"
     Public Const BeamHoopMstRegex As String = "\(\d+\)"
     Public Const StirrupsNumRegex As String = "\(\d+"
-    Public Const BeamHoopRegex As String = "BeamHoop"
-    Public Const JzUpRegex As String = "JzUp"
-    Public Const JzdownRegex As String = "JzDown"
-    Public Const SteelRegex As String = "SideRebar"
-    Public Const BeamBraceRegex As String = "BeamBrace"
+    Public Const BeamHoopRegex As String = "箍筋"
+    Public Const JzUpRegex As String = "上部通长筋"
+    Public Const JzdownRegex As String = "下部通长筋"
+    Public Const SteelRegex As String = "腰筋"
+    Public Const BeamBraceRegex As String = "抗震加密筋"
     Public Const TipString As String = "提示"
 End Class
 
@@ -227,7 +227,7 @@ Public Module XSymbleNames
     Public Const FeatureCoulumnRebar As String = "ColumnRebar"
     Public Const FeatureFloorLine As String = "FloorLine"
     Public Const RvtUserFileNameErr As String = "\/:*?""<>|"
-    Public Const KeyName As String = XDbSymble.XConstKey.KeyName
+    Public Const KeyName As String = XDbSymble.XConstKey.Name
     ''' <summary>Start positions of a board negative rebar's dimension, and the lists offered.</summary>
     Public Const 起于柱边 As String = "起于柱边"
     Public Const 起于板边 As String = "起于板边"

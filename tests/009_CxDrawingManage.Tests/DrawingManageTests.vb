@@ -9,8 +9,8 @@ Public Class DrawingManageTests
 
     Private Shared ReadOnly RunTimeFiles As String() = {"SysData.pre", "DefaultProjectDefault.pre", "config.cxbase", "config.cxlib", "config.cdb", "db.xml", "DbData\Rebar.xml", "CacheFiles\Template.mxg"}
 
-    ' A new project with one drawing list, the open application of the session. The keyword table
-    ' of beam tables is set as the program's settings would hold it.
+    ' A new project with one drawing list, the open application of the session, on the program's
+    ' shipped settings.
     Private Shared Function NewApp(ByRef dir As String) As AlriDor.AIApplication
         dir = Path.Combine(Path.GetTempPath(), "t009_" & Guid.NewGuid().ToString("N"))
         Dim sysDir = Path.Combine(dir, "sys") & Path.DirectorySeparatorChar
@@ -30,12 +30,6 @@ Public Class DrawingManageTests
         app.DbM.FloorManager = New RenraRio.FloorManager(New List(Of RenraRio.FloorLevel))
         app.DbM.FloorManager.AddFloor(1, 3000, 2)
         app.DbM.ProjectDb.Add(New DrawingList("图纸"))
-        Dim keyWords = app.DbM.SystemDb.TableMatchKeyWord.ListType
-        If Not keyWords.Any(Function(k) k.Name = "GIRDER") Then
-            keyWords.Add(New TableMatchKeyWordItem With {.Name = "GIRDER",
-                .Header = "梁名称|楼层号/标高|梁顶相对标高(m)|截面尺寸|截面宽|截面高|上部通长筋|下部通长筋|箍筋|腰筋|拉筋",
-                .KeyWord = "梁号,编号|楼层|标高|截面|宽|高|上部纵筋|下部纵筋|箍筋|腰筋|拉筋"})
-        End If
         Return app
     End Function
 

@@ -327,7 +327,7 @@ Public NotInheritable Class DxConst
     '' The floor and the component-type code of a symbol, under the keys the symbol classes write.
     Public Const ZIndex As String = "FloorId"
     Public Const FjMc As String = XConstKey.FullName
-    Public Const FjMcName As String = XConstKey.KeyName
+    Public Const FjMcName As String = XConstKey.Name
     Public Const FjType As String = "ComponentType"
     Public Const RevitId As String = XConstKey.RevitID
     Public Const IsRecoFlag As String = XConstKey.IsRecoNew
