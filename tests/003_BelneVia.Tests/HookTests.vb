@@ -19,8 +19,8 @@ Public Class HookTests
     End Sub
 
     ''' <summary>
-    ''' The native low-level hook does not exist here, so the key is put where the hook procedure
-    ''' leaves it and the timer's tick handler is run, as the hook's timer runs it.
+    ''' The native low-level hook gets no key here (the Windows API stand-in), so the key is put where
+    ''' the hook procedure leaves it and the timer's tick handler is run, as the hook's timer runs it.
     ''' </summary>
     Private Shared Sub Deliver(ByVal form As Form, ByVal key As Keys, ByVal quick As Boolean)
         Dim hook = GetType(HookManager).GetField("mHook", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
@@ -31,19 +31,11 @@ Public Class HookTests
         t.GetMethod("TimerKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(hook, New Object() {Nothing, EventArgs.Empty})
     End Sub
 
-    Private Shared Sub Register(ByVal form As Form, ByVal handler As HookKeyDown)
-        Try
-            HookManager.AddHook(form, handler)
-        Catch ex As EntryPointNotFoundException
-            ' Registration is done before the native hook is installed; only that part is missing here.
-        End Try
-    End Sub
-
     <Fact>
     Public Sub KeyGoesToTheRegisteredFormAfterItsChildHandler()
         Using form As New Form
             Dim got As New List(Of String)
-            Register(form, Sub(e) got.Add("form:" & e.KeyCode.ToString()))
+            HookManager.AddHook(form, Sub(e) got.Add("form:" & e.KeyCode.ToString()))
             HookManager.AddChildrenHook(form, Sub(e) got.Add("child:" & e.KeyCode.ToString()))
             Deliver(form, Keys.F3, False)
             Assert.Equal(New String() {"child:F3", "form:F3"}, got.ToArray())

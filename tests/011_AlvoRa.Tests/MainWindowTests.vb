@@ -37,11 +37,13 @@ Public Class MainWindowTests
         m_FrmMain.FrmFmMainUser = New frmFmMainUser()
         m_App.DbM.FloorManager = New RenraRio.FloorManager(New List(Of RenraRio.FloorLevel))
         CxFmRevitLib.Init.Init(sysDir)
-        ' Load joins the window to the session, then installs the Windows keyboard hook, which
-        ' Mono does not have: Load ends there.
+        ' Load joins the window to the session, installs the keyboard hook (through the Windows API
+        ' stand-in) and runs to its end: ChangeButtonVisitable, whose settings file name is a hidden
+        ' string, loads the program's folder itself, which is refused.
         mFault = Nothing
         m_FrmMain.Show()
-        Assert.IsType(Of EntryPointNotFoundException)(mFault)
+        Assert.IsType(Of UnauthorizedAccessException)(mFault)
+        Assert.Contains("ChangeButtonVisitable", mFault.StackTrace)
         Return m_FrmMain
     End Function
 
