@@ -45,7 +45,7 @@ Public Class EditButtonTests
     Private Shared Function Shapes(cad As AxMxDrawXLib.AxMxDrawX) As String()
         Dim ents = Entities(cad)
         Assert.Empty(ents.OfType(Of MxDrawBlockReference)())
-        Dim walls = ents.OfType(Of MxDrawCustomEntity)().Select(Function(w) Ends(w.GetPoint("ptVertex1"), w.GetPoint("ptVertex2")))
+        Dim walls = ents.OfType(Of MxDrawCustomEntity)().Where(Function(w) w.GetLong("nCount") = 2).Select(Function(w) Ends(w.GetPoint("ptVertex1"), w.GetPoint("ptVertex2")))
         Dim lines = ents.OfType(Of MxDrawLine)().Where(Function(l) l.Layer = "0").Select(Function(l) Ends(l.StartPoint, l.EndPoint))
         Return walls.Concat(lines).OrderBy(Function(s) s).ToArray()
     End Function
