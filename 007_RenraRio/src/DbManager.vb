@@ -395,7 +395,7 @@ Public Class DbManager
         ' before they change.
         _PrjBakSecondDirectory = Nothing
         ProjectName = Path.GetFileNameWithoutExtension(projectSrcPath)
-        Me.ProjectSrcPath = Path.GetDirectoryName(projectSrcPath)
+        Me.ProjectSrcPath = Path.GetDirectoryName(projectSrcPath) & "\"
     End Sub
 
 
