@@ -90,7 +90,18 @@ namespace MxDrawXLib
 
     public partial class MxDrawSymbolTableRecordClass
     {
-        public string Name { get; set; } = "";
+        string name = "";
+        // An entity refers to its layer record: renaming a layer renames it on the entities of its drawing.
+        public string Name
+        {
+            get => name;
+            set
+            {
+                if (this is MxDrawLayerTableRecordClass && Db != null)
+                    foreach (var e in Db.Objs.Values.OfType<MxDrawEntityClass>()) if (string.Equals(e.Layer, name, StringComparison.OrdinalIgnoreCase)) e.layer = value;
+                name = value;
+            }
+        }
     }
 
     public partial class MxDrawSymbolTableClass

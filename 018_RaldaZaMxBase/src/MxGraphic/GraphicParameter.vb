@@ -48,7 +48,7 @@ Namespace MxGraphic
 
         ''' <summary>
         ''' The pieces an entity breaks into (not added to any database). isEraseSource erases the
-        ''' entity itself afterwards.
+        ''' entity itself afterwards; an entity that gives no pieces (cannot be exploded) stays.
         ''' </summary>
         Public Function ExplodeEntity(entity As MxDrawEntity, isEraseSource As Boolean) As MxDrawEntity()
             Dim res As MxDrawResbuf = entity.Explode()
@@ -59,15 +59,20 @@ Namespace MxGraphic
                     If e IsNot Nothing Then list.Add(e)
                 Next
             End If
-            If isEraseSource Then entity.Erase()
+            If isEraseSource AndAlso list.Count > 0 Then entity.Erase()
             Return list.ToArray()
         End Function
 
-        ''' <summary>As ExplodeEntity, with the pieces added to the control's current space.</summary>
+        ''' <summary>
+        ''' As ExplodeEntity, with the pieces added to the control's current space; Nothing when the
+        ''' entity cannot be exploded (its callers then leave it as it is).
+        ''' </summary>
         Public Function ExplodeEntity(cadObj As AxMxDrawXLib.AxMxDrawX, entity As MxDrawEntity, isEraseSource As Boolean) As List(Of MxDrawEntity)
             Dim space As MxDrawBlockTableRecord = cadObj.GetDatabase().CurrentSpace()
+            Dim pieces = ExplodeEntity(entity, isEraseSource)
+            If pieces.Length = 0 Then Return Nothing
             Dim list As New List(Of MxDrawEntity)
-            For Each e In ExplodeEntity(entity, isEraseSource)
+            For Each e In pieces
                 space.AddEntity(e)
                 list.Add(e)
             Next
