@@ -687,9 +687,10 @@ Public Class DrawingManage
         dwgFileName = eFileName
 
         Dim ddd As RenraRio.DB.Drawing = ManageDeclare.projDBManage.ProjectDb.GetDrawingByName(lastNode.Text)
-        ' The import name is built from the drawing ID, for example ID 7 gives "CxDwgDrawing7", so
-        ' each drawing gets its own name.
-        BelneVia.MxDbOperation.ImportDwgToMxCadObj(ManageDeclare.projDBManage.DrawingCadObj, pFileNames, "CxDwgDrawing" + CStr(ddd.ID))
+        ' The import name is built from the drawing ID, for example ID 7 gives "CxDwgDrawing_7", so
+        ' each drawing gets its own layers, found by "_" and its ID as LayerManager shows and
+        ' deletes a drawing's layers.
+        BelneVia.MxDbOperation.ImportDwgToMxCadObj(ManageDeclare.projDBManage.DrawingCadObj, pFileNames, "CxDwgDrawing_" + CStr(ddd.ID))
 
         ManageDeclare.projDBManage.DrawingCadObj.SetCurrentLayout("Model")
 

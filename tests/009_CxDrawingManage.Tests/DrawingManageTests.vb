@@ -140,7 +140,6 @@ Public Class DrawingManageTests
     Public Sub AutomaticSplit_OfADrawingWithTwoFrames_GivesTwoDrawings()
         Dim dir As String = Nothing
         Dim app = NewApp(dir)
-        app.DbM.SystemDb.TuMingMatchKeyWord.ListType.Add(New TuMingMatchKeyWordItem With {.Name = "柜内接线图", .Regex = "平面图", .UnRegex = "", .Sure = "1"})
         ' Two plans far apart, each a frame of lines with its title under it.
         Dim cad As New AxMxDrawXLib.AxMxDrawX()
         For Each plan In {New With {.X = 0.0, .Title = "一层平面图"}, New With {.X = 100000.0, .Title = "二层平面图"}}
@@ -156,15 +155,15 @@ Public Class DrawingManageTests
         Dim panel As New DrawingManage()
         pCxDrawingManageDb.LoadDrawingView(panel.tvwDrawingList)
         panel.OpenFile(file)
-        ' The split the panel runs once the user chose the region: here the whole drawing with a
-        ' margin (the stand-in's window selection leaves out what touches the window's edge).
+        ' The split the panel runs once the user chose the region: here the whole drawing, its
+        ' bound as the panel takes it (the window takes what lies on its edge).
         AddHandler app.DbM.AutomaticSegmentation,
             Sub(sender, e)
                 Dim bound(3) As Double
                 app.DrawingCadObj.GetMcDbDatabaseBound(bound(0), bound(1), bound(2), bound(3))
                 Dim split As New GetPlanBorder(app.DrawingCadObj, panel.tvwDrawingList, "图纸边界")
-                split.PlaneSegmentation(RaldaZa.MxBase.MxGraphic.GraphicConstruct.ConstructPoint(bound(0) - 100, bound(1) - 100, 0),
-                                        RaldaZa.MxBase.MxGraphic.GraphicConstruct.ConstructPoint(bound(2) + 100, bound(3) + 100, 0))
+                split.PlaneSegmentation(RaldaZa.MxBase.MxGraphic.GraphicConstruct.ConstructPoint(bound(0), bound(1), 0),
+                                        RaldaZa.MxBase.MxGraphic.GraphicConstruct.ConstructPoint(bound(2), bound(3), 0))
                 e.IsSuc = True
             End Sub
 

@@ -51,7 +51,38 @@ Public Class ProjectPanelTests
             Assert.Equal("PLAN-1", title.TextString)
             ' The imported layers take the drawing's prefix, and the text stays on its layer.
             Dim id = m_App.DbM.ProjectDb.GetDrawingByName("F1").ID
-            Assert.Equal("CxDwgDrawing" & id & "#TITLE", title.Layer)
+            Assert.Equal("CxDwgDrawing_" & id & "#TITLE", title.Layer)
+        Finally
+            frm.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SplitAutoOnTheRoot_OfADrawingWithTwoTitledPlans_MakesTwoFrames()
+        Dim frm = MainWindowTests.OpenMainWindow()
+        Try
+            ' Two plans far apart, each a frame of lines with its title under it.
+            Import(frm, Path.Combine(m_App.DbM.ProjectPath, "in", "总图.dwg"),
+                   Sub(cad)
+                       For Each plan In {New With {.X = 0.0, .Title = "一层平面图"}, New With {.X = 100000.0, .Title = "二层平面图"}}
+                           cad.DrawLine(plan.X, 0, plan.X + 20000, 0)
+                           cad.DrawLine(plan.X + 20000, 0, plan.X + 20000, 15000)
+                           cad.DrawLine(plan.X + 20000, 15000, plan.X, 15000)
+                           cad.DrawLine(plan.X, 15000, plan.X, 0)
+                           cad.DrawText(plan.X + 10000, -1000, plan.Title, 500, 0, MxDrawXLib.MCAD_McHorizontalAlignment.mcHorizontalAlignmentCenter, MxDrawXLib.MCAD_McVerticalAlignment.mcVerticalAlignmentMiddle)
+                       Next
+                   End Sub)
+            Dim tree = frm.FrmFmMainUser.pDrawingInfoControl.pDrawingManage.tvwDrawingList
+            tree.SelectedNode = tree.Nodes(0)
+
+            MainWindowTests.AnswerDialogs("", AddressOf frm.BtnDrawingSplitAuto.PerformClick)
+            Dim list = Application.OpenForms.OfType(Of CxDrawingManage.frmDrawingList2)().Single()
+            CType(list.Controls.Find("SimpleButton6", True).Single(), Button).PerformClick()
+
+            Dim names = m_App.DbM.ProjectDb.GetDrawingByName("总图").DrawingBorders.Select(Function(b) b.Name).ToArray()
+            Assert.Equal(2, names.Length)
+            Assert.Contains("一层平面图", names)
+            Assert.Contains("二层平面图", names)
         Finally
             frm.Dispose()
         End Try
