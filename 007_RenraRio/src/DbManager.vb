@@ -446,6 +446,9 @@ Public Class DbManager
         ' m_DbM is only set after every step above has succeeded. Members that go through m_DbM
         ' (CreateXSymbleColumnRebar, NewMxDrawEx) need a completed ReadData first.
         m_DbM = Me
+        ' The beam rebar categories come from the program's template on the first load; a project
+        ' that holds its own keeps them.
+        RenraRio.DB.AiFmDataConfig.LoadRevitXml(SystemPath & "/Template/共享参数.xml", True)
         Return True
 
     End Function

@@ -7,7 +7,7 @@ Imports MxDrawXLib
 ' stand-in.
 Public Class CydeTroTests
 
-    Private Shared ReadOnly RunTimeFiles As String() = {"SysData.pre", "DefaultProjectDefault.pre", "config.cxbase", "config.cxlib", "config.cdb", "db.xml", "DbData\Rebar.xml", "CacheFiles\Template.mxg"}
+    Private Shared ReadOnly RunTimeFiles As String() = {"SysData.pre", "DefaultProjectDefault.pre", "config.cxbase", "config.cxlib", "config.cdb", "db.xml", "DbData\Rebar.xml", "CacheFiles\Template.mxg", "Template\共享参数.xml"}
 
     ' A session on a new project, as the main window has it: AIApplication.App with a status line.
     Private Shared Function NewApp() As AlriDor.AIApplication

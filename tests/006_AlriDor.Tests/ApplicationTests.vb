@@ -4,7 +4,7 @@ Imports RenraRio.DB
 ' 007 beside it; the CAD controls are the stand-in's.
 Public Class ApplicationTests
 
-    Private Shared ReadOnly RunTimeFiles As String() = {"SysData.pre", "DefaultProjectDefault.pre", "config.cxbase", "config.cxlib", "config.cdb", "db.xml", "DbData\Rebar.xml", "CacheFiles\Template.mxg"}
+    Private Shared ReadOnly RunTimeFiles As String() = {"SysData.pre", "DefaultProjectDefault.pre", "config.cxbase", "config.cxlib", "config.cdb", "db.xml", "DbData\Rebar.xml", "CacheFiles\Template.mxg", "Template\共享参数.xml"}
 
     ' A program folder and a project folder, both ending in a separator as the session joins paths.
     Private Shared Function NewFolders(ByRef projDir As String) As String

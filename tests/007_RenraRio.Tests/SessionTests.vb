@@ -3,7 +3,7 @@ Imports RenraRio.DB
 ' The project session and the component model of 007, run on the CAD control's stand-in.
 Public Class SessionTests
 
-    Private Shared ReadOnly RunTimeFiles As String() = {"SysData.pre", "DefaultProjectDefault.pre", "config.cxbase", "config.cxlib", "config.cdb", "db.xml", "DbData\Rebar.xml", "CacheFiles\Template.mxg"}
+    Private Shared ReadOnly RunTimeFiles As String() = {"SysData.pre", "DefaultProjectDefault.pre", "config.cxbase", "config.cxlib", "config.cdb", "db.xml", "DbData\Rebar.xml", "CacheFiles\Template.mxg", "Template\共享参数.xml"}
 
     ' A program folder of its own (the session writes SysData.pre and CacheFiles into it) and a
     ' project folder, both ending in a separator as the session joins paths by concatenation.

@@ -4,7 +4,7 @@ Imports CxFmLib
 ' folder the test makes, with the program's files of 007 beside it.
 Public Class RebarTextTests
 
-    Private Shared ReadOnly RunTimeFiles As String() = {"SysData.pre", "DefaultProjectDefault.pre", "config.cxbase", "config.cxlib", "config.cdb", "db.xml", "DbData\Rebar.xml", "CacheFiles\Template.mxg"}
+    Private Shared ReadOnly RunTimeFiles As String() = {"SysData.pre", "DefaultProjectDefault.pre", "config.cxbase", "config.cxlib", "config.cdb", "db.xml", "DbData\Rebar.xml", "CacheFiles\Template.mxg", "Template\共享参数.xml"}
 
     Public Shared Function OpenSession(name As String) As AlriDor.AIApplication
         Dim root = Path.Combine(Path.GetTempPath(), "t008_" & Guid.NewGuid().ToString("N"))

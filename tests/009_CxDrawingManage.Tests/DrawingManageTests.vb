@@ -7,7 +7,7 @@ Imports RenraRio.DB
 <Collection("009 session")>
 Public Class DrawingManageTests
 
-    Private Shared ReadOnly RunTimeFiles As String() = {"SysData.pre", "DefaultProjectDefault.pre", "config.cxbase", "config.cxlib", "config.cdb", "db.xml", "DbData\Rebar.xml", "CacheFiles\Template.mxg"}
+    Private Shared ReadOnly RunTimeFiles As String() = {"SysData.pre", "DefaultProjectDefault.pre", "config.cxbase", "config.cxlib", "config.cdb", "db.xml", "DbData\Rebar.xml", "CacheFiles\Template.mxg", "Template\共享参数.xml"}
 
     ' A new project with one drawing list, the open application of the session. The keyword table
     ' of beam tables is set as the program's settings would hold it.

@@ -14,7 +14,7 @@ Public Class MainWindowTests
         AddHandler Application.ThreadException, Sub(s, e) mFault = e.Exception
     End Sub
 
-    Private Shared ReadOnly RunTimeFiles As String() = {"SysData.pre", "DefaultProjectDefault.pre", "config.cxbase", "config.cxlib", "config.cdb", "db.xml", "DbData\Rebar.xml", "CacheFiles\Template.mxg"}
+    Private Shared ReadOnly RunTimeFiles As String() = {"SysData.pre", "DefaultProjectDefault.pre", "config.cxbase", "config.cxlib", "config.cdb", "db.xml", "DbData\Rebar.xml", "CacheFiles\Template.mxg", "Template\共享参数.xml"}
 
     ''' <summary>Opens the main window on a new project in a new folder; returns the window.</summary>
     Friend Shared Function OpenMainWindow() As frmFmMain

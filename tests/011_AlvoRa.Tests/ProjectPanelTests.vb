@@ -88,4 +88,23 @@ Public Class ProjectPanelTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub BeamRebarCategoriesButton_OpensOnTheProjectsCategories()
+        Dim frm = MainWindowTests.OpenMainWindow()
+        Try
+            frm.BtnBeamZzSetForm.PerformClick()
+
+            Dim setFrm = Application.OpenForms.OfType(Of CxFmLib.BeamZzSetFrm)().Single()
+            Dim grid = CType(setFrm.Controls.Find("GridZzControl", True).Single(), DevExpress.XtraGrid.GridControl)
+            Dim shown = CType(grid.DataSource, List(Of RenraRio.DB.AiFmDataConfig.BeamZzData))
+            Assert.Contains("框架梁", shown.Select(Function(c) c.Name))
+            Dim chosen = CType(setFrm.Controls.Find("TlDefault", True).Single(), DevExpress.XtraTreeList.TreeList)
+            Assert.Same(shown(0).DefaultBZzDatas, chosen.DataSource)
+            Assert.NotEmpty(shown(0).DefaultBZzDatas)
+        Finally
+            BelneVia.Command.ExcuteCmdManager.CloseEndExcute()
+            frm.Dispose()
+        End Try
+    End Sub
+
 End Class
