@@ -14,7 +14,7 @@ Public Class MainWindowTests
         AddHandler Application.ThreadException, Sub(s, e) mFault = e.Exception
     End Sub
 
-    Private Shared ReadOnly RunTimeFiles As String() = {"SysData.pre", "DefaultProjectDefault.pre", "config.cxbase", "config.cxlib", "config.cdb", "db.xml", "DbData\Rebar.xml", "CacheFiles\Template.mxg"}
+    Private Shared ReadOnly RunTimeFiles As String() = {"SysData.pre", "DefaultProjectDefault.pre", "config.cxbase", "config.cxlib", "config.cdb", "db.xml", "DbData\Rebar.xml", "CacheFiles\Template.mxg", "Template\共享参数.xml"}
 
     ''' <summary>Opens the main window on a new project in a new folder; returns the window.</summary>
     Friend Shared Function OpenMainWindow() As frmFmMain
@@ -92,7 +92,7 @@ Public Class MainWindowTests
     ''' folder that need not exist) with the folder of file and then file. After 20 s every modal
     ''' window is closed and the test fails, so none can hold the run.
     ''' </summary>
-    Private Shared Sub AnswerDialogs(file As String, click As Action)
+    Friend Shared Sub AnswerDialogs(file As String, click As Action)
         Dim answered As New HashSet(Of Form)
         Dim watch = Stopwatch.StartNew()
         Dim timedOut = False
