@@ -9,7 +9,6 @@
  * SetWindowsHookEx answers as Windows does on success (a hook handle) and its procedure is never
  * called; UnhookWindowsHookEx answers True for such a handle. No key or mouse event is faked.
  */
-#include <stdint.h>
 #include <stdio.h>
 #include <string.h>
 #include <strings.h>
@@ -68,14 +67,15 @@ void *GetModuleHandle(const char *name)
     return found;
 }
 
-static intptr_t last_hook;
+/* Hook handles are Integer where the callers declare them. */
+static int last_hook;
 
-void *SetWindowsHookEx(int id_hook, void *proc, void *module, unsigned thread_id)
+int SetWindowsHookEx(int id_hook, void *proc, void *module, unsigned thread_id)
 {
-    return proc ? (void *)++last_hook : NULL;
+    return proc ? ++last_hook : 0;
 }
 
-int UnhookWindowsHookEx(void *hook)
+int UnhookWindowsHookEx(int hook)
 {
-    return hook != NULL && (intptr_t)hook <= last_hook;
+    return hook > 0 && hook <= last_hook;
 }

@@ -92,7 +92,7 @@ Public Class MainWindowTests
     ''' folder that need not exist) with the folder of file and then file. After 20 s every modal
     ''' window is closed and the test fails, so none can hold the run.
     ''' </summary>
-    Private Shared Sub AnswerDialogs(file As String, click As Action)
+    Friend Shared Sub AnswerDialogs(file As String, click As Action)
         Dim answered As New HashSet(Of Form)
         Dim watch = Stopwatch.StartNew()
         Dim timedOut = False
