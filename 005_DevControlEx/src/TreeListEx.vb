@@ -13,6 +13,14 @@ Public Class TreeListEx
     Private mLinking As Boolean
 
     ''' <summary>
+    ''' The callers' rows of the first level take the parent value -1 (a row of parent 0 is a child
+    ''' of the row keyed 0, as the floor lists and the border groups of key 0 are built).
+    ''' </summary>
+    Public Sub New()
+        RootValue = -1
+    End Sub
+
+    ''' <summary>
     ''' True: the cell editors of the columns show no context menu (cut/copy/paste).
     ''' </summary>
     Public Property IsCloseDefaultEditorRightMenu As Boolean

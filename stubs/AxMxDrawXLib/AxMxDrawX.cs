@@ -167,12 +167,14 @@ namespace AxMxDrawXLib
         public MxDrawSelectionSet NewSelectionSet() => new MxDrawSelectionSetClass();
         public void AddCurrentSelect(long id, bool isHighlight = true, bool isRaiseEvent = false)
         {
-            if (db.ObjectIdToObject(id) is MxDrawEntityClass e && !db.Selection.Contains(id)) { db.Selection.Add(id); if (isHighlight) e.Highlight(true); if (isRaiseEvent) sink.SelectModified(db.Selection.ToArray(), id, true); }
+            if (db.ObjectIdToObject(id) is MxDrawEntityClass e && !db.Selection.Contains(id)) { db.Selection.Add(id); if (isHighlight) e.Highlight(true); if (isRaiseEvent) sink.SelectModified(db.Selection.ToArray(), Modified(e), true); }
         }
+        // The event's pModifyId: a resbuf of the entities added or removed, as the handlers read it.
+        static MxDrawResbuf Modified(params MxDrawEntity[] es) { var r = new MxDrawResbufClass(); foreach (var e in es) r.AddObject(e); return r; }
         public void ClearCurrentSelect()
         {
-            foreach (var e in db.Selected()) e.Highlight(false);
-            var had = db.Selection.Count > 0; db.Selection.Clear(); if (had) sink.SelectModified(new long[0], 0L, false);
+            var gone = db.Selected().ToArray(); foreach (var e in gone) e.Highlight(false);
+            var had = db.Selection.Count > 0; db.Selection.Clear(); if (had) sink.SelectModified(new long[0], Modified(gone), false);
         }
         public void EnableGripPoint(bool enable) { }
 

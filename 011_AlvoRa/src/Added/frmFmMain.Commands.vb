@@ -2,8 +2,9 @@ Imports BelneVia.Command
 Imports CxFmLib
 Imports CxDrawingManage
 
-' The commands of 004, 008 and 009 that the designer has buttons for, on the page RibbonPage1 and
-' the groups the designer creates for them: each handler starts its command as the other handlers
+' The commands of 004, 007, 008 and 009 that the designer has buttons for, on the page RibbonPage1 and
+' the groups the designer creates for them (the axis parameters with the drawing page's tools, undo
+' and redo on the quick access toolbar): each handler starts its command as the other handlers
 ' of this window start theirs. Model commands work in the component CAD control (CptCadObj), table
 ' pickers in the drawing CAD control.
 Partial Public Class frmFmMain
@@ -19,7 +20,7 @@ Partial Public Class frmFmMain
         AddLinks(cRibbonPageGroupLookUpComponent, BtnSupplementRecoPole, BtnSupplementRecoIFB, BtnSupplementRecoBeam,
                  BtnSupplementRecoCoreWall, BtnSupplementRecoBrickWall, BtnSupplementRecoMcd, BtnSupplementRecoDljc,
                  BtnPickTableDljc, BtnPickTableBeam, BtnPickTableCoreWall, BtnPickTableMcd)
-        AddLinks(RibbonPageGroup2, BtnFunctionMove, BtnFunctionCopy, BtnFunctionRotate, BtnMirror, BtnDelete)
+        AddLinks(RibbonPageGroup2, BtnFunctionMove, BtnFunctionCopy, BtnFunctionRotate, BtnMirror, BtnDelete, BtnComponentCopy, BtnComponentReplace)
         AddLinks(RibbonPageGroup3, BtnFunctionAlignment, BtnFunctionAlignments, BtnDeviation, BtnFunctionInterrupt, BtnFunctionMergeBoard, BtnFunctionCutBoard)
         AddLinks(RibbonPageGroup11, btnCptList, btnCheckList, btnLookUpAttr, btnVisibleSetting)
         AddLinks(RibbonPageGroup6, BtnThreePointTilt, BtnCustomizeThreePoints, BtnGradientArrow, BtnCancelRamp, BtnRaftBroad,
@@ -27,6 +28,9 @@ Partial Public Class frmFmMain
         RibbonPage1.Groups.AddRange(New DevExpress.XtraBars.Ribbon.RibbonPageGroup() {RbpEmpower, cRibbonPageGroupLookUpComponent,
             RibbonPageGroup2, RibbonPageGroup3, RibbonPageGroup11, RibbonPageGroup6})
         MainRibbonControl.Pages.Add(RibbonPage1)
+        AddLinks(RibbonPageGroup7, BtnAxisParam)
+        MainRibbonControl.QuickToolbarItemLinks.Add(barBtnUndo)
+        MainRibbonControl.QuickToolbarItemLinks.Add(barBtnRedo)
     End Sub
 
     Private Shared Sub AddLinks(ByVal group As DevExpress.XtraBars.Ribbon.RibbonPageGroup, ParamArray items() As DevExpress.XtraBars.BarItem)
@@ -146,6 +150,16 @@ Partial Public Class frmFmMain
         GeneralFunction.GetDelete(m_App.DbM.CptCadObj, BtnDelete)
     End Sub
 
+    ''' <summary>Copies the picked components to the floors chosen in 008's SelectCopyForm.</summary>
+    Private Sub BtnComponentCopy_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BtnComponentCopy.ItemClick
+        ExcuteCmdManager.Excute(m_App.DbM.CptCadObj, GetType(SelectCopyForm))
+    End Sub
+
+    ''' <summary>Gives the picked components of one type another symbol of that type (008's PickReplace).</summary>
+    Private Sub BtnComponentReplace_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BtnComponentReplace.ItemClick
+        Call New GeneralFunction().PickReplaceSub()
+    End Sub
+
     Private Sub BtnFunctionAlignment_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BtnFunctionAlignment.ItemClick
         Call New GeneralFunction().GetAlignment(m_App.DbM.CptCadObj, BtnFunctionAlignment)
     End Sub
@@ -171,6 +185,16 @@ Partial Public Class frmFmMain
     End Sub
 #End Region
 
+#Region "撤消"
+    Private Sub barBtnUndo_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles barBtnUndo.ItemClick
+        RenraRio.Undo.HistoryDataManager.Undo()
+    End Sub
+
+    Private Sub barBtnRedo_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles barBtnRedo.ItemClick
+        RenraRio.Undo.HistoryDataManager.Redo()
+    End Sub
+#End Region
+
 #Region "图元信息"
     Private Sub btnCptList_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles btnCptList.ItemClick
         FrmFmMainUser.TogglePanel(Of ComponentList)("构建预览")
@@ -186,6 +210,13 @@ Partial Public Class frmFmMain
 
     Private Sub btnVisibleSetting_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles btnVisibleSetting.ItemClick
         FrmFmMainUser.TogglePanel(Of LayerVisibleControl)(btnVisibleSetting.Caption)
+    End Sub
+#End Region
+
+#Region "轴网参数"
+    ''' <summary>The mirror axis of the drawings and the drawings it flips (004's AxisComponentParamForm).</summary>
+    Private Sub BtnAxisParam_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BtnAxisParam.ItemClick
+        ExcuteCmdManager.Excute(m_App.DbM.DrawingCadObj, GetType(CydeTro.AxisComponentParamForm))
     End Sub
 #End Region
 
