@@ -59,4 +59,39 @@ Public Class StartTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' 构件替换 (008's PickReplace): the column picked on the command line, the pick ended with Enter,
+    ''' takes the symbol double-clicked in the list that opens (FzComponent); closing the list starts
+    ''' the pick again, which Esc on the command line ends.
+    ''' </summary>
+    <Fact>
+    Public Sub ComponentReplaceButton_GivesThePickedColumnTheSymbolChosenInTheList()
+        Dim frm = MainWindowTests.OpenMainWindow()
+        Try
+            frm.MainRibbonControl.SelectedPage = frm.RibbonPage1
+            m_App.DbM.ProjectDb.ActivityFloor = 1
+            Dim kz1 = m_App.DbM.MxDraw.CreateXSymbleRectColunm("KZ1", 1, 400, 500)
+            Dim kz2 = m_App.DbM.MxDraw.CreateXSymbleRectColunm("KZ2", 1, 600, 600)
+            Dim column = RenraRio.DrawXInstance.DrawColunm(kz1, New MxDrawXLib.MxDrawPointClass With {.x = 1000, .y = 2000}, 0).GetEntity()
+            Dim cad = m_App.CptCadObj
+
+            cad.SendStringToExecute("1200,2000" & vbLf & vbLf)
+            frm.BtnComponentReplace.PerformClick()
+            Dim list As TreeView = CType(Application.OpenForms.OfType(Of CxFmLib.FzComponent)().Single().Controls.Find("ComponentTreeList", True).Single(), TreeView)
+            Dim row = list.Nodes(0).Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text.StartsWith("KZ2"))
+            Dim box = cad.Controls.Cast(Of Control)().SelectMany(Function(c) c.Controls.Cast(Of Control)()).OfType(Of TextBox)().Single()
+            Dim onKey = GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Using timer As New Timer With {.Interval = 50}
+                AddHandler timer.Tick, Sub() If cad.IsRuningCommand() Then onKey.Invoke(box, {New KeyEventArgs(Keys.Escape)})
+                timer.Start()
+                GetType(Control).GetMethod("OnMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(list, {New MouseEventArgs(MouseButtons.Left, 2, row.Bounds.X + 2, row.Bounds.Y + 2, 0)})
+            End Using
+
+            Assert.Equal(kz2.GetHandle(), RenraRio.XComponentParam.GetBlockName(column))
+            Assert.Empty(Application.OpenForms.OfType(Of CxFmLib.FzComponent)())
+        Finally
+            frm.Dispose()
+        End Try
+    End Sub
+
 End Class

@@ -55,7 +55,7 @@ Partial Class FzComponent
         'TreeListColumn1
         '
         Me.TreeListColumn1.Caption = "类别"
-        Me.TreeListColumn1.FieldName = "PARENT"
+        Me.TreeListColumn1.FieldName = "StrName"
         Me.TreeListColumn1.Name = "TreeListColumn1"
         Me.TreeListColumn1.OptionsColumn.AllowMove = False
         Me.TreeListColumn1.OptionsColumn.AllowSort = False
