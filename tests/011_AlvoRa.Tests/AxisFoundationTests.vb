@@ -32,14 +32,7 @@ Public Class AxisFoundationTests
     Public Sub AxisButton_PickByLayer_RecognisesTheGridFromItsSamples()
         Dim frm = MainWindowTests.OpenMainWindow()
         Try
-            Dim region As New RenraRio.DB.Border With {.ID = 7, .Name = "B", .XMin = -5000, .YMin = -5000, .XMax = 20000, .YMax = 20000}
-            region.FloorNums.Add(1)
-            region.ComponentTypes.Add("轴网")
-            Dim dwg As New RenraRio.DB.Drawing("D")
-            dwg.Add(region)
-            Dim list As New RenraRio.DB.DrawingList("L")
-            list.Add(dwg)
-            m_App.DbM.ProjectDb.Add(list)
+            MainWindowTests.AddRegion("轴网")
             ' A 3 x 3 grid 6000 apart, its axes circled and labelled 1-3 on top and A-C on the left.
             Dim cad = m_App.CptCadObj
             For i = 0 To 2

@@ -13,14 +13,7 @@ Public Class EditButtonTests
     ''' <summary>Walls at y = 100 and 3100 (lines 0/200 and 3000/3200), the line 0,6000-6000,6000; the first wall picked.</summary>
     Private Shared Function Drawing(frm As frmFmMain) As AxMxDrawXLib.AxMxDrawX
         frm.MainRibbonControl.SelectedPage = frm.RibbonPage1
-        Dim region As New RenraRio.DB.Border With {.ID = 7, .Name = "B", .XMin = -5000, .YMin = -5000, .XMax = 20000, .YMax = 20000}
-        region.FloorNums.Add(1)
-        region.ComponentTypes.Add("砌体墙")
-        Dim dwg As New RenraRio.DB.Drawing("D")
-        dwg.Add(region)
-        Dim list As New RenraRio.DB.DrawingList("L")
-        list.Add(dwg)
-        m_App.DbM.ProjectDb.Add(list)
+        MainWindowTests.AddRegion("砌体墙")
         Dim cad = m_App.CptCadObj
         cad.LayerName = "WALL"
         For Each y In {0, 200, 3000, 3200}

@@ -140,19 +140,23 @@ Public Class MainWindowTests
         End Try
     End Sub
 
+    ''' <summary>A drawing region of floor 1 for the component type, as the catalogue files a project border.</summary>
+    Friend Shared Sub AddRegion(componentType As String)
+        Dim region As New RenraRio.DB.Border With {.ID = 7, .Name = "B", .XMin = -5000, .YMin = -5000, .XMax = 20000, .YMax = 20000}
+        region.FloorNums.Add(1)
+        region.ComponentTypes.Add(componentType)
+        Dim dwg As New RenraRio.DB.Drawing("D")
+        dwg.Add(region)
+        Dim list As New RenraRio.DB.DrawingList("L")
+        list.Add(dwg)
+        m_App.DbM.ProjectDb.Add(list)
+    End Sub
+
     <Fact>
     Public Sub BrickWallButton_RecognisesTheWallOfTheActiveFloor()
         Dim frm = OpenMainWindow()
         Try
-            ' A drawing region of floor 1 for brick walls, as the catalogue files a project border.
-            Dim region As New RenraRio.DB.Border With {.ID = 7, .Name = "B", .XMin = -5000, .YMin = -5000, .XMax = 20000, .YMax = 20000}
-            region.FloorNums.Add(1)
-            region.ComponentTypes.Add("砌体墙")
-            Dim dwg As New RenraRio.DB.Drawing("D")
-            dwg.Add(region)
-            Dim list As New RenraRio.DB.DrawingList("L")
-            list.Add(dwg)
-            m_App.DbM.ProjectDb.Add(list)
+            AddRegion("砌体墙")
             ' Two wall lines 200 apart, a brick wall width of the project.
             Dim cad = m_App.CptCadObj
             cad.LayerName = "WALL"
