@@ -59,7 +59,7 @@ namespace RaldaZa.NetExtension.ControlEx
             }
             set
             {
-                if (value && _screenShotAppPath != null)
+                if (value && !string.IsNullOrEmpty(_screenShotAppPath))
                 {
                     this.tsrBtnScreenShot.Visible = value;
                 }
@@ -172,6 +172,7 @@ namespace RaldaZa.NetExtension.ControlEx
             MemoryStream result = new MemoryStream();
 
             rtxProjectDescription.SaveFile(result, RichTextBoxStreamType.RichText);
+            result.Position = 0;
 
             return result;
         }
@@ -445,7 +446,15 @@ namespace RaldaZa.NetExtension.ControlEx
             sfdRtf.FileName = "Untiltled.rtf";
             if (sfdRtf.ShowDialog(this) == DialogResult.OK)
             {
-                rtxProjectDescription.SaveFile(sfdRtf.FileName);
+                try
+                {
+                    rtxProjectDescription.SaveFile(sfdRtf.FileName);
+                }
+                catch (Exception ex)
+                {
+                    MessageBox.Show(this, "保存失败：" + ex.Message, "消息", MessageBoxButtons.OK, MessageBoxIcon.Information);
+                    return;
+                }
                 if (MessageBox.Show(this, "文件已保存至： " + sfdRtf.FileName + "。\n是否马上打开该文件？",
                     "消息", MessageBoxButtons.YesNo, MessageBoxIcon.Information) == DialogResult.Yes)
                 {
@@ -503,7 +512,7 @@ namespace RaldaZa.NetExtension.ControlEx
             if (rtxProjectDescription.SelectionFont != null)
             {
                 rtxProjectDescription.SelectionFont = new Font(tsrCboFontName.Text, 
-                    rtxProjectDescription.SelectionFont.Size);
+                    rtxProjectDescription.SelectionFont.Size, rtxProjectDescription.SelectionFont.Style);
             }
         }
         /// <summary>
@@ -541,7 +550,8 @@ namespace RaldaZa.NetExtension.ControlEx
             {
                 fontSize = 4f;
             }
-            rtxProjectDescription.SelectionFont = new Font(tsrCboFontName.Text, fontSize);
+            rtxProjectDescription.SelectionFont = new Font(tsrCboFontName.Text, fontSize,
+                rtxProjectDescription.SelectionFont != null ? rtxProjectDescription.SelectionFont.Style : FontStyle.Regular);
         }
         /// <summary>
         /// 撤销上一操作
