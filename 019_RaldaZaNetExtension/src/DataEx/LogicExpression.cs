@@ -190,25 +190,25 @@ namespace RaldaZa.NetExtension.DataEx
             // This is reference equality, since no == operator is defined on this class.
             if (this == other) return true;
             if (_leftOperand != other._leftOperand) return false;
-            // The remaining cases compare only the right operands and ignore the other
-            // expression's operator, except for NoEqual.
+            // The remaining cases compare the right operands and, for the ordering operators and
+            // NoEqual, also the other expression's operator.
             if (_operatorType == other._operatorType && _rightOperand == other._rightOperand) return true;
             switch (_operatorType)
             {
                 case LogicOperatorType.Less:
                     // For example, A < 10 contains A < 5 because 5 < 10. A non-numeric right
                     // operand on either side throws FormatException.
-                    return (Convert.ToDouble(other._rightOperand) < Convert.ToDouble(_rightOperand));
+                    return ((other._operatorType == LogicOperatorType.Less || other._operatorType == LogicOperatorType.LessOrEqual || other._operatorType == LogicOperatorType.Equal) && Convert.ToDouble(other._rightOperand) < Convert.ToDouble(_rightOperand));
                 case LogicOperatorType.LessOrEqual:
-                    return (Convert.ToDouble(other._rightOperand) <= Convert.ToDouble(_rightOperand));
+                    return ((other._operatorType == LogicOperatorType.Less || other._operatorType == LogicOperatorType.LessOrEqual || other._operatorType == LogicOperatorType.Equal) && Convert.ToDouble(other._rightOperand) <= Convert.ToDouble(_rightOperand));
                 case LogicOperatorType.Greater:
-                    return (Convert.ToDouble(other._rightOperand) > Convert.ToDouble(_rightOperand));
+                    return ((other._operatorType == LogicOperatorType.Greater || other._operatorType == LogicOperatorType.GreaterOrEqual || other._operatorType == LogicOperatorType.Equal) && Convert.ToDouble(other._rightOperand) > Convert.ToDouble(_rightOperand));
                 case LogicOperatorType.GreaterOrEqual:
-                    return (Convert.ToDouble(other._rightOperand) >= Convert.ToDouble(_rightOperand));
+                    return ((other._operatorType == LogicOperatorType.Greater || other._operatorType == LogicOperatorType.GreaterOrEqual || other._operatorType == LogicOperatorType.Equal) && Convert.ToDouble(other._rightOperand) >= Convert.ToDouble(_rightOperand));
                 case LogicOperatorType.Contain:
-                    // The result is true when this right operand's text includes the other's, e.g.
-                    // "abc" and "b".
-                    return (_rightOperand.Contains(other._rightOperand));
+                    // The result is true when the other right operand's text includes this one's,
+                    // e.g. "b" and "abc".
+                    return (other._rightOperand.Contains(_rightOperand));
                 case LogicOperatorType.NoEqual:
                     // For example, A != 5 contains A = 3 but not A = 5.
                     if (other._operatorType == LogicOperatorType.Equal)
@@ -251,7 +251,7 @@ namespace RaldaZa.NetExtension.DataEx
                     }
                     else
                     {
-                        return ("\"" + leftOperandWithoutSymbol + ".Equals(" + _rightOperand + "\"");
+                        return ("\"" + leftOperandWithoutSymbol + ".Equals(" + _rightOperand + ")\"");
                     }
                 case LogicOperatorType.NoEqual:
                     return leftOperandWithoutSymbol + "!=" + _rightOperand;
@@ -361,12 +361,12 @@ namespace RaldaZa.NetExtension.DataEx
                     }
                     break;
                 case LogicOperatorType.GreaterOrEqual:
-                    if (operatorType == LogicOperatorType.Equal || operatorType == LogicOperatorType.Less || operatorType == LogicOperatorType.LessOrEqual)
+                    if (operatorType == LogicOperatorType.Equal || operatorType == LogicOperatorType.Greater || operatorType == LogicOperatorType.GreaterOrEqual)
                     {
                         errMsg = "表达式[" + this.ToString() + "]不匹配;" + "该表达式为[主操作数小于某个值]与整体逻辑表达式中的单个表达式冲突";
                         return true;
                     }
-                    else if ((operatorType == LogicOperatorType.Greater || operatorType == LogicOperatorType.GreaterOrEqual) && Convert.ToDouble(rightOperand) < Convert.ToDouble(RightOperand))
+                    else if ((operatorType == LogicOperatorType.Less || operatorType == LogicOperatorType.LessOrEqual) && Convert.ToDouble(rightOperand) < Convert.ToDouble(RightOperand))
                     {
                         errMsg = "表达式[" + this.ToString() + "]不匹配;" + "该表达式为" + ToString(leftOperand, operatorType, rightOperand) + "的下界值不小于后者的上界值.";
                         return true;
