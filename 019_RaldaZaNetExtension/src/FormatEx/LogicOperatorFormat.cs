@@ -21,6 +21,7 @@ namespace RaldaZa.NetExtension.FormatEx {
             if (arg is LogicOperatorType) {
                 return MathEx.GetLogicOperatorDisplayText((LogicOperatorType)arg);
             }
+            if (arg == null) return string.Empty;
             return arg.ToString(); //对于未知类型自动判断调用它自己的ToString()方法
         }
     }
