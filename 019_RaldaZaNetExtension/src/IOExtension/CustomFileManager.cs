@@ -144,6 +144,7 @@ namespace RaldaZa.NetExtension.IOExtension
                 kvp.Value.Close();
                 kvp.Value.Dispose();
             }
+            dicCustomStream.Clear();
 
             if (FileClosed != null) FileClosed(this, new EventArgs());
         }
@@ -534,7 +535,7 @@ namespace RaldaZa.NetExtension.IOExtension
             if (mtch.Success) ver = new Version(mtch.Groups[1].Value);
             else return null;
 
-            mtch = Regex.Match(strFileHeaderString, @"Password:(\w*)");
+            mtch = Regex.Match(strFileHeaderString, @"Password:(\S*)");
 
             return new CustomFileHeader(mtch.Groups[1].Value, strFileType, ver);
         }
