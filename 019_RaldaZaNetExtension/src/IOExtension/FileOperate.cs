@@ -63,10 +63,10 @@ namespace RaldaZa.NetExtension.IOExtension {
             string extention = Path.GetExtension(fileName);
             string oldFileName = Path.GetFileNameWithoutExtension(fileName);
             oldFileName = Regex.Replace(oldFileName, @"\(\d{1,}\)$", "");
-            while (File.Exists(oldPath + Path.DirectorySeparatorChar + oldFileName + '(' + count + ')' + extention)) {
+            while (File.Exists(Path.Combine(oldPath, oldFileName + '(' + count + ')' + extention))) {
                 count++;
             }
-            return oldPath + Path.DirectorySeparatorChar + oldFileName + '(' + count + ')' + extention;
+            return Path.Combine(oldPath, oldFileName + '(' + count + ')' + extention);
         }
 
         /// <summary>把Bitmap对象保存到字节串中</summary>
@@ -86,9 +86,8 @@ namespace RaldaZa.NetExtension.IOExtension {
         /// <param name="buffer">字节串</param>
         /// <returns>生成的Bitmap对象</returns>
         public static Bitmap ConvertByteToBitmap(byte[] buffer) {
-            using (MemoryStream mStream = new MemoryStream(buffer)) {
-                return new Bitmap(mStream);
-            }
+            MemoryStream mStream = new MemoryStream(buffer);
+            return new Bitmap(mStream);
         }
 
         /// <summary>把图片画成灰度图</summary>
@@ -197,7 +196,12 @@ namespace RaldaZa.NetExtension.IOExtension {
                 foreach (KeyValuePair<string, Stream> kv in dicFileStreams) {
                     Uri partUri = PackUriHelper.CreatePartUri(new Uri(@"/" + kv.Key, UriKind.Relative));
                     PackagePart zipFilePart = package.CreatePart(partUri, "", CompressionOption.Maximum);
-                    kv.Value.CopyTo(zipFilePart.GetStream());
+                    if (kv.Value is MemoryStream) {
+                        ((MemoryStream)(kv.Value)).WriteTo(zipFilePart.GetStream());
+                    }
+                    else {
+                        kv.Value.CopyTo(zipFilePart.GetStream());
+                    }
                 }
             }
         }
@@ -308,7 +312,7 @@ namespace RaldaZa.NetExtension.IOExtension {
             for (int i = 0; i <= 9; i++) {
                 str += fileBytes[i].ToString("x2");
             }
-            return str == FileOperate.ZipFileHeader;
+            return str == FileOperate.ZipFileHeader || str == FileOperate.ZipFileHeader2;
         }
 
         /// <summary>判断给定的文件流是一个压缩文件</summary>
