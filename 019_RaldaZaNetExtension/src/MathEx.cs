@@ -64,6 +64,8 @@ namespace RaldaZa.NetExtension
             // Example: value 7, multiple 5 gives remainder 2, so the result is 7 - 2 + 5 = 10. A
             // multiple of 0 makes the remainder NaN, so NaN is returned.
             double remainder = value % multiple;
+            if (remainder < 0)
+                remainder += multiple;
             if (remainder == 0)
                 return value;
             return value - remainder + multiple;
@@ -79,6 +81,8 @@ namespace RaldaZa.NetExtension
             // Example: value 7, multiple 5 gives 7 - 2 = 5. Exact multiples such as 10 come back
             // unchanged.
             double remainder = value % multiple;
+            if (remainder < 0)
+                remainder += multiple;
             if (remainder == 0)
                 return value;
             return value - remainder;
