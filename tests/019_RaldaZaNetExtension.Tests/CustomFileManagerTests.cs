@@ -138,5 +138,31 @@ namespace RaldaZa.NetExtension.Tests
             Assert.Equal(FileOperateResult.Succeed, right.Open(_path, false));
             right.Close();
         }
+
+        [Fact]
+        public void PasswordWithASignOpensWithIt()
+        {
+            ProjectFile locked = new ProjectFile();
+            Assert.True(locked.SetPassword("", "s3-cret!"));
+            Save(locked);
+
+            ProjectFile right = new ProjectFile();
+            right.VerifingPassword += (s, e) => e.Password = "s3-cret!";
+            Assert.Equal(FileOperateResult.Succeed, right.Open(_path, false));
+            right.Close();
+        }
+
+        [Fact]
+        public void ClosedFileHoldsNoCustomFile()
+        {
+            Save(new ProjectFile());
+            ProjectFile read = new ProjectFile();
+            Assert.Equal(FileOperateResult.Succeed, read.Open(_path, false));
+            read.AddCustomFile("note.txt", new byte[] { 7, 8 });
+
+            read.Close();
+
+            Assert.Null(read.GetCustomFile("note.txt"));
+        }
     }
 }
