@@ -419,11 +419,11 @@ Partial Public Class BoardClass
                     '无交点：创建轮廓线
                     LayerObjectClass.GetPs(obj1, length1, obj2, length2, tpt)
 
-                    ' The bridge points are stored end first. The arc runs from spt to IntPt2(0),
+                    ' The bridge points are stored in GetPs order. The arc runs from spt to IntPt2(0),
                     ' and the walk continues from IntPt2(1).
                     ReDim IntPt2(1)
-                    IntPt2(0) = tpt(1)
-                    IntPt2(1) = tpt(0)
+                    IntPt2(0) = tpt(0)
+                    IntPt2(1) = tpt(1)
                     '从弧的起始点作为直线段的起始点
                     LinePs = IntPt2
                     spt = IntPt2(1)
