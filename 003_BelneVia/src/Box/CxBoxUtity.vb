@@ -27,8 +27,8 @@ Namespace Box
 
             ' A Double assigned to an Integer rounds to nearest, with halves going to even. For
             ' example 12000/5000 = 2.4 gives 2 and 17500/5000 = 3.5 gives 4.
-            xCount = dDistX / 5000
-            yCount = dDistY / 5000
+            xCount = dDistX / splitDist
+            yCount = dDistY / splitDist
 
             Dim dDistxperX As Double = dDistX
             Dim dDistxperY As Double = dDistY
@@ -167,8 +167,8 @@ Namespace Box
             Dim dDistX As Double = bPoint.Item(1).x - bPoint.Item(0).x
             Dim dDistY As Double = bPoint.Item(1).y - bPoint.Item(0).y
 
-            Dim xCount As Integer = dDistX / 5000
-            Dim yCount As Integer = dDistY / 5000
+            Dim xCount As Integer = dDistX / splitDist
+            Dim yCount As Integer = dDistY / splitDist
 
             Dim dDistxperX As Double = dDistX
             Dim dDistxperY As Double = dDistY
@@ -207,8 +207,8 @@ Namespace Box
             Dim dDistX As Double = bPoint.Item(1).x - bPoint.Item(0).x
             Dim dDistY As Double = bPoint.Item(1).y - bPoint.Item(0).y
 
-            Dim xCount As Integer = dDistX / 5000
-            Dim yCount As Integer = dDistY / 5000
+            Dim xCount As Integer = dDistX / splitDist
+            Dim yCount As Integer = dDistY / splitDist
 
             Dim dDistxperX As Double = dDistX
             Dim dDistxperY As Double = dDistY
