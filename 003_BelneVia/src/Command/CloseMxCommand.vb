@@ -35,7 +35,10 @@ Namespace Command
         End Sub
 
         Private Sub Timer1_Tick(sender As Object, e As EventArgs)
-            CType(sender, System.Windows.Forms.Timer).Stop()
+            Dim tickTimer As System.Windows.Forms.Timer = CType(sender, System.Windows.Forms.Timer)
+            tickTimer.Stop()
+            RemoveHandler tickTimer.Tick, AddressOf Timer1_Tick
+            tickTimer.Dispose()
             ' Stopping repeats until the control is idle, then the callback runs once.
             If [mCadObj].IsRuningCommand() Then
                 AddHandler [mCadObj].CommandEnded, AddressOf EndMxCmd
