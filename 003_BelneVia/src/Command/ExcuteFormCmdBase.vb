@@ -71,7 +71,8 @@ Public Class ExcuteFormCmdBase
 
     Private Sub IExcuteCommand_Dispose() Implements IExcuteCommand.Dispose
         Me.Close()
-        _CadCommondBounding.Dispose()
+        ' A cancelled close leaves the form shown; OnClosed disposes the binding once it closes.
+        If Not Me.Visible Then _CadCommondBounding.Dispose()
 
     End Sub
 
