@@ -70,7 +70,7 @@ Namespace Command
         Public Sub RemoveRunExcute(ByVal excuteName As String)
             If (mRunExcute.ContainsKey(excuteName)) Then
                 mRunExcute.Remove(excuteName)
-
+                mRunExcuteNameList.Remove(excuteName)
             End If
 
         End Sub
