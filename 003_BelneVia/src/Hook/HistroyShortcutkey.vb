@@ -23,7 +23,7 @@ Public Structure Info
                 mKeys = "Shift"
             End If
 
-            If Not mKeys.Contains("D") AndAlso (mKeys.Contains("D0") OrElse mKeys.Contains("NumPad0")) Then
+            If mKeys <> "D" AndAlso (mKeys.Contains("D") OrElse mKeys.Contains("NumPad")) Then
                 For i = 0 To 9
                     If mKeys.Contains(i) Then
                         mKeys = i
