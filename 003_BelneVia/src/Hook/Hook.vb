@@ -243,7 +243,12 @@ Namespace Hook
         ''' Removes the native hook; registrations stay in the dictionary.
         ''' </summary>
         Friend Function StopHook() As Boolean
-            Return UnhookWindowsHookEx(hHook)
+            Dim result = UnhookWindowsHookEx(hHook)
+            If result Then
+                hHook = 0
+                RemoveHandler mTimer.Tick, AddressOf TimerKeyDown
+            End If
+            Return result
         End Function
         Friend Sub Remove(pIntPr As IntPtr)
             If mDicHookBase.ContainsKey(pIntPr) Then
