@@ -309,6 +309,7 @@ Public Class MxDbOperation
             If (Not service.Open(tempFile)) Then
                 ' If the template cannot be opened, the dimension is left unchanged.
                 MsgBox("打开" + tempFile + "失败")
+                Marshal.ReleaseComObject(service)
                 Return
             End If
             Dim Database1 As MxDrawDatabase = service.GetDatabase()
@@ -950,7 +951,7 @@ Public Class MxDbOperation
             iter.Step(True, True)
         End While
 
-        For i As Integer = 0 To blo.AttributeCount
+        For i As Integer = 0 To blo.AttributeCount - 1
 
             Dim att As MxDrawAttribute = blo.AttributeItem(i)
             If att Is Nothing Then
@@ -974,7 +975,7 @@ Public Class MxDbOperation
         ' The file name is fixed. Every call writes and deletes the same startup-folder file.
         Dim tempName As String = Application.StartupPath + "\temp.dwg"
 
-        Using fileStream As New FileStream(tempName, FileMode.OpenOrCreate)
+        Using fileStream As New FileStream(tempName, FileMode.Create)
             ' Setting Position requires a seekable stream. The whole stream is copied from the
             ' start, whatever position the caller left it at.
             soreStream.Position = 0
@@ -1606,6 +1607,7 @@ Public Class MxDbOperation
                 ' The second pass queries by "AcDbPolyline" and does not explode anything. Only
                 ' the results that are lines, texts or mtexts are used.
                 entitys = MxGraphic.GraphicFilter.GetEntityOfPs(pts, "", "AcDbPolyline", True, False)
+                If entitys Is Nothing Then Continue For
                 Dim xlines = New List(Of MxDrawLine)()
                 Dim xTexts = New List(Of MxDrawText)()
                 Dim xMTexts = New List(Of MxDrawMText)()
