@@ -70,7 +70,7 @@ Public Class RegexClass
 
     Public Shared Function GetStandardBeamSpanStr(ByVal v As String) As String
         If (v Is Nothing OrElse v = "") Then
-            Return False
+            Return v
         End If
 
         v = v.Trim()
@@ -116,11 +116,12 @@ Public Class RegexClass
         If v Is Nothing OrElse v = "" Then
             Return -1
         End If
-        ' "\W" strips every character that is not a letter, digit or underscore, so "(3)" becomes
-        ' "3" and returns 3.
-        Dim reg As New Regex("\W")
+        ' The pattern strips every character that is not a letter, digit, underscore, "+", "-" or
+        ' "~", so "(3)" becomes "3" and returns 3, and "(3+)" becomes "3+" and returns 4.
+        ' IsNumeric takes a trailing sign, so a "+" or "-" is looked for first.
+        Dim reg As New Regex("[^\w+\-~]")
         Dim str1 As String = reg.Replace(v, "").Trim
-        If IsNumeric(str1) Then
+        If IsNumeric(str1) AndAlso Not str1.Contains("+") AndAlso Not str1.Contains("-") Then
             Return CInt(str1)
         Else
             If str1.Length = 1 Then Return -1
@@ -386,7 +387,7 @@ Public Class RegexClass
         If floorNum.Contains("^") Then
             Dim arrFloor As String() = floorNum.Split("^")
             If arrFloor.Length = 2 Then
-                Dim strFloorId As String = arrFloor(0) & "_" & arrFloor(1)
+                Dim strFloorId As String = arrFloor(0) & arrFloor(1)
                 Integer.TryParse(strFloorId, reInterFloor)
             End If
         End If
@@ -547,7 +548,7 @@ Public Class RegexClass
         End If
         Dim strName As String = Regex.Match(value, "{Q_;(?<text>.*?)}").Value
         If strName <> "" Then
-            value = value.Replace("{Q_;" & strName & "}", "")
+            value = value.Replace(strName, "")
         End If
         If Regex.IsMatch(value, "\+ ?\d+.\d") Then
             ' Assigning the match to a Char keeps only its first character, the "+". IndexOf then
