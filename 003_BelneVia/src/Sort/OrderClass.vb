@@ -331,8 +331,10 @@ Public Class OrderClass
                 End If
                 If IsMaxPt(p1, p2) Then
                     Return 1
-                Else
+                ElseIf IsMaxPt(p2, p1) Then
                     Return -1
+                Else
+                    Return 0
                 End If
             End If
         End Function
