@@ -311,6 +311,7 @@ Namespace Sort
             If isXnume AndAlso isYnume Then
                 Integer.TryParse(x.Key, 0)
                 If CInt(x.Key) > CInt(y.Key) Then Return 1
+                If CInt(x.Key) = CInt(y.Key) Then Return String.CompareOrdinal(x.Key, y.Key)
                 Return -1
             ElseIf Not isXnume AndAlso isYnume Then
                 Return 1
@@ -333,7 +334,7 @@ Namespace Sort
         End Function
         Public Overrides Function GetProperties(ByVal context As ITypeDescriptorContext, ByVal value As Object, ByVal attributes As Attribute()) As PropertyDescriptorCollection
             Dim pdc As PropertyDescriptorCollection
-            pdc = TypeDescriptor.GetProperties(New PropertyOrderAttribute(5), attributes)
+            pdc = TypeDescriptor.GetProperties(value, attributes)
             Dim orderedProperties As New List(Of PropertyDescriptor)
             For Each pd As PropertyDescriptor In pdc
                 orderedProperties.Add(pd)
