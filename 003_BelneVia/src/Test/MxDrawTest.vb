@@ -42,8 +42,12 @@ Namespace Test
             Return mCadObj.DrawEntity(pEnt)
         End Function
         Public Sub ShowDialog()
-            ' Modal; this returns only when the form is closed.
-            mForm.ShowDialog()
+            ' Modal; this returns only when the form is closed, and the form is then released.
+            Try
+                mForm.ShowDialog()
+            Finally
+                mForm.Dispose()
+            End Try
         End Sub
 
     End Class
