@@ -62,9 +62,10 @@ Public Class TextUtil
     End Function
 
     Public Shared Function GetExtensionSign(fullName As String, name As String) As String
-        ' Returns name for any non-empty fullName. An empty fullName throws, because
-        ' String.Replace rejects an empty search string.
-        Return fullName.Replace(fullName, name)
+        ' Returns what is left of fullName once name is taken out of it.
+        ' An empty name leaves fullName as it is, because String.Replace rejects an empty search string.
+        If String.IsNullOrEmpty(name) Then Return fullName
+        Return fullName.Replace(name, String.Empty)
     End Function
 
 
