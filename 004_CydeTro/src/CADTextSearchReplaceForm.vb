@@ -40,7 +40,7 @@ Public Class CADTextSearchReplaceForm
     'MxCAd控件
     Private MxCadObj As AxMxDrawXLib.AxMxDrawX
     '定义正则表达式中需要转义的字符
-    Private Shared ReadOnly hashRgxChar As New HashSet(Of Char) From {"*"c, "\"c, "["c, "]"c, "("c, ")"c, "^"c, "$"c, "+"c, "?"c, "."c, "|"c}
+    Private Shared ReadOnly hashRgxChar As New HashSet(Of Char) From {"*"c, "\"c, "["c, "]"c, "("c, ")"c, "{"c, "^"c, "$"c, "+"c, "?"c, "."c, "|"c}
 
 
     Public Sub New()
@@ -240,6 +240,11 @@ Public Class CADTextSearchReplaceForm
 
         ' Removed so that stepping and "replace all" no longer visit it.
         lisFindEntities.Remove(replacedEntity)
+        If curSelectEntityNumber >= lisFindEntities.Count Then
+            btnReplaceOne.Enabled = False
+            btnFindNext.Enabled = False
+            btnFindLast.Enabled = lisFindEntities.Count > 0
+        End If
         MxCadObj.UpdateDisplay()
 
     End Sub
@@ -360,14 +365,14 @@ Public Class CADTextSearchReplaceForm
 
 
     ''' <summary>
-    ''' Full-word mode compares the whole string with "=", so it is case-sensitive whatever
-    ''' isCaseSensitive says. Example: "AB" matches only text that is exactly "AB", not "ab" and not
-    ''' "AB 1". The other modes match a substring, using LCase on both sides when case is ignored.
+    ''' Full-word mode compares the whole string with "=", using LCase on both sides when case is
+    ''' ignored. Example: "AB" matches only text that is exactly "AB" (or "ab" when case is ignored),
+    ''' not "AB 1". The other modes match a substring, using LCase on both sides when case is ignored.
     ''' </summary>
     Private Shared Function IsMatch(inputText As String, stringText As String, isFullWordMatch As Boolean, isCaseSensitive As Boolean) As Boolean
         '全字匹配
         If isFullWordMatch Then
-            If stringText = inputText Then
+            If stringText = inputText OrElse (Not isCaseSensitive AndAlso LCase(stringText) = LCase(inputText)) Then
                 Return True
             End If
         Else '非全字匹配
@@ -387,15 +392,18 @@ Public Class CADTextSearchReplaceForm
 
 
     ''' <summary>
-    ''' Builds a character class from the escaped find text in lower and upper case plus "|".
-    ''' Example: "ab" gives "[ab|AB]", which matches any single one of a, b, A, B or |. Each pass
-    ''' replaces the first such character with txtReplaceText.Text.
+    ''' Builds a pattern from the escaped find text, ignoring case unless caseSensitive is set.
+    ''' Example: "ab" matches the whole run "ab" (or "AB" when case is ignored). A single pass
+    ''' replaces every such run with txtReplaceText.Text. An empty find text changes nothing.
     ''' </summary>
     Public Sub ReplaceTextEntity(findText As String, replaceText As String, textEntities As MxDrawXLib.MxDrawEntity)
 
+        If String.IsNullOrEmpty(findText) Then
+            Return
+        End If
         Dim newMatchString As String = Nothing
 
-        ' Class metacharacters are escaped first so they are read literally inside the brackets.
+        ' Metacharacters are escaped first so they are read literally in the pattern.
         ' Example: "a.b" becomes "a\.b".
         For Each rgxChar As Char In findText.ToCharArray
             If hashRgxChar.Contains(rgxChar) Then
@@ -407,20 +415,18 @@ Public Class CADTextSearchReplaceForm
         Dim replacedString As String = newMatchString.ToUpper
         Dim replacingString As String = newMatchString.ToLower
 
-        Dim matchRgx As New Regex("[" & replacingString & "|" & replacedString & "]")
+        Dim matchRgx As New Regex(newMatchString, If(caseSensitive, RegexOptions.None, RegexOptions.IgnoreCase))
         If TypeOf textEntities Is MxDrawXLib.MxDrawText Then
 
             Dim textEntity As MxDrawXLib.MxDrawText = CType(textEntities, MxDrawXLib.MxDrawText)
             Dim textContent = textEntity.TextString
             While True
                 Dim oldTextContent As String = textContent
-                If Regex.IsMatch(textContent, "[" & replacingString & "|" & replacedString & "]") Then
-                    textContent = matchRgx.Replace(textContent, txtReplaceText.Text, 1) '此处1代表替换1次
-                    ' The loop stops once no character matches, or once a pass leaves the text
-                    ' unchanged.
-                    If oldTextContent = textContent Then
-                        Exit While
-                    End If
+                If matchRgx.IsMatch(textContent) Then
+                    textContent = matchRgx.Replace(textContent, txtReplaceText.Text) '替换全部匹配
+                    ' The loop stops once nothing matches, or after the single pass that replaced
+                    ' every match.
+                    Exit While
                 Else
                     Exit While
                 End If
@@ -432,11 +438,9 @@ Public Class CADTextSearchReplaceForm
             Dim textContent = textEntity.Contents
             While True
                 Dim oldTextContent As String = textContent
-                If Regex.IsMatch(textContent, "[" & replacingString & "|" & replacedString & "]") Then
-                    textContent = matchRgx.Replace(textContent, txtReplaceText.Text, 1) '此处1代表替换1次
-                    If oldTextContent = textContent Then
-                        Exit While
-                    End If
+                If matchRgx.IsMatch(textContent) Then
+                    textContent = matchRgx.Replace(textContent, txtReplaceText.Text) '替换全部匹配
+                    Exit While
                 Else
                     Exit While
                 End If
