@@ -382,6 +382,7 @@ Public Class EntityTransform
             If entType.Equals("电缆") Then
                 resultGis = gis.Where(Function(e)
                                           Return e.Layer.StartsWith("LV" & CurrentLevelNum) _
+                                              AndAlso Not (e.Layer.Length > ("LV" & CurrentLevelNum).Length AndAlso Char.IsDigit(e.Layer(("LV" & CurrentLevelNum).Length))) _
                                               AndAlso Not e.Layer = copyEnt.Layer _
                                               AndAlso Not e.Layer = "电缆"
                                       End Function)
@@ -414,6 +415,7 @@ Public Class EntityTransform
     ''' <param name="startPt">起始点</param>
     ''' <param name="endPt">终点</param>
     Private Shared Sub GetIntersectEndPt(ByVal axisLine As MxDrawLine, ByRef startPt As MxDrawPoint, ByRef endPt As MxDrawPoint)
+        Dim isFirst As Boolean = True
         For Each item As KeyValuePair(Of String, MxDrawLine) In m_DicAxis
             ' The axis itself is skipped. Only the axis line is extended when intersecting, so
             ' other axes count only where they actually reach it.
@@ -422,12 +424,13 @@ Public Class EntityTransform
             If intersectPts Is Nothing OrElse intersectPts.Count <= 0 Then Continue For
             ' Among all intersections with the other axes, startPt keeps the one with the highest
             ' Y and endPt the one with the lowest Y. Together they span the axis across the grid.
-            If startPt Is Nothing OrElse startPt.Y < intersectPts.Item(0).Y Then
+            If isFirst OrElse startPt Is Nothing OrElse startPt.Y < intersectPts.Item(0).Y Then
                 startPt = intersectPts.Item(0)
             End If
-            If endPt Is Nothing OrElse endPt.Y > intersectPts.Item(0).Y Then
+            If isFirst OrElse endPt Is Nothing OrElse endPt.Y > intersectPts.Item(0).Y Then
                 endPt = intersectPts.Item(0)
             End If
+            isFirst = False
         Next
     End Sub
 
