@@ -83,13 +83,13 @@ Public Class TextResultFrm
     Private Sub TextResultFrm_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         ' Each temporary entity is erased in its own Try, so one failure does not stop the rest
         ' from being removed.
-        For Each Entity In pForm.lisBlockExplodeEntities
-            Try
-                Entity.Erase()
-            Catch
-            End Try
-        Next
         If pForm IsNot Nothing Then
+            For Each Entity In pForm.lisBlockExplodeEntities
+                Try
+                    Entity.Erase()
+                Catch
+                End Try
+            Next
             pForm.Visible = True
         End If
 
