@@ -9,13 +9,17 @@ Public Class DoubleProgress
         ' rather than shared.
         Close()
         mProgressData = New ProgressData(form, GetType(DoubleProgressForm))
-        Dim thread As New Threading.Thread(AddressOf ProgressThread)
+        Dim data As ProgressData = mProgressData
+        Dim thread As New Threading.Thread(Sub() ProgressLoop(data))
         thread.Start()
     End Sub
     Private Shared Sub ProgressThread()
+        ProgressLoop(mProgressData)
+    End Sub
+    Private Shared Sub ProgressLoop(data As ProgressData)
         ' Sends the elapsed time about every 100 ms until Close clears IsRun.
-        Do While mProgressData.IsRun
-            mProgressData.mSplashScreenManager.SendCommand(DoubleProgressForm.SplashScreenCommand.Time, mProgressData.GetTimeStr())
+        Do While data.IsRun
+            data.mSplashScreenManager.SendCommand(DoubleProgressForm.SplashScreenCommand.Time, data.GetTimeStr())
             Threading.Thread.Sleep(100)
             System.Windows.Forms.Application.DoEvents()
         Loop
