@@ -6,14 +6,20 @@ Public Class SingleProgress
 
     Public Shared Sub Start(form As Form)
         Close()
-        mProgressData = New ProgressData(form, GetType(SingleProgressForm))
-        Dim worker = New Thread(AddressOf ProgressThread)
+        If mProgressData IsNot Nothing Then mProgressData.IsRun = False
+        Dim data = New ProgressData(form, GetType(SingleProgressForm))
+        mProgressData = data
+        Dim worker = New Thread(Sub() ProgressLoop(data))
         worker.Start()
     End Sub
 
     Private Shared Sub ProgressThread()
-        While mProgressData.IsRun
-            mProgressData.mSplashScreenManager.SendCommand(SingleProgressForm.SplashScreenCommand.Time, mProgressData.GetTimeStr())
+        ProgressLoop(mProgressData)
+    End Sub
+
+    Private Shared Sub ProgressLoop(data As ProgressData)
+        While data.IsRun
+            data.mSplashScreenManager.SendCommand(SingleProgressForm.SplashScreenCommand.Time, data.GetTimeStr())
             Thread.Sleep(100)
             Application.DoEvents()
         End While
