@@ -11,7 +11,7 @@ Public Class GuidanceTool
     Public Sub SetInfo(ByVal info As String)
         ' A Nothing message leaves the current caption unchanged.
         If info Is Nothing Then Return
-        info = info.Replace("/n/r", "")
+        info = info.Replace(vbCr, "").Replace(vbLf, "")
         mBarLable.Caption = info
 
     End Sub
