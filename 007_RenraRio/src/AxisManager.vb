@@ -161,7 +161,7 @@ Public Class AxisManager
                     If RaldaZa.MxBase.MxMath.GeometryMath.IsSameOrInverseAngle(line1.Angle, line2.Angle, 1) Then
                         Continue For
                     End If
-                    Dim key1 = itemLine2.DisPlayName
+                    Dim key1 = If(IsFilterAxisDimText, FillterAxisDimText(itemLine2.DisPlayName), itemLine2.DisPlayName)
                     If Not orignAxisDimCol.ContainsKey(key1) Then
                         Continue For
                     End If
