@@ -72,8 +72,9 @@ Class CutomMgr
     Protected Overrides Function DecompressStream(compressedFile As IO.Stream) As Dictionary(Of String, IO.Stream)
         Dim ret As New Dictionary(Of String, IO.Stream)
         compressedFile.Position = 0
-        ' leaveOpen is True, so compressedFile stays open when the archive is released.
-        Dim Archive As New ZipArchive(compressedFile, ZipArchiveMode.Update, True)
+        ' leaveOpen is True, so compressedFile stays open when the archive is released. Read mode,
+        ' because releasing an archive opened for update writes it back into compressedFile.
+        Using Archive As New ZipArchive(compressedFile, ZipArchiveMode.Read, True)
         For Each itemArchive As ZipArchiveEntry In Archive.Entries
             Dim Key As String = itemArchive.FullName
             ' GetCompressedStream writes every entry under "project\". The prefix is removed here,
@@ -82,14 +83,16 @@ Class CutomMgr
                 Key = Key.Replace("project\", "")
             End If
 
-            Dim FileStream = itemArchive.Open()
             ' Each entry is copied into memory and rewound to position 0 before it is registered.
             Dim MemoryStream = New IO.MemoryStream
-            FileStream.CopyTo(MemoryStream)
+            Using FileStream = itemArchive.Open()
+                FileStream.CopyTo(MemoryStream)
+            End Using
 
             MemoryStream.Position = 0
             AddCustomFile(Key, MemoryStream, True)
         Next
+        End Using
 
         ' This dictionary stays empty. The entries are registered through AddCustomFile instead.
         Return ret
