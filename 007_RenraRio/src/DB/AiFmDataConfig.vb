@@ -981,8 +981,8 @@ Public Class AiFmDataConfig
                     Else
                         ' These patterns test whether NumDisplay starts with an optional sign run
                         ' followed by digits.
-                        Dim xMatch As Match = Regex.Match(xFloor.NumDisplay, "^[+-]*\d+")
-                        Dim yMatch As Match = Regex.Match(yFloor.NumDisplay, "^[+-]*\d+")
+                        Dim xMatch As Match = Regex.Match(xFloor.NumDisplay, "^(?<m1>[+-]*\d+)\D*(?<m2>\d*)")
+                        Dim yMatch As Match = Regex.Match(yFloor.NumDisplay, "^(?<m1>[+-]*\d+)\D*(?<m2>\d*)")
                         If xMatch.Success = False AndAlso yMatch.Success = False Then
                             If IsNumeric(xFloor.NumDisplay) AndAlso IsNumeric(yFloor.NumDisplay) Then
                                 If CInt(xFloor.NumDisplay) > CInt(yFloor.NumDisplay) Then
@@ -993,11 +993,11 @@ Public Class AiFmDataConfig
                                     Return 0
                                 End If
                             ElseIf IsNumeric(xFloor.NumDisplay) = False AndAlso IsNumeric(yFloor.NumDisplay) Then
-                                Return 0
+                                Return -1
                             ElseIf IsNumeric(xFloor.NumDisplay) Then
                                 Return 1
                             Else
-                                Return -1
+                                Return 0
                             End If
                         ElseIf xMatch.Success AndAlso yMatch.Success Then
                             Dim xInt1 = CInt(xMatch.Groups("m1").Value)
@@ -1007,8 +1007,8 @@ Public Class AiFmDataConfig
                             ElseIf xInt1 < yInt1 Then
                                 Return -1
                             Else
-                                Dim xInt2 = CInt(xMatch.Groups("m2").Value)
-                                Dim yInt2 = CInt(yMatch.Groups("m2").Value)
+                                Dim xInt2 = Val(xMatch.Groups("m2").Value)
+                                Dim yInt2 = Val(yMatch.Groups("m2").Value)
                                 If xInt2 > yInt2 Then
                                     Return 1
                                 ElseIf xInt2 < yInt2 Then
