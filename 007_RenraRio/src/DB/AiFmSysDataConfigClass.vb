@@ -228,7 +228,8 @@ Namespace DB
                             End If
                         Else
                             strFloor &= "," & sameStr(i)
-                            If CInt(sameStr(i)) < m_DbM.FloorManager.BottomFloor.Num OrElse CInt(sameStr(i)) > m_DbM.FloorManager.TopSecondFloor.Num Then
+                            Dim floorNum As Integer
+                            If Integer.TryParse(sameStr(i), floorNum) AndAlso (floorNum < m_DbM.FloorManager.BottomFloor.Num OrElse floorNum > m_DbM.FloorManager.TopSecondFloor.Num) Then
                                 signFalse = 1
                             End If
                         End If
@@ -499,7 +500,7 @@ Namespace DB
             ElseIf Regex.IsMatch(strFloor, "(((地上)(\s?)(\S+)?)?(老)?(有)?(7|八)(.+)?((层及以上)|(层以上)|(层到)\s?(阁楼|庑殿|塔楼|歇山|道楼)?))") Then
                 strFloor = Regex.Replace(strFloor, "(层及以上|层以上)\s?(阁楼|庑殿|塔楼|歇山|道楼)?", "层")
             ElseIf Regex.IsMatch(strFloor, "(((地上)(\s?)(\S+)?)?(老)?(有)?(\d+)(.+)?((层及以上)|(层到)\s?(阁楼|庑殿|塔楼|歇山|道楼)?))") Then
-                strFloor = Regex.Replace(strFloor, "(((地上)(\s?)(\S+)?)?(老)?(有)?(\d+)(.+)?((层及以上)|(层到)\s?(阁楼|庑殿|塔楼|歇山|道楼)?))", "层")
+                strFloor = Regex.Replace(strFloor, "(层及以上|层到)\s?(阁楼|庑殿|塔楼|歇山|道楼)?", "层")
             End If
 
             ' These rewrites read the first and last dictionary keys, so they run only when the
@@ -804,14 +805,14 @@ Namespace DB
                 If reduce = False Then
                     For Each keepString In subData
                         If keepString = "0" Then
-                        ElseIf CInt(keepString) Mod 2 <> 0 Then
+                        ElseIf CInt(keepString) Mod 2 = 0 Then
                             resultFloor &= "," & keepString
                         End If
                     Next
                 Else
                     For Each keepString In subData
                         If keepString = "0" Then
-                        ElseIf CInt(keepString) Mod 2 <> 0 Then
+                        ElseIf CInt(keepString) Mod 2 = 0 Then
                             resultFloor &= "," & keepString
                         End If
                     Next
