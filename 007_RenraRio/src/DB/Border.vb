@@ -134,11 +134,11 @@ Public Class Border
                             Return 0
                         End If
                     ElseIf Not IsNumeric(x.NumDisplay) AndAlso IsNumeric(y.NumDisplay) Then
-                        Return 0
+                        Return -1
                     ElseIf IsNumeric(x.NumDisplay) Then
                         Return 1
                     Else
-                        Return -1
+                        Return 0
                     End If
                 ElseIf m1.Success AndAlso m2.Success Then
                     Dim num1 As Integer = CInt(m1.Groups("num1").Value)
@@ -148,8 +148,8 @@ Public Class Border
                     ElseIf num1 < num2 Then
                         Return -1
                     Else
-                        Dim num3 As Integer = CInt(m1.Groups("num2").Value)
-                        Dim num4 As Integer = CInt(m2.Groups("num2").Value)
+                        Dim num3 As Integer = String.CompareOrdinal(x.NumDisplay, y.NumDisplay)
+                        Dim num4 As Integer = 0
                         If num3 > num4 Then
                             Return 1
                         ElseIf num3 < num4 Then
