@@ -263,9 +263,9 @@ Namespace DB
         Clolumn_TextGetDimline = 2
         Clolumn_ClearDimline_MinDist = 3
         Clolumn_ClearDimline_MaxPointNum = 4
-        Clolumn_ClearDimline_MinPointNum = 4
-        Clolumn_ClearEage_MinPointNum = 4
-        Clolumn_SplitGroup_Dist = 4
+        Clolumn_ClearDimline_MinPointNum = 5
+        Clolumn_ClearEage_MinPointNum = 6
+        Clolumn_SplitGroup_Dist = 7
     End Enum
 
 End Namespace
