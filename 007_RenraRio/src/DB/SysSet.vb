@@ -349,11 +349,11 @@ Namespace DB
                 End If
             Next
             value = value.Trim
-            ' Only the first RebarString2 entry found anywhere in the trimmed text is applied, and
-            ' it replaces all occurrences of its OriStr.
+            ' Only the first RebarString2 entry that begins the trimmed text is applied, and it
+            ' replaces only that leading OriStr.
             For Each item In RebarString2Item
-                If value.Contains(item.OriStr) Then
-                    value = value.Replace(item.OriStr, item.ChangeStr)
+                If value.StartsWith(item.OriStr, StringComparison.Ordinal) Then
+                    value = item.ChangeStr & value.Substring(item.OriStr.Length)
                     Exit For
                 End If
             Next
