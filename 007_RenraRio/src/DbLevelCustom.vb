@@ -58,8 +58,12 @@ Public Class DbLevelCustom
         Dim isTopLevelInter As Boolean = False
         Dim isBottomLevelInter As Boolean = False
         ' Comparisons are strict, so elements that only touch at a shared level do not count.
-        ' Only the base's top or bottom lying inside the judged range counts. For example,
-        ' base 0..6 against judged 2..4 returns False.
+        ' The base's top or bottom lying inside the judged range counts, and so does a base
+        ' range that contains the judged range. For example, base 0..6 against judged 2..4
+        ' returns True.
+        If mTopLevel >= jdgFTL AndAlso mBottomLevel <= jdgFBL AndAlso jdgFTL > jdgFBL Then
+            isTopLevelInter = True
+        End If
         If mTopLevel < jdgFTL AndAlso mTopLevel > jdgFBL Then
             isTopLevelInter = True
         End If
@@ -90,6 +94,9 @@ Public Class DbLevelCustom
         Dim isBottomLevelInter As Boolean = False
         ' This applies the same strict rule as the overload that takes two instances, with the
         ' base levels given directly.
+        If mTopLevel >= jdgFTL AndAlso mBottomLevel <= jdgFBL AndAlso jdgFTL > jdgFBL Then
+            isTopLevelInter = True
+        End If
         If mTopLevel < jdgFTL AndAlso mTopLevel > jdgFBL Then
             isTopLevelInter = True
         End If
