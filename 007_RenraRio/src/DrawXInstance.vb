@@ -322,7 +322,7 @@ Public Class DrawXInstance
             mat3d.PreMultBy(matMirror)
         End If
         '设置旋转
-        If dAng > 0 Then
+        If dAng <> 0 Then
             Dim pMxDrawMatrix3d = XComponentParam.CreateDefultMatrix()
             Dim pMxDrawVector3d = New MxDrawVector3d()
             pMxDrawVector3d.z = 1
