@@ -136,8 +136,8 @@ Public Class DrawingRegion
                 Return -1
             Else
                 '名称比较,只针对一种情况:x.Level = y.Level
-                Dim mX = Text.RegularExpressions.Regex.Match(x.NumDisplay, "^((-?[0-9]+)层)?[A-Z]*$")
-                Dim mY = Text.RegularExpressions.Regex.Match(y.NumDisplay, "^((-?[0-9]+)层)?[A-Z]*$")
+                Dim mX = Text.RegularExpressions.Regex.Match(x.NumDisplay, "^((?<Number>-?[0-9]+)层)?[A-Z]*$")
+                Dim mY = Text.RegularExpressions.Regex.Match(y.NumDisplay, "^((?<Number>-?[0-9]+)层)?[A-Z]*$")
                 If Not mX.Success AndAlso Not mY.Success Then
                     '都不符合
                     If IsNumeric(x.NumDisplay) AndAlso IsNumeric(y.NumDisplay) Then
@@ -149,23 +149,23 @@ Public Class DrawingRegion
                             Return 0
                         End If
                     ElseIf Not IsNumeric(x.NumDisplay) AndAlso IsNumeric(y.NumDisplay) Then
-                        Return 0
+                        Return -1
                     ElseIf IsNumeric(x.NumDisplay) Then
                         Return 1
                     Else
-                        Return -1
+                        Return 0
                     End If
                 ElseIf mX.Success AndAlso mY.Success Then
                     '都符合
-                    Dim numX As Integer = mX.Groups("Number").Value
-                    Dim numY As Integer = mY.Groups("Number").Value
+                    Dim numX As Integer = Val(mX.Groups("Number").Value)
+                    Dim numY As Integer = Val(mY.Groups("Number").Value)
                     If numX > numY Then
                         Return 1
                     ElseIf numX < numY Then
                         Return -1
                     Else
-                        Dim s1X As Integer = mX.Groups("SuffixNumber").Value
-                        Dim s1Y As Integer = mY.Groups("SuffixNumber").Value
+                        Dim s1X As Integer = Val(mX.Groups("SuffixNumber").Value)
+                        Dim s1Y As Integer = Val(mY.Groups("SuffixNumber").Value)
                         If s1X > s1Y Then
                             Return 1
                         ElseIf s1X < s1Y Then
@@ -181,7 +181,7 @@ Public Class DrawingRegion
                     ' 3层PH comes after 3.
                     If IsNumeric(y.NumDisplay) Then
                         '主要是加入PH的情况
-                        Dim numX As Integer = mX.Groups("Number").Value
+                        Dim numX As Integer = Val(mX.Groups("Number").Value)
                         If numX > CInt(y.NumDisplay) Then
                             Return 1
                         ElseIf numX < CInt(y.NumDisplay) Then
@@ -196,7 +196,7 @@ Public Class DrawingRegion
                 Else
                     If IsNumeric(x.NumDisplay) Then
                         '主要是加入PH的情况
-                        Dim numY As Integer = mY.Groups("Number").Value
+                        Dim numY As Integer = Val(mY.Groups("Number").Value)
                         If numY > CInt(x.NumDisplay) Then
                             Return -1
                         ElseIf numY < CInt(x.NumDisplay) Then
