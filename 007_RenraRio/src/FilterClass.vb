@@ -39,10 +39,10 @@ Public Class FilterClass
     ''' second Add for an existing type is ignored, so the first filter stays.
     ''' </summary>
     Public Sub Add(pType As String, filter As String)
-        If (String.IsNullOrWhiteSpace(filter)) Then
+        If (String.IsNullOrWhiteSpace(filter?.Trim(","c))) Then
             Exit Sub
         End If
-        filter = filter.Replace(",", "|")
+        filter = filter.Trim(","c).Replace(",", "|")
         If (mDicSign.ContainsKey(pType)) Then
             Exit Sub
         End If
