@@ -117,8 +117,9 @@ Public Class FloorManager
 
 
             For Each floor As FloorLevel In upfloors
-                ' Floor -1 moves one step further so the shifted numbers skip 0.
-                If floor.Num = -1 Then
+                ' Negative floors that would land on 0 or above move one step further so the
+                ' shifted numbers skip 0.
+                If floor.Num < 0 AndAlso floor.Num >= -sameNum Then
                     floor.Num += (sameNum + 1)
                 Else
                     floor.Num += sameNum
@@ -421,6 +422,7 @@ Public Class FloorManager
     Private Sub RemoveFromFloorList(floorLevel As FloorLevel)
         _floorList.Remove(floorLevel)
         RemoveHandler floorLevel.FloorLevel_HeightValueChanged, AddressOf FloorLevel_HeightValueChanged
+        RemoveHandler floorLevel.FloorLevel_LevelValueChanged, AddressOf FloorLevel_LevelValueChanged
     End Sub
 
     Public Function CheckData(ByRef errMsg As String) As Boolean
