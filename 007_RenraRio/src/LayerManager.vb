@@ -186,11 +186,11 @@ Public Class LayerManager
             Dim layerRecord As MxDrawLayerTableRecord = iter.GetRecord()
             Dim layerName As String = layerRecord.Name
 
-            ' Names without "_" are treated as component layers and all of them are unlocked.
-            ' Names with "_" are matched to a region by the text before the first underscore.
-            If Not layerName.Contains("_") Then
+            ' Names without "_", and the floor-0 stair layer, are treated as component layers and all of them are unlocked.
+            ' Names with "_" are matched to a region by the text after the first underscore.
+            If Not layerName.Contains("_") OrElse layerName = "0层_楼梯坡道" Then
                 layerRecord.IsLocked = False
-                If (layerName.Contains(PubLayer.CptLayer)) Then
+                If (layerName.Contains(PubLayer.CptLayer) OrElse layerName = "0层_楼梯坡道") Then
                     ' A component layer whose name has no digits counts as floor 0. It is turned
                     ' on but kept out of mCptLayerDic, so the per-floor and bulk visibility calls
                     ' never touch it.
@@ -206,7 +206,7 @@ Public Class LayerManager
 
             ElseIf (layerName.Contains("_")) Then
                 Dim layerInfo = layerName.Split("_"c)
-                Dim key = layerInfo(0)
+                Dim key = "_" & layerInfo(1)
 
                 If Not mGroupLayerDic.ContainsKey(key) Then
                     iter.Step(True, True)
@@ -216,7 +216,7 @@ Public Class LayerManager
                 Dim layerData = mGroupLayerDic(key)
                 layerData.AddLayer(layerRecord)
 
-                ' 第一个_前面的是ID。
+                ' 第一个_后面的是ID。
             End If
             iter.Step(True, True)
         End While
@@ -317,8 +317,8 @@ Public Class LayerManager
 
         '先将所有构建图层遍历一遍。
         For Each item In mCptLayerDic
-            '隐藏的图层才需要判断。
-            If (item.Value.IsOff = False) Then
+            '可见的图层才需要判断。
+            If (item.Value.IsOff = True) Then
                 Continue For
             End If
 
@@ -522,9 +522,9 @@ Public Class LayerManager
                 Continue While
             End If
             '分组的id 和当前id相同，则显示该图层。
-            If layerRecord.Name.Contains(selfEqual) Then
-                ' Every other layer whose name contains "_" plus the id is shown, and all the rest
-                ' are hidden.
+            If Regex.IsMatch(layerRecord.Name, selfEqual & "(?!\d)") Then
+                ' Every other layer whose name has "_" plus the id, not followed by another digit,
+                ' is shown, and all the rest are hidden.
                 layerRecord.IsOff = False
             Else
                 layerRecord.IsOff = True
@@ -541,6 +541,8 @@ Public Class LayerManager
     ''' </summary>
     Public Shared Function DeleteEntitys(ByVal cadObj As AxMxDrawXLib.AxMxDrawX, ByVal id As Int64) As Boolean
         Dim layers As String = LayerOperate.GetLayersByPrifix(cadObj, "_" & id)
+        ' Only names where the id is not followed by another digit, so id 4 leaves the layers of 42.
+        If layers IsNot Nothing Then layers = String.Join(",", layers.Split(","c).Where(Function(n) Regex.IsMatch(n, "_" & id & "(?!\d)")))
         ' Entities are erased first so their layers are empty when IsUselessLayer is checked
         ' below.
         DeleteEntitysByLayers(cadObj, layers)
@@ -553,7 +555,7 @@ Public Class LayerManager
         While Not (iter.Done)
             Dim layerRecord As MxDrawLayerTableRecord = iter.GetRecord()
 
-            If layerRecord.Name.Contains(contain) Then
+            If Regex.IsMatch(layerRecord.Name, contain & "(?!\d)") Then
                 If MxCustomMethod.IsUselessLayer(cadObj, layerRecord.Name) Then
                     layerRecord.Erase()
                 End If
