@@ -7,9 +7,10 @@ Public Class ModelOperation
     ''' <param name="pGjColorItem"></param>
     Public Shared Sub RefreshColor(dbm As DbManager, pGjColorItem As DB.GjColorItem)
         For Each item In dbm.LayerManage.CptLayerDic
-            ' This is a substring match, so a colour item named "L" also recolours layers keyed
-            ' "KL1" or "LL2".
-            If item.Key.Contains(pGjColorItem.Name) Then
+            ' A layer key is the component layer prefix, the floor number and the code name, so the
+            ' code name must end the key right after the floor digits: a colour item named "L"
+            ' recolours "MxCAD_Instance_3L" but not "MxCAD_Instance_3KL" or "MxCAD_Instance_3LL".
+            If Text.RegularExpressions.Regex.IsMatch(item.Key, "\d" & Text.RegularExpressions.Regex.Escape(pGjColorItem.Name) & "$") Then
                 item.Value.SetColor(pGjColorItem.GetMxColor)
             End If
         Next
