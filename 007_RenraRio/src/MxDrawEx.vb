@@ -58,8 +58,10 @@ Public Class MxDrawEx
                     Dim tY As Integer = CInt(y(0).temStr)
                     If tX > tY Then
                         Return 1
-                    Else
+                    ElseIf tX < tY Then
                         Return -1
+                    Else
+                        Return 0
                     End If
                 Else
                     Return -1
@@ -74,8 +76,10 @@ Public Class MxDrawEx
                         If Text.RegularExpressions.Regex.IsMatch(y(0).temStr, LevelName.ChineseDou) Then
                             If LCase(x(0).temStr) > LCase(y(0).temStr) Then
                                 Return 1
-                            Else
+                            ElseIf LCase(x(0).temStr) < LCase(y(0).temStr) Then
                                 Return -1
+                            Else
+                                Return 0
                             End If
                         Else
                             Return -1
@@ -423,7 +427,7 @@ Public Class MxDrawEx
         sy = New XSymbleColunmCircle(CadObj, name, floor, r)
 
         CreateNewXSymbleEnd(sy, True)
-        sy.StructureType = "矩形柱"
+        sy.StructureType = "圆形柱"
         FilterClassUtil.GetColumnTypeFilter(True).Contains(name, sy.StructureType)
 
         Return sy
@@ -446,7 +450,7 @@ Public Class MxDrawEx
         sy = New XSymbleColunmSpecial(CadObj, name, floor, profile)
 
         CreateNewXSymbleEnd(sy, True)
-        sy.StructureType = "矩形柱"
+        sy.StructureType = "特殊柱"
         FilterClassUtil.GetColumnTypeFilter(True).Contains(name, sy.StructureType)
         Return sy
     End Function
@@ -1511,7 +1515,7 @@ Public Class MxDrawEx
         If component = FenreNexCommon.ComponentNameType.DljcType Then
             listGj = GetXSymbleOfType(FenreNexCommon.ComponentNameType.DljcType, currFloor)
             currParentID = 0
-            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, FenreNexCommon.ComponentNameType.DoorType, 3, Nothing))
+            list.Add(New GJListBdData.NewXSymbleOfType(currParentID, -1, FenreNexCommon.ComponentNameType.DljcType, 3, Nothing))
         ElseIf component = FenreNexCommon.ComponentNameType.JclType Then
             listGj = GetXSymbleOfType(FenreNexCommon.ComponentNameType.JclType, currFloor)
             currParentID = 1
