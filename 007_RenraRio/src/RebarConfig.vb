@@ -300,6 +300,7 @@ Public Class RebarConfig
                 Next
                 ' The symbol's own entry is added after its spans are walked, so any placeholders
                 ' it created come before it in the list.
+                Me._listBeamXsymbleRebar.RemoveAll(Function(ji) ji.RevitId = rebarData.RevitId AndAlso ji.pFloorNumDisplay = rebarData.pFloorNumDisplay)
                 Me._listBeamXsymbleRebar.Add(rebarData)
             Next
         End If
@@ -378,6 +379,7 @@ Public Class RebarConfig
                         rebarData.FBeamRebars.Add(bbrebar)
                     Next
                 End If
+                Me._listFBeamXsymbleRebar.RemoveAll(Function(ji) ji.RevitId = rebarData.RevitId AndAlso ji.pFloorNumDisplay = rebarData.pFloorNumDisplay)
                 Me._listFBeamXsymbleRebar.Add(rebarData)
             Next
         End If
