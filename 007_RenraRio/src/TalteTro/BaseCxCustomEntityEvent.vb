@@ -65,11 +65,17 @@ Friend MustInherit Class BaseCxCustomEntityEvent
         Dim plTemp As MxDrawPolyline = New MxDrawPolyline
         ' The loop runs along one offset, then back along the other in reverse, so its edges do
         ' not cross.
-        plTemp.AddVertexAt(pline1.GetPointAt(0), pline1.GetBulgeAt(0))
-        plTemp.AddVertexAt(pline1.GetPointAt(1), pline1.GetBulgeAt(1))
-        ' This edge runs backwards over segment 0 of the second offset. Reversing an arc flips the
-        ' sign of its bulge.
-        plTemp.AddVertexAt(pline2.GetPointAt(1), -pline2.GetBulgeAt(0))
+        Dim n1 As Integer = pline1.NumVerts
+        Dim n2 As Integer = pline2.NumVerts
+        For i As Integer = 0 To n1 - 2
+            plTemp.AddVertexAt(pline1.GetPointAt(i), pline1.GetBulgeAt(i))
+        Next
+        plTemp.AddVertexAt(pline1.GetPointAt(n1 - 1), 0)
+        ' These edges run backwards over the segments of the second offset. Reversing an arc flips
+        ' the sign of its bulge.
+        For j As Integer = n2 - 1 To 1 Step -1
+            plTemp.AddVertexAt(pline2.GetPointAt(j), -pline2.GetBulgeAt(j - 1))
+        Next
         ' The edge closing back to the first vertex is the straight end cap.
         plTemp.AddVertexAt(pline2.GetPointAt(0), 0)
         Return plTemp
