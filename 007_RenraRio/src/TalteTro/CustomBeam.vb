@@ -314,7 +314,7 @@ Namespace TalteTro
 
                 '取最边上的数据，
                 If listSame.Count = 1 Then
-                    profile = listSame(0).Location(False)
+                    profile = listSame(0).Location(True)
                 Else
 
                     Dim pt1 As MxDrawPoint = listSame(0).Location(True).GetStartPoint
