@@ -199,10 +199,11 @@ Namespace TalteTro
                 Dim maxLen = startPt.DistanceTo(endPt2)
                 Dim d = pt.DistanceTo(startPt)
                 Dim rate = d / maxLen
-                ' Mult scales the passed vector itself, so the caller's ver3d holds the scaled
-                ' value after this call.
-                ver3d.Mult(rate)
-                pt.Add(ver3d)
+                ' A scaled copy is used, so the caller's ver3d keeps its value after this call.
+                Dim shift As MxDrawXLib.MxDrawVector3d = New MxDrawXLib.MxDrawVector3dClass
+                shift.x = ver3d.x * rate
+                shift.y = ver3d.y * rate
+                pt.Add(shift)
             End If
 
 
@@ -319,7 +320,10 @@ Namespace TalteTro
             dataSets.AddPoint(symPt)
 
             Dim prf As MxDrawXLib.MxDrawPolyline = XComponentParam.GetProfileByPointComponet(Me.CadObj, cusE)
-            If prf Is Nothing Then Exit Sub
+            If prf Is Nothing Then
+                Marshal.ReleaseComObject(dataSets)
+                Exit Sub
+            End If
 
             For n As Integer = 0 To prf.NumVerts - 1
                 dataSets.AddPoint(prf.GetPointAt(n))
