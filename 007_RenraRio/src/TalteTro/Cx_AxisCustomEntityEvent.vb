@@ -168,13 +168,29 @@ Class Cx_AxisCustomEntityEvent
     ''' <param name="cus"></param>
     ''' <param name="e"></param>
     Public Overrides Sub CxCustom_transformBy(ByVal cus As MxDrawCustomEntity, e As _DMxDrawXEvents_CustomEntity_transformByEvent)
-        ' Only the two end points are transformed, and ANGLE1 is left as stored.
+        ' The two end points are transformed, and ANGLE1 changes sign only when the transform mirrors.
         Dim pt1 As MxDrawPoint = cus.GetPoint(BaseCxAxis.PT1)
         pt1.TransformBy(e.pMatXform)
         cus.SetPoint(BaseCxAxis.PT1, pt1)
         Dim pt2 As MxDrawPoint = cus.GetPoint(BaseCxAxis.PT2)
         pt2.TransformBy(e.pMatXform)
         cus.SetPoint(BaseCxAxis.PT2, pt2)
+        Dim ang As Double = cus.GetDouble(BaseCxAxis.ANGLE1)
+        If ang <> 0 Then
+            Dim o As MxDrawPoint = New MxDrawPointClass()
+            Dim ex As MxDrawPoint = New MxDrawPointClass()
+            Dim ey As MxDrawPoint = New MxDrawPointClass()
+            o.x = 0 : o.y = 0
+            ex.x = 1 : ex.y = 0
+            ey.x = 0 : ey.y = 1
+            o.TransformBy(e.pMatXform)
+            ex.TransformBy(e.pMatXform)
+            ey.TransformBy(e.pMatXform)
+            Dim cross As Double = (ex.x - o.x) * (ey.y - o.y) - (ex.y - o.y) * (ey.x - o.x)
+            If cross < 0 Then
+                cus.SetDouble(BaseCxAxis.ANGLE1, -ang)
+            End If
+        End If
     End Sub
 
     ''' <summary>
@@ -206,6 +222,7 @@ Class Cx_AxisCustomEntityEvent
         Next
         e.pOk = 1
         CadObj.SetEventRetEx(nResbuf)
+        Marshal.ReleaseComObject(nResbuf)
     End Sub
 
 End Class
