@@ -51,7 +51,17 @@ Namespace TalteTro
         Public Overrides Sub CxCustom_getGeomExtents(cus As MxDrawXLib.MxDrawCustomEntity, e As AxMxDrawXLib._DMxDrawXEvents_CustomEntity_getGeomExtentsEvent)
             Dim value1 As MxDrawPoint = cus.GetPoint("m_SpanStartPoint")
             Dim value2 As MxDrawPoint = cus.GetPoint("m_SpanEndPoint")
-            ' The extents are the box around the two span end points.
+            Dim dBug As Double = cus.GetDouble("m_SpanStartBulge")
+            If dBug <> 0.0 Then
+                Dim arc As MxDrawArc = GraphicConstruct.ConstructArc(PubModule.m_DbM.CptCadObj, value1, value2, dBug)
+                Dim abox As MxDrawPoints = FMMath.GetMaxBoundingBox(New List(Of MxDrawEntity) From {arc})
+                e.dMinX = abox.Item(0).x
+                e.dMinY = abox.Item(0).y
+                e.dMaxX = abox.Item(1).x
+                e.dMaxY = abox.Item(1).y
+                Return
+            End If
+            ' For a straight span the extents are the box around the two span end points.
             Dim cbox = New CxBox({value1, value2})
             e.dMinX = cbox.mMinPt.x
             e.dMinY = cbox.mMinPt.y
