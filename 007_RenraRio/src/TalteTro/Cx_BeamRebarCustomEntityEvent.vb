@@ -572,9 +572,11 @@ Namespace TalteTro
 
 
             '外包框矩形范围获取
-            If sTypeName = CxDefine.beamBL OrElse sTypeName = CxDefine.beamSL OrElse sTypeName = CxDefine.beamEE OrElse sTypeName = CxDefine.beamEELX Then
+            If sTypeName = CxDefine.beamHExtend OrElse sTypeName = CxDefine.beamBL OrElse sTypeName = CxDefine.beamSL OrElse sTypeName = CxDefine.beamEE OrElse sTypeName = CxDefine.beamEELX Then
                 ' Fills startPtBox and endPtBox through the ByRef minPt and maxPt.
                 DrawSpanRebar(xSpan, width, height, dOrientation, sTypeName, XInsBeam.ComponentType, startPtBox, endPtBox, isMirror)
+            ElseIf sTypeName = CxDefine.beamGJUp OrElse sTypeName = CxDefine.beamGJDown Then
+                DrawZZ(xSpan, sTypeName = CxDefine.beamGJDown, isMirror, startPtBox, endPtBox)
             ElseIf sTypeName = CxDefine.beamConstructRebar Then
                 '构件内钢筋
                 Dim XSymbleBeam As XSymbleBaseBeam = XInsBeam.GetXSymble
@@ -694,6 +696,12 @@ Namespace TalteTro
             Dim newStartPt As MxDrawPoint = GeometryMath.GetExtendPoint(startPt, endPt, -dLength)
 
             Select Case pRebarName
+                Case CxDefine.beamHExtend '上通长筋
+                    Dim midPt As MxDrawPoint = GeometryMath.GetCenterPoint(newStartPt, newEndPt)
+                    Dim textspan As MxDrawText = GraphicConstruct.ConstructText(pSpan.spanNumName, midPt, pTextRotation, 300)
+                    Dim textCenterPt As MxDrawPoint = GraphicParameter.GetTextCenterPt(textspan)
+                    textspan.Move(textCenterPt, midPt)
+                    textspan.GetBoundingBox(minPt, maxPt)
                 Case CxDefine.beamBL '标头
                     Dim listEntity As New List(Of MxDrawEntity)
                     If isMirror Then
@@ -1046,6 +1054,40 @@ Namespace TalteTro
             ' The hatch is drawn with transparency 180 so the beam underneath stays visible.
             GraphicEdit.SetHatchTransparency(hatch, 180)
             pDraw.DrawEntity(hatch)
+        End Sub
+
+        ''' <summary>
+        ''' 跃层梁上下阴影的外包范围，与绘制时的三角形一致
+        ''' </summary>
+        Private Sub DrawZZ(pSpan As XInstanceBaseBeamSpan, isEnd As Boolean, isMirror As Boolean, ByRef minPt As MxDrawPoint, ByRef maxPt As MxDrawPoint)
+            Dim startPt As MxDrawPoint = pSpan.StartPt
+            Dim endPt As MxDrawPoint = pSpan.EndPt
+            GetNewPointByZzCenter(pSpan, startPt, endPt)
+            Dim extendStartPt As MxDrawPoint
+            Dim extendEndPt As MxDrawPoint
+            If isEnd Then
+                extendEndPt = GeometryMath.GetExtendPoint(startPt, endPt, 400)
+                extendStartPt = GeometryMath.GetExtendPoint(startPt, endPt, -400)
+            Else
+                extendStartPt = GeometryMath.GetExtendPoint(endPt, startPt, 400)
+                extendEndPt = GeometryMath.GetExtendPoint(endPt, startPt, -400)
+            End If
+            Dim lstGJT As New List(Of MxDrawPoint)
+            If isMirror Then
+                Dim pts As MxDrawPoints = GeometryMath.GetLineBoundPoints(extendStartPt, extendEndPt, 300, 0, 400, 0) '获取矩形的四个点坐标
+                If pts Is Nothing OrElse Not (pts.Count = 4) Then Return
+                lstGJT.Add(pts.Item(3))
+                lstGJT.Add(pts.Item(2))
+                lstGJT.Add(GeometryMath.GetCenterPoint(pts.Item(0), pts.Item(1)))
+            Else
+                Dim pts As MxDrawPoints = GeometryMath.GetLineBoundPoints(extendStartPt, extendEndPt, 400, 0, 300, 0) '获取矩形的四个点坐标
+                If pts Is Nothing OrElse Not (pts.Count = 4) Then Return
+                lstGJT.Add(pts.Item(0))
+                lstGJT.Add(pts.Item(1))
+                lstGJT.Add(GeometryMath.GetCenterPoint(pts.Item(2), pts.Item(3)))
+            End If
+            Dim polyPL As MxDrawPolyline = PolylineUtil.NewPolyline(lstGJT.ToArray, True)
+            polyPL.GetBoundingBox(minPt, maxPt)
         End Sub
 
         ''' <summary>
