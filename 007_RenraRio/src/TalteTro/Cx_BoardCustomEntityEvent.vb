@@ -35,7 +35,7 @@ Partial Friend Class Cx_BoardCustomEntityEvent
             polyline.AddVertexAt(cusDrawEntity.GetPoint("polyline" & var), cusDrawEntity.GetDouble(CustomBoardEntity.FieldBulge & var), -1, -1)
         Next
 
-        ' Zero means unscaled. Extents, grips, snaps and grip moves all read this same scaled
+        ' Zero means unscaled. Extents, grips and snaps all read this same scaled
         ' profile.
         Dim scale As Double = cusDrawEntity.GetDouble(CustomBoardEntity.FieldWidenDistance)
         If (scale <> 0) Then
@@ -107,10 +107,11 @@ Partial Friend Class Cx_BoardCustomEntityEvent
                 End If
             End If
 
-            ' 最后绘制盖板外轮廓线
-            polyline.IsClosedStatus = True
-            pwDraw.DrawEntity(polyline)
         End If
+
+        ' 最后绘制盖板外轮廓线
+        polyline.IsClosedStatus = True
+        pwDraw.DrawEntity(polyline)
 
     End Sub
 
@@ -185,8 +186,8 @@ Partial Friend Class Cx_BoardCustomEntityEvent
         ' Every vertex gets the same offset whichever grip was dragged, so any grip move
         ' translates the whole board.
         Dim polyline As MxDrawPolyline = Me.GetProfile(cusEntity)
-        For var As Integer = 0 To polyline.NumVerts - 1
-            Dim pt As MxDrawPoint = polyline.GetPointAt(var)
+        For var As Integer = 0 To cusEntity.GetLong(CustomBoardEntity.FieldCusNum) - 1
+            Dim pt As MxDrawPoint = cusEntity.GetPoint("polyline" & (var + 1).ToString)
             pt.x = pt.x + e.dOffsetX
             pt.y = pt.y + e.dOffsetY
             ' The index is shifted back to the 1-based storage keys.
@@ -211,8 +212,8 @@ Partial Friend Class Cx_BoardCustomEntityEvent
         Dim polyline As MxDrawPolyline = Me.GetProfile(cus)
 
         '变换后顶点同步更新
-        For var As Integer = 0 To polyline.NumVerts - 1
-            Dim pt As MxDrawPoint = polyline.GetPointAt(var)
+        For var As Integer = 0 To cus.GetLong(CustomBoardEntity.FieldCusNum) - 1
+            Dim pt As MxDrawPoint = cus.GetPoint("polyline" & (var + 1).ToString)
             pt.TransformBy(e.pMatXform)
             cus.SetPoint("polyline" & (var + 1).ToString, pt)
         Next
