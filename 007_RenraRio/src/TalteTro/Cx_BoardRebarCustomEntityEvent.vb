@@ -303,7 +303,7 @@ Friend Class Cx_BoardRebarCustomEntityEvent
                     '修改数据条件----------------------------------------------------
                     Dim ptTemp As New MxDrawPoint
                     ' lGridIndex 1 is pt1 because getGripPoints adds the centre grip first, then
-                    ' pt1, then pt2. Every other index is handled as pt2, so that order and the
+                    ' pt1, then pt2. Index 2 is pt2 and index 0 changes nothing, so that order and the
                     ' pt1/pt2 formulas must stay in step with getGripPoints.
                     If e.lGridIndex = 1 Then
                         ptTemp.X = e.dOffsetX + pt1.X
@@ -320,7 +320,7 @@ Friend Class Cx_BoardRebarCustomEntityEvent
                             Dim num As Double = pd.DistanceTo(ptMidDraw)
                             cus.SetDouble(ParamIndexData7, num)
                         End If
-                    Else
+                    ElseIf e.lGridIndex = 2 Then
                         ptTemp.X = e.dOffsetX + pt2.X
                         ptTemp.Y = e.dOffsetY + pt2.Y
 
@@ -352,7 +352,7 @@ Friend Class Cx_BoardRebarCustomEntityEvent
                             Dim num As Double = pd.DistanceTo(strEnd)
                             cus.SetDouble(ParamIndexData7, num)
                         End If
-                    Else
+                    ElseIf e.lGridIndex = 2 Then
                         ptTemp.X = e.dOffsetX + pt2.X
                         ptTemp.Y = e.dOffsetY + pt2.Y
 
@@ -381,7 +381,7 @@ Friend Class Cx_BoardRebarCustomEntityEvent
                             Dim num As Double = pd.DistanceTo(strOrg)
                             cus.SetDouble(ParamIndexData7, num)
                         End If
-                    Else
+                    ElseIf e.lGridIndex = 2 Then
                         ptTemp.X = e.dOffsetX + pt2.X
                         ptTemp.Y = e.dOffsetY + pt2.Y
 
