@@ -96,6 +96,10 @@ Friend Class Cx_ColumnRebarCustomEntityEvent
 
             Dim objColumnRebar = XElementCreate.CreateXInstanceColumnRebar(CType(pEnt, MxDrawCustomEntity))
 
+            If objColumnRebar Is Nothing Then
+                Return
+            End If
+
             Dim minP = objColumnRebar.GetMinPt
             ' Labels are stacked below the column's minimum point at 200, 400, 600, 800 and 1000
             ' with text height 100. A new label needs its own offset to avoid overlapping them.
@@ -123,6 +127,10 @@ Friend Class Cx_ColumnRebarCustomEntityEvent
 
             Dim objColumnRebar = XElementCreate.CreateXInstanceColumnRebar(CType(pEnt, MxDrawCustomEntity))
 
+            If objColumnRebar Is Nothing Then
+                Return
+            End If
+
             Dim minP = objColumnRebar.GetMinPt
             minP.y = minP.y - 400
 
@@ -146,6 +154,10 @@ Friend Class Cx_ColumnRebarCustomEntityEvent
             End If
 
             Dim objColumnRebar = XElementCreate.CreateXInstanceColumnRebar(CType(pEnt, MxDrawCustomEntity))
+
+            If objColumnRebar Is Nothing Then
+                Return
+            End If
 
             Dim minP = objColumnRebar.GetMinPt
             minP.y = minP.y - 600
@@ -181,6 +193,10 @@ Friend Class Cx_ColumnRebarCustomEntityEvent
 
             Dim objColumnRebar = XElementCreate.CreateXInstanceColumnRebar(CType(pEnt, MxDrawCustomEntity))
 
+            If objColumnRebar Is Nothing Then
+                Return
+            End If
+
             Dim minP = objColumnRebar.GetMinPt
             minP.y = minP.y - 800
 
@@ -212,6 +228,10 @@ Friend Class Cx_ColumnRebarCustomEntityEvent
             End If
 
             Dim objColumnRebar = XElementCreate.CreateXInstanceColumnRebar(CType(pEnt, MxDrawCustomEntity))
+
+            If objColumnRebar Is Nothing Then
+                Return
+            End If
 
             Dim minP = objColumnRebar.GetMinPt
             minP.y = minP.y - 1000
