@@ -101,11 +101,13 @@ Friend Class Cx_DoorWindowHoleCustomEntityEvent
         res.AddPoint(vPnt)
         Dim wallObj As Object = CadObj.HandleToObject(cusEntity.GetxDataString2(埃服服服拆, 0))
         If wallObj Is Nothing Then
+            Marshal.ReleaseComObject(res)
             Exit Sub
         End If
         Dim wallEnt As MxDrawEntity = wallObj
         Dim wallObjectId As Long = wallEnt.ObjectID
         If 0 = wallObjectId Then
+            Marshal.ReleaseComObject(res)
             Exit Sub
         End If
 
@@ -115,6 +117,7 @@ Friend Class Cx_DoorWindowHoleCustomEntityEvent
         '加两个点上去拖动的时候自动更新其位置
         Dim sy As CustomXSymble = CustomXSymble.Create(CadObj, cusEntity)
         If sy Is Nothing Then
+            Marshal.ReleaseComObject(res)
             Exit Sub
         End If
         Dim Linepts() As MxDrawPoint = GeometryMath.GetPedalLine(vPnt, angle, Wth / 2, Wth / 2)
