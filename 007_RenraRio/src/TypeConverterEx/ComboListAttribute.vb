@@ -44,6 +44,13 @@ Public Class ComboListConverter
         Return True
     End Function
 
+    Public Overrides Function ConvertFrom(context As ITypeDescriptorContext, culture As System.Globalization.CultureInfo, value As Object) As Object
+        If TypeOf value Is String Then
+            Return value
+        End If
+        Return MyBase.ConvertFrom(context, culture, value)
+    End Function
+
 
     Public Overrides Function GetStandardValues(context As ITypeDescriptorContext) As StandardValuesCollection
         Dim comboAttr = GetComboAttr(context)
