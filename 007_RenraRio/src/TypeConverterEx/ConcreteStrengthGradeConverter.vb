@@ -1,4 +1,5 @@
 Imports System.ComponentModel
+Imports System.Globalization
 Imports System.Runtime.InteropServices
 Imports RaldaZa.Component
 
@@ -14,10 +15,17 @@ Public Class ConcreteStrengthGradeConverter
     End Sub
 
     ''' <summary>
-    ''' Any source type is accepted for conversion.
+    ''' Strings are accepted for conversion, plus whatever the base converter accepts.
     ''' </summary>
     Public Overrides Function CanConvertFrom(context As ITypeDescriptorContext, sourceType As Type) As Boolean
-        Return True
+        Return sourceType Is GetType(String) OrElse MyBase.CanConvertFrom(context, sourceType)
+    End Function
+
+    Public Overrides Function ConvertFrom(context As ITypeDescriptorContext, culture As CultureInfo, value As Object) As Object
+        If TypeOf value Is String Then
+            Return value
+        End If
+        Return MyBase.ConvertFrom(context, culture, value)
     End Function
 
     Public Overrides Function GetStandardValues(context As ITypeDescriptorContext) As StandardValuesCollection
