@@ -339,8 +339,8 @@ Namespace Sort
             For Each pd As PropertyDescriptor In pdc
                 orderedProperties.Add(pd)
             Next
-            ' Sorted by ascending Order. A descriptor without PropertyOrderAttribute compares
-            ' equal to any other, so its position is not fixed.
+            ' Sorted by ascending Order. Descriptors without PropertyOrderAttribute come after
+            ' those with it.
             orderedProperties.Sort(New PropertyOrderPair1())
             Return New PropertyDescriptorCollection(orderedProperties.ToArray())
         End Function
@@ -355,10 +355,11 @@ Namespace Sort
         Implements IComparer(Of PropertyDescriptor)
         Public Function Compare(ByVal x As System.ComponentModel.PropertyDescriptor, ByVal y As System.ComponentModel.PropertyDescriptor) As Integer Implements System.Collections.Generic.IComparer(Of System.ComponentModel.PropertyDescriptor).Compare
             Dim xAttr As Attribute = x.Attributes(GetType(PropertyOrderAttribute))
-            If xAttr Is Nothing Then Return 0
-            Dim xOrderAttr As PropertyOrderAttribute = xAttr
             Dim yAttr As Attribute = y.Attributes(GetType(PropertyOrderAttribute))
-            If yAttr Is Nothing Then Return 0
+            If xAttr Is Nothing AndAlso yAttr Is Nothing Then Return 0
+            If xAttr Is Nothing Then Return 1
+            If yAttr Is Nothing Then Return -1
+            Dim xOrderAttr As PropertyOrderAttribute = xAttr
             Dim yOrderAttr As PropertyOrderAttribute = yAttr
             If xOrderAttr.Order = yOrderAttr.Order Then Return 0
             If xOrderAttr.Order > yOrderAttr.Order Then Return 1

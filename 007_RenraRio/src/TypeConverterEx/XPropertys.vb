@@ -59,16 +59,17 @@ Public Class PropertyOrderPair
     Implements IComparer(Of PropertyDescriptor)
 
     ''' <summary>
-    ''' Sorts ascending by PropertyOrderAttribute. If either side has no attribute, the pair
-    ''' compares equal.
+    ''' Sorts ascending by PropertyOrderAttribute. Descriptors without the attribute sort after
+    ''' those with it and compare equal to each other.
     ''' </summary>
     Function Compare(ByVal x As PropertyDescriptor,
                      ByVal y As PropertyDescriptor) _
                      As Integer Implements IComparer(Of System.ComponentModel.PropertyDescriptor).Compare
         Dim pdx As PropertyOrderAttribute = DirectCast(x.Attributes(GetType(PropertyOrderAttribute)), PropertyOrderAttribute)
-        If pdx Is Nothing Then Return 0
         Dim pdy As PropertyOrderAttribute = DirectCast(y.Attributes(GetType(PropertyOrderAttribute)), PropertyOrderAttribute)
-        If pdy Is Nothing Then Return 0
+        If pdx Is Nothing AndAlso pdy Is Nothing Then Return 0
+        If pdx Is Nothing Then Return 1
+        If pdy Is Nothing Then Return -1
         If pdx.PropertyOrderAttribute = pdy.PropertyOrderAttribute Then Return 0
         If pdx.PropertyOrderAttribute > pdy.PropertyOrderAttribute Then Return 1
         Return -1
