@@ -82,7 +82,6 @@ Public Class VersionManager
                 ' Two files sharing a numeric name, such as "12.dwg" and "12.dxf", give the same
                 ' key and Add throws ArgumentException.
                 ImportDwg.Add(fn, mstream)
-                File.Delete(f)
             End If
         Next
         If ImportDwg.Count = 0 Then
@@ -107,6 +106,11 @@ Public Class VersionManager
             '保存数据
             Dim Mxd12Data = RaldaZa.MxBase.MxCustomMethod.SaveDrawingToBytes(mMxTestForm.CadObj)
             DbM.FileManager.AddStream("系统文件.mxd", New MemoryStream(Mxd12Data), True)
+            For Each f In fs
+                If IsNumeric(Path.GetFileNameWithoutExtension(f)) Then
+                    File.Delete(f)
+                End If
+            Next
             Dim dzPath = mFileDir & "\TallerenCanvasConfig_dz.json"
             If File.Exists(dzPath) Then
                 Dim data As Byte() = File.ReadAllBytes(dzPath)
