@@ -395,8 +395,10 @@ Public Class XComponentParam
 
         ' pt and pt2 are the side points for the two OffsetCurves2 calls. The result only wraps
         ' the line when these two offsets come out on opposite sides of it.
-        pt.Add(pFirstDeriv)
-        pt2.Sum(pFirstDeriv)
+        pt.x = pt.x + pFirstDeriv.x
+        pt.y = pt.y + pFirstDeriv.y
+        pt2.x = pt2.x - pFirstDeriv.x
+        pt2.y = pt2.y - pFirstDeriv.y
 
         '构成一个闭合轮廓
         Dim pResbuf = pLine.OffsetCurves2(width, pt)
@@ -700,7 +702,7 @@ Public Class XComponentParam
         If str Is Nothing OrElse str = "" Then
             pEnt.SetxDataString(pKey, 0, hanle)
         Else
-            If str.Contains(hanle.ToString()) Then Return
+            If Array.IndexOf(str.Split(New [Char]() {","c}), hanle) >= 0 Then Return
             Dim val = str & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(2642) & hanle
             pEnt.SetxDataString(pKey, 0, val)
         End If
@@ -925,7 +927,7 @@ Public Class XComponentParam
             pMatrixMirro.Mirroring(point, pt2)
             pNewMatrix.PreMultBy(pMatrixMirro)
         End If
-        If dAng > 0 Then
+        If dAng <> 0 Then
             Dim pMatrixAngle As MxDrawXLib.MxDrawMatrix3d = CreateDefultMatrix()
             Dim rotate As MxDrawXLib.MxDrawVector3d = New MxDrawXLib.MxDrawVector3dClass()
             rotate.z = 1
