@@ -263,7 +263,7 @@ Namespace XDbInstance
         Public Sub SetStartPt(ByVal sPt As MxDrawPoint)
             ' A zero bulge is a straight segment, so only the point moves. For an arc, a new bulge
             ' is worked out first so the arc keeps its shape.
-            If Bulge <> 0 Then
+            If Bulge <> 0 AndAlso sPt.DistanceTo(EndPt) >= 50 Then
                 Dim newBulge As Double = 0
                 ' Rebuilds the current arc from the stored start, end and bulge. This reads the
                 ' old StartPt, so the point must not be assigned before this block.
@@ -318,7 +318,7 @@ Namespace XDbInstance
         End Sub
 
         Public Sub SetEndPt(ByVal ePt As MxDrawPoint)
-            If Bulge <> 0 Then
+            If Bulge <> 0 AndAlso ePt.DistanceTo(StartPt) >= 50 Then
                 Dim newBulge As Double = 0
                 ' Reads the old EndPt, so EndPt is assigned only after this block.
                 Dim pArc1 As MxDrawArc = MxBase.MxGraphic.GraphicConstruct.ConstructArc(m_DbM.CptCadObj, StartPt, EndPt, Me.Bulge)
