@@ -372,8 +372,8 @@ Namespace XDbInstance
 
                 ' A means the first span has a start support, and C means the last span has an end
                 ' support.
-                Dim isA = Not String.IsNullOrWhiteSpace(spanList(0).StartSupportHandle)
-                Dim isC = Not String.IsNullOrWhiteSpace(spanList(spanList.Count - 1).EndSupportHandle)
+                Dim isA = spanList.Count > 0 AndAlso Not String.IsNullOrWhiteSpace(spanList(0).StartSupportHandle)
+                Dim isC = spanList.Count > 0 AndAlso Not String.IsNullOrWhiteSpace(spanList(spanList.Count - 1).EndSupportHandle)
 
                 ' The result uses the same A/B suffixes that SetErrStr parses. For example, 4
                 ' spans supported at only one end give "3A", and 4 spans supported at neither end
@@ -485,11 +485,16 @@ Namespace XDbInstance
 
             If orgSpanData.Bulge <> 0 Then
                 Dim arc As MxDrawArc = MxGraphic.GraphicConstruct.ConstructArc(orgSpanData.StartPt, insertPt, orgSpanData.EndPt)
-                Dim a1 As Double = MxMath.GeometryMath.GetLineAngle(orgSpanData.EndPt, arc.Center)
-                Dim a2 As Double = MxMath.GeometryMath.GetLineAngle(insertPt, arc.Center)
-                Dim a3 As Double = MxMath.GeometryMath.GetLineAngle(orgSpanData.StartPt, arc.Center)
-                bulge1 = MxMath.PolylineUtil.GetBulge(a1, a2)
-                bulge2 = MxMath.PolylineUtil.GetBulge(a2, a3)
+                Dim a1 As Double = MxMath.GeometryMath.GetLineRadian(orgSpanData.EndPt, arc.Center)
+                Dim a2 As Double = MxMath.GeometryMath.GetLineRadian(insertPt, arc.Center)
+                Dim a3 As Double = MxMath.GeometryMath.GetLineRadian(orgSpanData.StartPt, arc.Center)
+                If orgSpanData.Bulge > 0 Then
+                    bulge1 = MxMath.PolylineUtil.GetBulge(a3, a2)
+                    bulge2 = MxMath.PolylineUtil.GetBulge(a2, a1)
+                Else
+                    bulge1 = -MxMath.PolylineUtil.GetBulge(a2, a3)
+                    bulge2 = -MxMath.PolylineUtil.GetBulge(a1, a2)
+                End If
             End If
 
             Dim beamLine1 As MxDrawPolyline = New MxDrawPolyline()
