@@ -201,13 +201,13 @@ Public MustInherit Class XInstanceBaseBeamSpan
         Get
             Dim hp As String = mCus.GetString("Hooppj")
             ' An empty stored spec means the span returns the parent's string unchanged, without
-            ' the "@count(4)" suffix.
+            ' the "(count)" suffix.
             If hp = "" Then
                 Return Me.mXInstanceBaseBeam.Hooppj
             End If
-            ' A stored value V with StirrupsNum 4 reads back as "V@4(4)". Fed to the setter again,
+            ' A stored value V with StirrupsNum 4 reads back as "V(4)". Fed to the setter again,
             ' the trailing "(4)" is split off as the count.
-            Return mCus.GetString("Hooppj") & "@" & Me.StirrupsNum.ToString & "(4)"
+            Return mCus.GetString("Hooppj") & "(" & Me.StirrupsNum.ToString & ")"
         End Get
         Set(value As String)
             If value Is Nothing Then
@@ -364,7 +364,7 @@ Public MustInherit Class XInstanceBaseBeamSpan
             ' The derived value is only returned, never stored. The span falls back to the
             ' parent's Brace only when it has no side bars either.
             If br = "" AndAlso Me.Sidesteel <> "" Then
-                Dim pMatch As Match = Regex.Match(Me.Hooppj, "(?<=@).*")
+                Dim pMatch As Match = Regex.Match(Me.Hooppj, "(?<=@)[0-9]+")
                 ' The brace spacing is twice the text after "@" in Hooppj, e.g. "@100" gives 200
                 ' and "G2C200(4)". With no "@" it stays 200.
                 Dim pDouble As Integer = 200
@@ -399,9 +399,9 @@ Public MustInherit Class XInstanceBaseBeamSpan
                 Return
             End If
             value = value.ToUpper()
+            value = value.Replace("(4)", "")
             value = value.Replace("(", "（")
             value = value.Replace("@", "")
-            value = value.Replace("(4)", "")
             Dim regexClass As RenraRio.DB.AiFmSysDataConfig.RebarRegexClass = m_DbM.SystemDb.GetRebarMatchItem("拉筋匹配")
 
             ' Only the substring matched by the configured "拉筋匹配" pattern is stored. No match
