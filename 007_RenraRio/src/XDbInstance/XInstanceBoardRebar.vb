@@ -858,13 +858,12 @@ Namespace XDbInstance
                         rightZzPt = ptD                   '用于排序
                         leftZzPt = ptA                    '用于排序
 
-                        Dim ptAextend As MxDrawPoint = New MxDrawPointClass
-                        Dim ptDextend As MxDrawPoint = New MxDrawPointClass
+                        Dim ptAextend As MxDrawPoint = leftZzPt
+                        Dim ptDextend As MxDrawPoint = rightZzPt
                         ' Both faces are sorted, then each size pushes its own face outward. With
                         ' only one size set, the line spans just that extension, from the face to
                         ' its extended point, and does not cross the beam. When both sizes are 0,
-                        ' neither branch runs and the line is built from the two freshly created
-                        ' points.
+                        ' neither branch runs and the line spans the two sorted faces.
                         If mXInstanceBoardFj.BjLeftSize <> 0 AndAlso mXInstanceBoardFj.BjRightSize <> 0 Then
                             ptAextend = MxMath.GeometryMath.GetExtendPoint(leftZzPt, MxMath.GeometryMath.GetLineRadian(rightZzPt, leftZzPt), mXInstanceBoardFj.BjLeftSize)
                             ptDextend = MxMath.GeometryMath.GetExtendPoint(rightZzPt, MxMath.GeometryMath.GetLineRadian(leftZzPt, rightZzPt), mXInstanceBoardFj.BjRightSize)
@@ -893,8 +892,8 @@ Namespace XDbInstance
                         rightZzPt = ptC  '用于排序
                         leftZzPt = ptB  '用于排序
 
-                        Dim ptAextend As MxDrawPoint = New MxDrawPointClass
-                        Dim ptDextend As MxDrawPoint = New MxDrawPointClass
+                        Dim ptAextend As MxDrawPoint = rightZzPt
+                        Dim ptDextend As MxDrawPoint = leftZzPt
                         ' The core wall case measures each size from the opposite face, which the
                         ' beam case does not. BjLeftSize runs from the right face toward the left
                         ' and BjRightSize from the left face toward the right. Example: faces at
