@@ -494,9 +494,9 @@ Public Class XInstanceColumnRebar
         ' The old full name is kept because RefreshFullName overwrites mFullName. The per-floor
         ' symbols are matched on the name they had before this zoom.
         Dim fullName As String = mFullName
+        SetEageLine(eageLine)
         RefreshFullName()
 
-        SetEageLine(eageLine)
 
 
         EraseAll(False)
@@ -749,6 +749,7 @@ Public Class XInstanceColumnRebar
         For i As Integer = 0 To listRebar.Count - 1
             Dim oneRebar As LongitudinalRebar = listRebar(i)
             Dim oneangle As Double = MxMath.GeometryMath.AngleToRadian(oneRebar.dfb * 360)
+            aLine = GraphicConstruct.ConstructLine(cCenter, startPt)
             aLine.Rotate(cCenter, oneangle)
             Dim pCircleLine As MxDrawPoint = New MxDrawPoint
             Dim aPoints As MxDrawPoints = aLine.IntersectWith(circleBhc)
