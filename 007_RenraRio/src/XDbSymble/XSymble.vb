@@ -199,6 +199,7 @@ Namespace XDbSymble
 
             Dim ilst As List(Of MxDrawXLib.MxDrawEntity) = GraphicFilter.GetEntityOfXData(XDataRec_XInst, GetHandle(), "", "")
             Dim retL As List(Of XInstance) = New List(Of XInstance)
+            If ilst Is Nothing Then Return retL
             For Each inst In ilst
                 ' Entities that CreateAttrBase cannot turn into an XInstance are skipped, so this
                 ' list can be shorter than the one from GetInstances.
