@@ -185,6 +185,7 @@ Public MustInherit Class XSymbleIndependentFoundation
         End Get
         Set(value As Double)
             mCus.SetDouble(8324, value)
+            H1 = CInt(Math.Round((TopLevel - value) * 1000))
         End Set
     End Property
     Public Sub SetTopLevel(ByVal isTop As Boolean, ByVal level As Double)
