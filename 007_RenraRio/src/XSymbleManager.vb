@@ -23,7 +23,7 @@ Public Class XSymbleManager
     End Function
 
     Public Function GetXSymbles(componentType As String) As List(Of XDbSymble.XSymble)
-        Dim Keys As New List(Of String)
+        Dim Keys As New List(Of String)(mSyDic.Keys)
         Dim List As New List(Of XDbSymble.XSymble)
         For Each key In Keys
             List.AddRange(Me.GetXSymbles(key, componentType))
