@@ -76,7 +76,7 @@ Public Class AiRecoColumn
             '在扩大的范围内选择出所有的实体
             Dim scaleEnts As List(Of MxDrawEntity) = MxGraphic.GraphicFilter.GetEntityOfPl(scaleEpl, "", DorroVio.LibraryConst.LayerKey.Axis, True, False)
             ' A selection with no entities around the outline gives nothing to merge.
-            If scaleEnts.Count = 0 OrElse scaleEnts Is Nothing Then Continue For
+            If scaleEnts Is Nothing OrElse scaleEnts.Count = 0 Then Continue For
             '找出符合要求的无轴线的框线，并将其保存到数据集中
             GetloopEdgeWithoutAxis(scaleEnts, mRecoPointParam, epl)
         Next
@@ -674,7 +674,7 @@ L1:
             Dim listSplitPl As List(Of MxDrawPolyline) = ZenriRen.CloseClass.GetMultiMinArea(listEntobj)
             ' Fewer than two minimal areas means the outline was not split, so it is left as it
             ' is.
-            If listSplitPl.Count < 2 Then Continue For
+            If listSplitPl Is Nothing OrElse listSplitPl.Count < 2 Then Continue For
             Dim plBoxList1 As New PlBox()
             For Each item As MxDrawPolyline In listSplitPl
                 plBoxList1.Add(item)
