@@ -144,6 +144,7 @@ Public Class AiRecoCoreWall
                             RemoveList(mlines, j + 1)
                             RemoveList(mlines, j)
                             RemoveList(mlines, j - 1)
+                            j -= 1
                         End If
                         ' Skipping the j += 1 is deliberate: after the removals, index j holds a
                         ' later edge that still has to be tested.
