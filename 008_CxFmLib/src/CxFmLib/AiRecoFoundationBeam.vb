@@ -157,9 +157,9 @@ Public Class AiRecoFoundationBeam
         ' layers.
         Select Case jclType
             Case "柱子图层"
-                ICol = GetAllPointCptEageLineCol(通用常量_柱.JCL_Layer, mFloorNum)
-            Case "独基图层"
                 columnCol = GetAllPointCptEageLineCol(通用常量_柱.ZZ_Layer, mFloorNum)
+            Case "独基图层"
+                ICol = GetAllPointCptEageLineCol(通用常量_柱.JCL_Layer, mFloorNum)
             Case Else
                 columnCol = GetAllPointCptEageLineCol(通用常量_柱.ZZ_Layer, mFloorNum)
                 ICol = GetAllPointCptEageLineCol(通用常量_柱.JCL_Layer, mFloorNum)
