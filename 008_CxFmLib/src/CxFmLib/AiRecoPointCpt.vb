@@ -108,11 +108,11 @@ Partial Public MustInherit Class AiRecoPointCpt
         Next
         ''获取只有一条线段的尺寸线
         GetOneTextDimMi(mgrPole)
-        ''获取尺寸线是闭合线的尺寸
-        GetTextDimClosedMi(mgrPole)
         ''获取对应文字所在图层的尺寸线
         ''通过尺寸文字所在进行优先识别
         GetTextDimLayerPriorityMi(mgrPole)
+        ''获取尺寸线是闭合线的尺寸
+        GetTextDimClosedMi(mgrPole)
         ''获取柱子截面尺寸
         If mgrPole.PoleSizes.Count > 0 Then
             For Each pText As MxDrawText In mgrPole.PoleSizes
@@ -200,12 +200,11 @@ Partial Public MustInherit Class AiRecoPointCpt
                 Continue For
             End If
             Dim isInresult As Boolean = False
-            ' When this line overlaps one already kept, the kept line's id goes into mIdSet and
-            ' this one is not added. Later passes that filter on mIdSet then skip the kept line as
-            ' well.
+            ' When this line overlaps one already kept, this line's id goes into mIdSet and
+            ' it is not added.
             For Each CxLe As BelneVia.Geometry.CxLine In result
                 If MxMath.GeometryMath.IsSameLine(obj.GetStartPoint, obj.GetEndPoint, CxLe.GetStartPoint, CxLe.GetEndPoint, 1) Then
-                    mIdSet.Add(CxLe.Id)
+                    mIdSet.Add(obj.Id)
                     isInresult = True
                     Exit For
                 End If
@@ -324,6 +323,7 @@ Partial Public MustInherit Class AiRecoPointCpt
             RecoTextDimLineMi(DimLine, mcdDimCurveCol(count))
             pDim.DimLine = DimLine
             mgrPole.AddRecedPoleDim(pDim)
+            mgrPole.PoleDims.RemoveAt(i)
         End While
     End Sub
 
@@ -690,8 +690,8 @@ Partial Public MustInherit Class AiRecoPointCpt
                 End If
                 If mRecoPointParam.RuleParam.IsGetNoCloseEage = True Then    ''获取判断不是闭合的边
                     ' A near-closed polyline, with ends under 150 apart, is closed and recorded
-                    ' with 15/25. The same polyline then goes on through the circle and closed
-                    ' checks below.
+                    ' with 15/25. A polyline recorded here skips the circle and closed checks
+                    ' below.
                     If pPolyline.GetStartPoint.DistanceTo(pPolyline.GetEndPoint) < 150 Then
                         pPolyline.IsClosedStatus = True
                         Dim lProfile As MxDrawPolyline = ZenriRen.CloseClass.GetSingleMaxArea(pPolyline)
@@ -703,6 +703,8 @@ Partial Public MustInherit Class AiRecoPointCpt
                             EageType.PoleProRecoWay.Add(WeatherJudgeLayer(15, 25, EageType.IsTagged))
                             AddEageTotempListEage(EageType, pAxisLineData)
                             mIdSet.Add(pEntity.ObjectID)
+                            count += 1
+                            Continue While
                         End If
                     End If
                 End If
@@ -931,6 +933,8 @@ Partial Public MustInherit Class AiRecoPointCpt
                             EageType.PoleProRecoWay.Add(45)
                             listEage.Add(EageType)
                             mIdSet.Add(pEntity.ObjectID)
+                            count += 1
+                            Continue While
                         End If
                     End If
                 End If
