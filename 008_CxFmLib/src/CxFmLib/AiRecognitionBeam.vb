@@ -369,7 +369,6 @@ Namespace CxFmLib
                             Next
                             CreateMBeamSpanByListLe(listUseLe, pPathToGroup, reSpanArray)
                             pPathToGroup.GroupCol.Remove(groupIndex)
-                            groupIndex += 1
                             mRecoLineArc.BoxLineArry.AddDel(listUseLe)
                         Else
                             Dim NoCloseSpan = False
