@@ -55,6 +55,7 @@ Public Class AxisHandle
             Else
                 Call DrawXInstance.DrawAxis(pAxis, instaxis.Location, instaxis.DisPlayName, param)
             End If
+            pLine.Move(toPt, fromPt)
         Next
         ' Interval dimensions get the same offset and layer; a dimension that fails to draw is
         ' skipped.
