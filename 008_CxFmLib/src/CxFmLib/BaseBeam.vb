@@ -607,7 +607,7 @@ Namespace CxFmLib
 
                 ' Second pass: single-span labels whose ends lack support are handled by splitting
                 ' the paragraph's whole group into runs.
-                If gp.BeamDim.SpanNum = 1 Then
+                If gp.BeamDim IsNot Nothing AndAlso gp.BeamDim.SpanNum = 1 Then
                     Dim mGGP As GroupGriderParagraph = mBeamSpanArray.GroupGriderParagraphManager.GetGroupGriderParagraphById(gp.Id)
                     If mGGP Is Nothing Then
                         i += 1
@@ -1039,11 +1039,11 @@ Namespace CxFmLib
                 ' and the method returns.
                 If listBd.Count = 1 Then
                     Dim mBeam As Beam = Beam.NewBeam(inListGriderSpan)
-                    If Not oldBeam Is Nothing Then
+                    If Not mBeam Is Nothing Then
                         reBeamCol.Add(mBeam)
-                        mIdSet.AddRange(oldBeam.GetIds)
+                        mIdSet.AddRange(mBeam.GetIds)
 
-                        mBeamSpanArray.GroupGriderParagraphManager.RemoveGriderParagraphById(oldBeam.GetIds)
+                        mBeamSpanArray.GroupGriderParagraphManager.RemoveGriderParagraphById(mBeam.GetIds)
                     End If
 
                     Return
@@ -1156,10 +1156,8 @@ Namespace CxFmLib
                 Dim newGgp As New GroupGriderParagraph
                 newGgp.Add(gp1)
 
-                ' tmpNum has no initializer, so VB keeps its value from the previous pass of the
-                ' outer loop instead of resetting it to 0. Only the two paths that explicitly set
-                ' it to 0 clear it.
-                Dim tmpNum As Integer
+                ' tmpNum starts at 0 for each pass of the outer loop.
+                Dim tmpNum As Integer = 0
 
                 If Not gp1.BeamDim Is Nothing Then
                     tmpNum += gp1.BeamDim.SpanNum
@@ -2792,7 +2790,7 @@ Namespace CxFmLib
                     End If
                 Else
                     ' The second call takes the nearest of several candidates.
-                    If IsSecondTime Then
+                    If IsSecondTime AndAlso listSpans.Count > 1 Then
                         Dim tmpMinDist As Double = Double.MaxValue
                         Dim tmpInts As Integer() = New Integer(1) {}
                         For Each ints() As Integer In listSpans
@@ -2834,7 +2832,8 @@ Namespace CxFmLib
                     Dim listBs As List(Of BeamSpan) = GetBeamSpanByBeamDim(pBeamDim, expendLen)
 
                     If listBs.Count = 0 Then
-                        Exit While
+                        i += 1
+                        Continue While
                     End If
 
                     ' A single span whose outline contains a leader end takes the label. Remove is
@@ -2958,6 +2957,7 @@ Namespace CxFmLib
             Dim dimBox As CxBox = pDim.CxBox
 
             Dim outList As New List(Of BeamSpan)
+            Dim isReversed As Boolean = False
 
             For Each boxbs As BoxBeamSpan In mBeamSpanArray.BoxBeamSpans
 
@@ -2990,7 +2990,10 @@ Namespace CxFmLib
                         ' If the start is the end that lies inside the outline, the leader is
                         ' reversed so that its end point is the one at the beam.
                         ' MappingSameBeamStuSize later reads that end point as the label's anchor.
-                        pDim.EntiyPolyline = PolylineUtil.Reverse(pDim.EntiyPolyline)
+                        If Not isReversed Then
+                            pDim.EntiyPolyline = PolylineUtil.Reverse(pDim.EntiyPolyline)
+                            isReversed = True
+                        End If
                         outList.Add(mBeamSpan)
                     ElseIf PolylineUtil.IsPointInPolygon2(pe, pParaBs) Then
                         outList.Add(mBeamSpan)
@@ -3201,6 +3204,7 @@ Namespace CxFmLib
                 For Each pgp As GriderParagraph In outs
                     SetArcBeamSupport(pgp)
                 Next
+                Return
             End If
 
             For i As Integer = 0 To outs.Count - 1
