@@ -156,19 +156,19 @@ Namespace CxFmLib
             Dim cantileverBeam As ECantileverBeam = BeamDim.GetCantileverBeam
             Select Case cantileverBeam
                 Case ECantileverBeam.All
-                    If IsStartSupport = IsEndSuppor Then
-                        AddError(CptErrorType.BeamMissSpan)  '非悬挑梁. 两边都是支座或者两边都不是支座
+                    If IsStartSupport OrElse IsEndSuppor Then
+                        AddError(CptErrorType.BeamMissSpan)  '非悬挑梁. 有一边不是支座
                     End If
                 Case ECantileverBeam.A
-                    If IsStartSupport = False OrElse IsEndSuppor = False Then
-                        AddError(CptErrorType.BeamMissSpan)  '左悬挑 两边都是支座
+                    If IsStartSupport = False OrElse IsEndSuppor = True Then
+                        AddError(CptErrorType.BeamMissSpan)  '左悬挑 起点是支座或终点不是支座
                     End If
                 Case ECantileverBeam.A
                     If IsStartSupport = IsEndSuppor Then
                         AddError(CptErrorType.BeamMissSpan)  '右悬挑 两边都不是支座
                     End If
                 Case ECantileverBeam.B
-                    If IsStartSupport OrElse IsEndSuppor Then
+                    If IsStartSupport = False OrElse IsEndSuppor = False Then
                         AddError(CptErrorType.BeamMissSpan)
                     End If
             End Select
