@@ -154,6 +154,7 @@ Public Class BeamHandle
             ' A single span whose centre line is shorter than 50 rejects the whole beam, not just
             ' that span.
             If len < 50 Then
+                insBeam.GetEntity.Erase()
                 Return Nothing
             End If
             Dim pSpan As XInstanceBaseBeamSpan
