@@ -57,13 +57,10 @@ Public Class BeamRebarEditForm
                 Call InitData(RebarName, SA_CustomName_CentersteelMsg)
             Case SA_CustomName_BeamSymbol   '梁
                 Call InitData(RebarName, SA_CustomName_SymbolMsg)
-                ' pH is the height passed to matchRebarValue: the beam height for the beam symbol,
-                ' and the span's draw height for the span symbol.
-                pH = MeXInstanceBaseBeam.Height
             Case SA_CustomName_BeamSpanSymbol   '梁跨
                 Call InitData(RebarName, SA_CustomName_BottomsteelMsg)
-                pH = MeXInstanceBaseBeamSpan.GetDrawHeight
         End Select
+        If MeXInstanceBaseBeam Is Nothing Then Exit Sub
 
         ' isFb is True only for the "条形基础" component type. It reverses the JzUp/JzDown split when
         ' picking text and is passed to every matchRebarValue call.
@@ -103,9 +100,13 @@ Public Class BeamRebarEditForm
         Dim xInstance As XInstance = XElementCreate.CreateAttrBase(m_DbM.CptCadObj, baseBeamEntity)
         If TypeOf xInstance Is XInstanceBaseBeam = False Then Exit Sub
         MeXInstanceBaseBeam = xInstance
+        isFb = (MeXInstanceBaseBeam.ComponentType = "条形基础")
 
 
         If currRebarName = SA_CustomName_BeamSymbol Then
+            ' pH is the height passed to matchRebarValue: the beam height for the beam symbol,
+            ' and the span's draw height for the span symbol.
+            pH = MeXInstanceBaseBeam.Height
             Dim beamSymble = CType(MeXInstanceBaseBeam.GetXSymble, XSymbleBaseBeam)
             Call AddData(SA_TypeName, MeXInstanceBaseBeam.FullName)
             Call AddData(SA_CustomName_HooppjMsg, beamSymble.Hooppj)
@@ -123,6 +124,7 @@ Public Class BeamRebarEditForm
             ' span 0.
             MeXInstanceBaseBeamSpan = MeXInstanceBaseBeam.GetSpan(mark - 1)
             If (currRebarName = SA_CustomName_BeamSpanSymbol) Then
+                pH = MeXInstanceBaseBeamSpan.GetDrawHeight
                 Call AddData(name, MeXInstanceBaseBeamSpan.Bottomsteel)
                 Call AddData(SA_CustomName_HooppjMsg, MeXInstanceBaseBeamSpan.Hooppj)
                 Call AddData(SA_CustomName_SidesteelMsg, MeXInstanceBaseBeamSpan.Sidesteel)
@@ -210,6 +212,7 @@ Public Class BeamRebarEditForm
         ' Clears the open flag so other code knows this editor is closed.
         m_DbM.IsFormOpen.IsBeamRebarEditOpen = False
         RemoveHandler m_DbM.RebarTableValueChanged, AddressOf RaiseRebarTableValueChanged
+        RemoveHandler m_DbM.CptCadObj.CustomEvent, AddressOf CadObj_CustomEvent
     End Sub
 
     ''' <summary>
