@@ -241,8 +241,8 @@ Namespace CxFmLib
         Public Function GetAllLine() As List(Of Geometry.CxLine)
             Dim mList = mMgrBox.GetAll(False)
             Dim mLiRe As New List(Of Geometry.CxLine)
-            For Each li As Geometry.CxLine In mList
-                mLiRe.Add(li)
+            For Each li In mList
+                If TypeOf li Is Geometry.CxLine Then mLiRe.Add(DirectCast(li, Geometry.CxLine))
             Next
             Return mLiRe
         End Function
