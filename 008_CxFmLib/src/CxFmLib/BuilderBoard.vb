@@ -247,7 +247,7 @@ Partial Public Class BuilderBoard
                 Dim byprofile As MxDrawPolyline = PolylineUtil.MergeColinearPoint(profile, 1.0)
                 board.Geometry = New BelneVia.Geometry.CxSpecial(byprofile)
             Catch ex As Exception
-                Dim i As Integer = 0
+                Continue For
             End Try
             board.BoardDim = bdd
             _Handle.Add(board)
