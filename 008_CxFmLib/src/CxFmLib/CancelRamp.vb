@@ -54,8 +54,7 @@ Public Class CancelRamp
     Protected Overrides Sub CommandRunning(ByVal id As Short, ByVal ParamArray inObjs() As Object)
         Param.StartPressCategoryTypeExitExcute()
         Param.StartPressFloorExitExcute()
-        ' The active type decides which component kind a clicked point searches for and how each
-        ' picked board is cast when its slope is cleared.
+        ' The active type decides which component kind a clicked point searches for.
         BoardType = m_UiM.ActivityType
 
         ' bar item down 状态
@@ -121,7 +120,7 @@ Public Class CancelRamp
                     For Each fdd As XSymbleParameter In listXSymbleParameter
                         '删除标示坡线
 
-                        If BoardType = "基础底板" Then
+                        If TypeOf fdd.pBoard Is XInstanceRaftFoundationBoard Then
                             Dim Ramp As XInstanceRaftFoundationBoard = fdd.pBoard
                             ' Only boards flagged as ramps are changed. Every slope point is reset
                             ' to a new default point, and the angle and all three levels go to
