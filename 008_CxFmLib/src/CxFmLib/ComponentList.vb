@@ -40,6 +40,7 @@ Public Class ComponentList
 
         ' Items whose text is in the name list for ID 0 are shown and all others are hidden. The
         ' create popup follows the same list.
+        If mCptListBase IsNot Nothing Then
         Dim str As String() = mCptListBase.GetNewName(0)
         For Each item As Object In Me.cmTreeList.Items
             If TypeOf (item) Is ToolStripMenuItem Then
@@ -58,6 +59,7 @@ Public Class ComponentList
                 biltem.Item.Visibility = DevExpress.XtraBars.BarItemVisibility.Never
             End If
         Next
+        End If
         ' These six items are set after the loop, so they override whatever the name match set for
         ' them. With nothing focused, copy, delete and special edit stay hidden.
         Me.TsmClearNoUse.Visible = True
@@ -73,7 +75,7 @@ Public Class ComponentList
     Public Sub RefreshLookUpAttr(ByVal obj As Object, ByVal e As RenraRio.CxEvent.RefreshLookUpAttrEventArgs)
         If e.IsSymble Then
             Dim data As RenraRio.GJListBdData.NewXSymbleOfType = Me.ComponentTreeList.GetDataRecordByNode(Me.ComponentTreeList.FocusedNode)
-            If data.myXSymble Is Nothing Then Exit Sub
+            If data Is Nothing OrElse data.myXSymble Is Nothing Then Exit Sub
             ' With the same full name, only the label is updated in place. Otherwise the whole
             ' list is rebuilt and focus is kept by ID.
             If e.GetFullName = data.myXSymble.FullName Then
@@ -351,14 +353,19 @@ Public Class ComponentList
             End If
             Dim newSymble = PubModule.m_DbM.MxDraw.CopyByXSymble(data.myXSymble, False, "")
             Dim i As Integer = 1
-            For Each xSy In PubModule.m_DbM.MxDraw.GetXSymbleOfType(data.myXSymble.ComponentType, data.myXSymble.FloorId)
-                ' Finds the first free copy number. Example: source "A" with an existing "A副本1"
-                ' makes i = 2 and names the copy "A副本2". Contains also matches longer names, so
-                ' "A副本12" counts as taken for i = 1.
-                While xSy.Name.Contains(newSymble.Name & "副本" & i)
-                    i = i + 1
-                End While
-            Next
+            Dim isTaken As Boolean = True
+            While isTaken
+                isTaken = False
+                For Each xSy In PubModule.m_DbM.MxDraw.GetXSymbleOfType(data.myXSymble.ComponentType, data.myXSymble.FloorId)
+                    ' Finds the first free copy number. Example: source "A" with an existing "A副本1"
+                    ' makes i = 2 and names the copy "A副本2". Contains also matches longer names, so
+                    ' "A副本12" counts as taken for i = 1.
+                    While xSy.Name.Contains(newSymble.Name & "副本" & i)
+                        i = i + 1
+                        isTaken = True
+                    End While
+                Next
+            End While
             newSymble.Name = newSymble.Name & "副本" & i
 
             ' RcKzDy symbols are cast to XSymbleColunm here, and the rebar is copied from the
@@ -574,7 +581,7 @@ Public Class ComponentList
         ' This is the part of FullName outside Name. For example, FullName "KZ-1" with Name "1"
         ' gives "KZ-". Removing it from the edited text lets the user type either "2" or "KZ-2".
         Dim originFullName As String = xsy.FullName.Replace(xsy.Name, "")
-        newName = newName.Replace(originFullName, "")
+        If originFullName <> "" Then newName = newName.Replace(originFullName, "")
 
         If newName = "" Then
             MsgBox("重命名后将不使用任何名字，这是无效的操作，已阻止。", MsgBoxStyle.OkOnly, "提示")
