@@ -28,7 +28,10 @@ Public Class CptFBJC
             Dim Floor As Integer = m_UiM.ActivityFloor
             Dim PFloorLevel = m_DbM.FloorManager.GetFloorLevel(Floor, 0)
             ' If the active floor has no level entry at index 0, no board is created.
-            If PFloorLevel Is Nothing Then Return
+            If PFloorLevel Is Nothing Then
+                m_DbM.MxDraw.RefreshParam.IsFocused = False
+                Return
+            End If
             Dim fh = PFloorLevel.Level
             ' The fourth value is fh less 200 thousandths: fh = 1.5 gives (1500 - 200) / 1000 =
             ' 1.3.
