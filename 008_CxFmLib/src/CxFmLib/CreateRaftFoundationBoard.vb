@@ -145,7 +145,7 @@ Public Class CreateRaftFoundationBoard
         ' Values from the last run are reused only when that run was on this floor. Otherwise the
         ' top defaults to this floor's bottom and the bottom sits one thickness below it, e.g.
         ' floor 0.000 with 200 gives -0.200.
-        If SharedFloorNum <> FirstFloorNum Then
+        If SharedFloorNum <> FirstFloorNum OrElse SharedRaftTopElevation Is Nothing Then
             RaftElevationComboBoxEdit.Text = "本层           底标高" + Format(FloorBottomLevel, "0.000") + "m"
             RaftbottomComboBoxEdit.Text = Format((FloorBottomLevel * 1000 - RaftThick) / 1000, "0.000")
         Else
@@ -555,6 +555,7 @@ Public Class CreateRaftFoundationBoard
                     k = k + 1
                     Continue Do
                 ElseIf PolylineUtil.IsContains(OnlyAreaPolygon(i), OnlyAreaPolygon(k)) Then
+                    If k < i Then i = i - 1
                     OnlyAreaPolygon.Remove(OnlyAreaPolygon(k))
                     Continue Do
                 End If
@@ -657,12 +658,14 @@ Public Class CreateRaftFoundationBoard
     End Sub
 
     ''' <summary>
-    ''' If the top holds a keyword label, the stored RaftTopElevation is used instead. It holds the
-    ''' floor bottom until GetDate runs.
+    ''' If the top holds the upper-level label, the floor top level is used. Any other keyword
+    ''' label uses the stored RaftTopElevation instead. It holds the floor bottom until GetDate runs.
     ''' </summary>
     Private Sub ThickToBottom(i As String)
         If IsNumeric(RaftElevationComboBoxEdit.Text) Then
             RaftbottomComboBoxEdit.Text = Format(((RaftElevationComboBoxEdit.Text * 1000 - i) / 1000), "0.000")
+        ElseIf RaftElevationComboBoxEdit.Text.Contains("上层") Then
+            RaftbottomComboBoxEdit.Text = Format(((FloorTopLevel * 1000 - i) / 1000), "0.000")
         Else
             RaftbottomComboBoxEdit.Text = Format(((RaftTopElevation * 1000 - i) / 1000), "0.000")
         End If
