@@ -408,9 +408,9 @@ Public Class CustomBoardRebar
                 ' names any board that one of the new bars of the same kind was placed on.
                 For Each item In listInstanceMj
                     For Each itemText In listSymbleName
-                        ' String.Contains tests for a substring on the comma list, not a whole id.
-                        ' Id "1A" also matches a stored list "21A,30".
-                        If item.BoardList.Contains(itemText) Then
+                        ' Both sides are wrapped in commas, so only a whole id on the list matches.
+                        ' Id "1A" does not match a stored list "21A,30".
+                        If ("," & item.BoardList & ",").Contains("," & itemText & ",") Then
                             CType(item.GetEntity, MxDrawEntity).Erase()
                             Exit For
                         End If
@@ -418,7 +418,7 @@ Public Class CustomBoardRebar
                 Next
                 For Each item In listInstanceDj
                     For Each itemText In listSymblebjbz
-                        If item.BoardList.Contains(itemText) Then
+                        If ("," & item.BoardList & ",").Contains("," & itemText & ",") Then
                             CType(item.GetEntity, MxDrawEntity).Erase()
                             Exit For
                         End If
@@ -446,6 +446,7 @@ Public Class CustomBoardRebar
             PubModule.m_DbM.RaiseRecoEnd()
             PubModule.m_DbM.CptCadObj.UpdateDisplay()
             SingleProgress.Close()
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, ModuleConst.Cx_Title)
         End Try
     End Sub
 
@@ -733,7 +734,9 @@ Public Class CustomBoardRebar
                         Next
                         Exit Sub
                     Case MCAD_McUiPrStatus.mcKeyWord
-                        DrawBoardRebarSlj(pickRange)
+                        If pickRange.pPolyline IsNot Nothing Then
+                            DrawBoardRebarSlj(pickRange)
+                        End If
                     Case MCAD_McUiPrStatus.mcOk
                         Dim currBoard As XInstance = XElementCreate.CreateAttrBase(PubModule.m_DbM.CptCadObj, ui.Entity)
                         If Not currBoard Is Nothing AndAlso currBoard.ComponentType = ModuleConst.Cx_b_Board Then
@@ -759,8 +762,8 @@ Public Class CustomBoardRebar
         End Sub
 
         ''' <summary>
-        ''' Returns on the first listed board that either has the same handle (False) or meets the
-        ''' judged board's outline with no extension (True). The first pick is always accepted, and
+        ''' Returns False if any listed board has the same handle; otherwise True on the first that
+        ''' meets the judged board's outline with no extension. The first pick is always accepted, and
         ''' a board touching none of the picked boards is rejected.
         ''' </summary>
         Private Function IsNeedBoard(listBoard As List(Of XInstanceBoard), judgeBoard As XInstanceBoard) As Boolean
@@ -772,6 +775,8 @@ Public Class CustomBoardRebar
                     If board.GetHandle = judgeBoard.GetHandle Then
                         Return False
                     End If
+                Next
+                For Each board In listBoard
                     Dim resultPt = geo.IntersectWith(board.GetGeometry, MCAD_McExtendOption.mcExtendNone)
                     If resultPt IsNot Nothing AndAlso resultPt.Count > 0 Then
                         Return True
@@ -1333,6 +1338,7 @@ L7:
                 If PubModule.m_UiM.DrawParam.BtnThreePointVisible Then
                     listPt.Add(ui.value)
                     If listPt.Count = 1 Then
+                        currFjZzCurveClass = Nothing
                         PubModule.m_UiM.GuidanceTool.SetInfo(ModuleConst.Cx_QXZYTBYDDWZ)
                     ElseIf listPt.Count = 2 Then
                         PubModule.m_UiM.GuidanceTool.SetInfo(ModuleConst.Cx_SJNDZDDWZ)
@@ -1355,8 +1361,9 @@ L7:
                     End If
                 End If
 
-                ' currFjZzCurveClass keeps the last segment the cursor was inside. It is never
-                ' reset after a save, so each further click saves another bar there.
+                ' currFjZzCurveClass keeps the last segment the cursor was inside. Outside
+                ' three-point mode it is not reset after a save, so each further click saves another
+                ' bar there; three-point mode resets it on the first point of the next bar.
                 If currFjZzCurveClass Is Nothing Then
                     Continue While
                 End If
