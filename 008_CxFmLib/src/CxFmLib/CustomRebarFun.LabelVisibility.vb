@@ -32,13 +32,13 @@ Partial Public Class CustomRebarFun
         Dim typeFiter = ""
         ' The filter covers only the active floor, so text on other floors keeps its old labels.
         typeFiter &= "0," & PubModule.m_UiM.ActivityFloor & CxEnumCptType.BeamName
-        typeFiter &= "0," & PubModule.m_UiM.ActivityFloor & CxEnumCptType.ColumnName
-        typeFiter &= "0," & PubModule.m_UiM.ActivityFloor & CxEnumCptType.SlabName
-        typeFiter &= "0," & PubModule.m_UiM.ActivityFloor & CxEnumCptType.WallName
-        typeFiter &= "0," & PubModule.m_UiM.ActivityFloor & CxEnumCptType.CasingColumnName
-        typeFiter &= "0," & PubModule.m_UiM.ActivityFloor & CxEnumCptType.BeamBasicBarTotalName
-        typeFiter &= "0," & PubModule.m_UiM.ActivityFloor & CxEnumCptType.BeamStirrupTotalName
-        typeFiter &= "0," & PubModule.m_UiM.ActivityFloor & CxEnumCptType.BeamSupportBarTotalName
+        typeFiter &= ",0," & PubModule.m_UiM.ActivityFloor & CxEnumCptType.ColumnName
+        typeFiter &= ",0," & PubModule.m_UiM.ActivityFloor & CxEnumCptType.SlabName
+        typeFiter &= ",0," & PubModule.m_UiM.ActivityFloor & CxEnumCptType.WallName
+        typeFiter &= ",0," & PubModule.m_UiM.ActivityFloor & CxEnumCptType.CasingColumnName
+        typeFiter &= ",0," & PubModule.m_UiM.ActivityFloor & CxEnumCptType.BeamBasicBarTotalName
+        typeFiter &= ",0," & PubModule.m_UiM.ActivityFloor & CxEnumCptType.BeamStirrupTotalName
+        typeFiter &= ",0," & PubModule.m_UiM.ActivityFloor & CxEnumCptType.BeamSupportBarTotalName
         Dim ents = GraphicFilter.GetAllEntity1(typeFiter, "0", Nothing)
         ' Only multiline text entities are kept; other entities matched by the filter are left
         ' untouched.
