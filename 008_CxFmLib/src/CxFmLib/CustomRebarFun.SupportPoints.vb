@@ -358,7 +358,7 @@ Partial Public Class CustomRebarFun
     Private Class SameZzPoint
         Public listZzPoint As New List(Of ZzPoint)
         Public pNum As Integer
-        Public pArc As New MxDrawArc
+        Public pArc As MxDrawArc = Nothing
 
     End Class
 
