@@ -165,7 +165,7 @@ Namespace CxFmLib
                     Dim pinumbermatch As Match = Regex.Match(value, "\d+$")
                     If pinumbermatch.Success Then
                         Dim ss As String = pinumbermatch.Value
-                        value = value.Replace(ss, "")
+                        value = value.Substring(0, pinumbermatch.Index)
                         ' Only the first non-zero digit of the trailing run is used. "3" gives 3,
                         ' "12" gives 1, "02" gives 2, and "0" keeps the default of 2.
                         Dim pinumber As Match = Regex.Match(ss, "[1-9]")
@@ -178,7 +178,7 @@ Namespace CxFmLib
                     If chars.Count > 2 Then
                         ' A leading ⊙ directly followed by a digit gets an @ inserted, so "⊙200"
                         ' becomes "⊙@200".
-                        If chars(0) = "⊙" OrElse chars(0) = "Ф" Then
+                        If chars(0) = "⊙" OrElse chars(0) = "Φ" Then
                             If IsNumeric(chars(1)) Then
                                 Dim sdfd As String = chars(0) & "@"
                                 If chars.Count > 1 Then
