@@ -196,6 +196,8 @@ TopOfSelectSymble:
                 '是否需要按照多个坡道的边框绘制
                 If count = listXSymbleParameter.Count Then
                     Msgresult = MsgBox("按照各个坡道的边线绘制？" & Chr(13) & Chr(10) & "请选择", vbYesNo, common.title)
+                Else
+                    Msgresult = MsgBoxResult.Yes
                 End If
                 ' With No, each ramp group is re-edited, starting from its stored points and
                 ' levels.
