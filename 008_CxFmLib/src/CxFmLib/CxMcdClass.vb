@@ -258,10 +258,9 @@ Public Class CxOtherDoor
         Dim max As Double = Double.MinValue
         For i = 0 To Me.ListCurve.Count - 1
             Dim line = TryCast(ListCurve(i), CxLine)
-            ' Any curve that is not a line ends the search and leaves StartLine unset, even if a
-            ' longer line was already found. Arcs from the second constructor are added after the
-            ' lines, so they trigger this, and GetDoorWindowHole then returns Nothing.
-            If line Is Nothing Then Return
+            ' Curves that are not lines are skipped, so arcs from the second constructor do not
+            ' affect the choice of the longest line.
+            If line Is Nothing Then Continue For
             Dim len = Me.ListCurve(i).Distance()
             If len > max Then
                 max = len
