@@ -177,6 +177,7 @@ Public Class CxMcdCreate
         End If
 
         If IsTwoAngleVerticle(list(0).Angle, list(1).Angle, 0.5) = False Then
+            listLe.AddRange(list)
             Return Nothing
         End If
 
@@ -188,11 +189,13 @@ Public Class CxMcdCreate
         ' 250 gives 3.6 and passes, while 600 against 250 gives 2.4 and fails.
         If l1 > l2 Then
             If l1 / l2 < 3 Then
+                listLe.AddRange(list)
                 Return Nothing
             End If
             DoorLine = list(0)
         Else
             If l2 / l1 < 3 Then
+                listLe.AddRange(list)
                 Return Nothing
             End If
             DoorLine = list(1)
@@ -219,10 +222,12 @@ Public Class CxMcdCreate
             Next
         Loop
         If list.Count < 3 Then
+            listLe.AddRange(list)
             Return Nothing
         End If
 
 
+        list.Remove(DoorLine)
         For Each it In list
             If IsSameOrInverseAngle(DoorLine.Angle, it.Angle, 1) Then
                 If Math.Abs(DoorLine.distance - it.distance) < 1 Then
@@ -257,7 +262,7 @@ Public Class CxMcdCreate
         For Each list As List(Of CxLine) In ccList
             ' A parallel group with fewer than 3 lines cannot form a window, so its lines go back
             ' unused.
-            If list.Count < 3 Then
+            If list.Count < 3 OrElse cxWindows.Count > 0 Then
                 listLe.AddRange(list)
                 Continue For
             End If
@@ -269,23 +274,25 @@ Public Class CxMcdCreate
             For Each list1 As List(Of CxLine) In ccList2
                 ' The precise match takes only runs of exactly 4 lines. The fuzzy one takes any
                 ' run of 3 or more.
-                If list1.Count <> 4 Then
+                If list1.Count <> 4 OrElse cxWindows.Count > 0 Then
                     listLe.AddRange(list1)
                     Continue For
                 End If
 
                 Dim res = GetPrecisionWindowLine(list1)
                 If res Is Nothing Then
+                    listLe.AddRange(list1)
                     Continue For
                 End If
                 Dim w = CreateCxWindow(res, True)
                 listLe.AddRange(list1)
                 ' Only the first window found is returned, so callers call again on the reduced
                 ' listLe to find more.
-                Return w
+                cxWindows.Add(w)
             Next
 
         Next
+        If cxWindows.Count > 0 Then Return cxWindows(0)
         Return Nothing
 
 
@@ -299,7 +306,7 @@ Public Class CxMcdCreate
         listLe.Clear()
 
         For Each list As List(Of CxLine) In ccList
-            If list.Count < 3 Then
+            If list.Count < 3 OrElse cxWindows.Count > 0 Then
                 listLe.AddRange(list)
                 Continue For
             End If
@@ -307,19 +314,22 @@ Public Class CxMcdCreate
             OrderListParallelCxLine(list)
             Dim ccList2 As Collection = GetGroupByDist(list, inMaxDist, inMinDist)
             For Each list1 As List(Of CxLine) In ccList2
-                If list1.Count < 3 Then
+                If list1.Count < 3 OrElse cxWindows.Count > 0 Then
                     listLe.AddRange(list1)
                     Continue For
                 End If
                 Dim res = GetFuzzyWindowLine(list1)
                 If res Is Nothing Then
+                    listLe.AddRange(list1)
                     Continue For
                 End If
                 Dim w = CreateCxWindow(res, True)
-                Return w
+                listLe.AddRange(list1)
+                cxWindows.Add(w)
             Next
 
         Next
+        If cxWindows.Count > 0 Then Return cxWindows(0)
         Return Nothing
 
 
@@ -351,10 +361,12 @@ Public Class CxMcdCreate
 
             ' On success the matched lines are left out of list. On failure every line taken is
             ' added back to list.
-            If res.Count >= 3 Then Return res
+            If res.Count >= 3 Then
+                list.AddRange(li)
+                Return res
+            End If
             li.AddRange(res)
 
-            i += 1
         Loop
         list.AddRange(li)
         Return Nothing
@@ -387,10 +399,12 @@ Public Class CxMcdCreate
 
             End While
 
-            If res.Count >= 3 Then Return res
+            If res.Count >= 3 Then
+                list.AddRange(li)
+                Return res
+            End If
             li.AddRange(res)
 
-            i += 1
         Loop
         list.AddRange(li)
         Return Nothing
