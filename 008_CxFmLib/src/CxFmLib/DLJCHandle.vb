@@ -48,7 +48,7 @@ Public Class DLJCHandle
             ' Every component gets the project thickness here, whatever its own symbol says.
             dljc.PoleDim.Thick = thick
             Dim resPoint As ResultDrawPointComponent = Me.DrawInsIF(dljc, pInsParaIf, True)
-            If resPoint Is Nothing Then Continue For
+            If resPoint Is Nothing OrElse resPoint.Instanse Is Nothing Then Continue For
             Me.RecoResult.AddIns(resPoint.Instanse)
 
             Dim entDljc As MxDrawXLib.MxDrawEntity = resPoint.Instanse.GetEntity
@@ -81,7 +81,7 @@ Public Class DLJCHandle
                 dljc.Err.Add(CptErrorType.err_nameError)
         End Select
         If rp Is Nothing Then Return Nothing
-        If rp.Instanse Is Nothing Then Return Nothing
+        If rp.Instanse Is Nothing Then Return If(rp.IsRetry, rp, Nothing)
 
         Dim ent As MxDrawXLib.MxDrawEntity = rp.Instanse.GetEntity
         ' Both casts throw if the matched symbol is not an XSymbleIndependentFoundation. The top
