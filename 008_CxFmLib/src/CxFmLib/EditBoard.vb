@@ -291,18 +291,32 @@ Public Class EditBoard
 
     Public Shared Function JudgeIsCross(pPolyline As MxDrawPolyline) As Boolean
         Dim resbuf = pPolyline.GetProp("CurveBoardName")
-        ' Without the CurveBoardName property there are no curves to test, and the outline is
-        ' rejected.
-        If resbuf Is Nothing Then
-            Return False
-        End If
+        ' Without the CurveBoardName property the curves are taken from the polyline's own
+        ' lines and arcs.
         Dim listCurve As New List(Of MxDrawCurve)
-        For j = 0 To resbuf.Count - 1
-            Dim obj = resbuf.AtObject(j)
-            If TypeOf obj Is MxDrawCurve Then
-                listCurve.Add(DirectCast(obj, MxDrawCurve))
-            End If
-        Next
+        If resbuf Is Nothing Then
+            Dim baseLines As New List(Of MxDrawLine)
+            Dim baseArcs As New List(Of MxDrawArc)
+            Dim baseTexts As List(Of MxDrawText) = Nothing
+            Dim baseCircles As List(Of MxDrawCircle) = Nothing
+            Dim basePolyline() As MxDrawPolyline = {pPolyline}
+            BelneVia.MxDbOperation.GetBaseData(basePolyline, baseLines, baseArcs, baseTexts, baseCircles)
+            Dim baseObjs As New List(Of Object)
+            baseObjs.AddRange(baseLines)
+            baseObjs.AddRange(baseArcs)
+            For Each obj In baseObjs
+                If TypeOf obj Is MxDrawCurve Then
+                    listCurve.Add(DirectCast(obj, MxDrawCurve))
+                End If
+            Next
+        Else
+            For j = 0 To resbuf.Count - 1
+                Dim obj = resbuf.AtObject(j)
+                If TypeOf obj Is MxDrawCurve Then
+                    listCurve.Add(DirectCast(obj, MxDrawCurve))
+                End If
+            Next
+        End If
         For i = 0 To listCurve.Count - 1
             For j = 0 To listCurve.Count - 1
                 If i = j Then
