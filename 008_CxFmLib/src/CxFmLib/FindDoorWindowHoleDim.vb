@@ -42,7 +42,7 @@ Public Class FindDoorWindowHoleDim
                 If mFilterClass.Contains(mText.TextString, type) = False Then Continue For
                 If mText.TextString.Length <= 1 Then Continue For
                 ' Plain numbers such as 1200 or (12.5) are sizes, not labels.
-                If Regex.IsMatch(mText.TextString, "^\s*[(]?\d+(\.\d+)?s*[)]?\s*$") Then Continue For
+                If Regex.IsMatch(mText.TextString, "^\s*[(]?\d+(\.\d+)?\s*[)]?\s*$") Then Continue For
                 If BelneVia.MxDbOperation.FiltTextAboutChinese(mText.TextString, 3) Then Continue For
                 If mSameTextEntityCalss.AddText(mText) = False Then Continue For
 
@@ -62,7 +62,7 @@ Public Class FindDoorWindowHoleDim
                     Dim type As String = Nothing
                     If mFilterClass.Contains(mAttrib.TextString, type) = False Then Continue For
                     If mAttrib.TextString.Length <= 1 Then Continue For
-                    If Regex.IsMatch(mAttrib.TextString, "^\s*[(]?\d+(\.\d+)?s*[)]?\s*$") Then Continue For
+                    If Regex.IsMatch(mAttrib.TextString, "^\s*[(]?\d+(\.\d+)?\s*[)]?\s*$") Then Continue For
                     If BelneVia.MxDbOperation.FiltTextAboutChinese(mAttrib.TextString, 3) Then Continue For
                     If mSameTextEntityCalss.AddText(CType(mAttrib, MxDrawText)) = False Then Continue For
                     dimItem = CreateMcdDim(CType(mAttrib, MxDrawText), type)
