@@ -82,7 +82,7 @@ Partial Public Class GeneralFunction
                     GetHalfAng(minAngle, maxAngle, cutAngle)
                     Dim halfAngle As Double = (maxAngle + minAngle) / 2
                     Dim extendArc As MxDrawArc = GraphicConstruct.ConstructArc(tempXPoints.Item(0), tempArc.GetStartPoint, tempXPoints.Item(1))
-                    Dim resultPolyline As New MxDrawPolyline
+                    Dim resultPolyline As MxDrawPolyline = Nothing
                     ' A pick in the half nearer the arc start extends the start end back to the
                     ' first circle crossing. A pick in the other half extends past the arc end.
                     If minAngle <= cutAngle AndAlso cutAngle <= halfAngle Then
@@ -163,7 +163,7 @@ Partial Public Class GeneralFunction
                         GetHalfAng(minAngle, maxAngle, cutAngle)
                         Dim halfAngle As Double = (maxAngle + minAngle) / 2
                         Dim extendArc As MxDrawArc = GraphicConstruct.ConstructArc(tempXPoints.Item(0), tempArc.GetStartPoint, tempXPoints.Item(1))
-                        Dim resultPolyline As New MxDrawPolyline
+                        Dim resultPolyline As MxDrawPolyline = Nothing
                         ' Only the last span is extended here, and only at its end. A pick in the
                         ' start half leaves it unchanged.
                         If halfAngle < cutAngle AndAlso cutAngle <= maxAngle Then
@@ -211,7 +211,7 @@ Partial Public Class GeneralFunction
                         GetHalfAng(minAngle, maxAngle, cutAngle)
                         Dim halfAngle As Double = (maxAngle + minAngle) / 2
                         Dim extendArc As MxDrawArc = GraphicConstruct.ConstructArc(tempXPoints.Item(0), tempArc.GetStartPoint, tempXPoints.Item(1))
-                        Dim resultPolyline As New MxDrawPolyline
+                        Dim resultPolyline As MxDrawPolyline = Nothing
                         ' Only the first span is extended here, and only at its start.
                         If minAngle <= cutAngle AndAlso cutAngle <= halfAngle Then
                             resultPolyline = MxMath.PolylineUtil.NewPolyline(extendArc.GetStartPoint, tempArc.GetStartPoint, tempArc.GetEndPoint)
