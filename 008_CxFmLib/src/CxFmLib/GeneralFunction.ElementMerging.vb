@@ -277,8 +277,8 @@ Partial Public Class GeneralFunction
     ''' <summary>
     ''' The survivor depends on direction. If beam 1 starts at beam 2's end, beam 1's spans move
     ''' onto beam 2, beam 1 is erased and AsserMe runs on beam 2. If beam 1 ends at beam 2's start,
-    ''' beam 2's spans move onto beam 1, and beam 2 is erased. Beams that meet in neither way return
-    ''' False.
+    ''' beam 2's spans move onto beam 1, beam 2 is erased and AsserMe runs on beam 1. Beams that meet
+    ''' in neither way return False.
     ''' </summary>
     Private Function MergeBaseBeam(pBaseBeam1 As RenraRio.XDbInstance.XInstanceBaseBeam, pBaseBeam2 As RenraRio.XDbInstance.XInstanceBaseBeam) As Boolean
         If isSamePt(pBaseBeam1.sPt, pBaseBeam2.ePt, 10) Then
@@ -294,6 +294,7 @@ Partial Public Class GeneralFunction
                 pBaseBeam1.AddSpan(vSpanItem.GetLocationCuve, vSpanItem.GetDrawWidth, vSpanItem.GetDrawHeight)
             Next
             pBaseBeam2.GetEntity.Erase()
+            pBaseBeam1.AsserMe()
             PubModule.m_DbM.CptCadObj.UpdateDisplay()
             Return True
         End If
