@@ -149,7 +149,7 @@ Public Class BeamRebarEditForm
         ' sit at the screen position of the entity's bounding-box corner. CadObj_CustomEvent
         ' repeats this placement, so keep both in step.
         If currRebarName = SA_CustomName_BeamSymbol Then
-            Dim startPt = m_DbM.CptCadObj.PointToScreen(m_DbM.CptCadObj.Location)
+            Dim startPt = m_DbM.CptCadObj.PointToScreen(Point.Empty)
             startPt.Y += 400
             Me.Location = startPt
         Else
@@ -198,7 +198,7 @@ Public Class BeamRebarEditForm
     Private Sub CadObj_CustomEvent(sender As Object, e As AxMxDrawXLib._DMxDrawXEvents_CustomEventEvent)
         If e.sEventName = EventMoveBefor Then
             If currRebarName = SA_CustomName_BeamSymbol Then
-                Dim startPt = m_DbM.CptCadObj.PointToScreen(m_DbM.CptCadObj.Location)
+                Dim startPt = m_DbM.CptCadObj.PointToScreen(Point.Empty)
                 startPt.Y += 400
                 Me.Location = startPt
             Else

@@ -77,7 +77,7 @@ Public Class ErrDrawingForm
         If listErrNode.Count = 0 Then Return
 
         Me.Show(PubModule.m_UiM.MainForm)
-        Me.Location = mCadObj.PointToScreen(mCadObj.Location)
+        Me.Location = mCadObj.PointToScreen(Point.Empty)
 
     End Sub
 

@@ -185,7 +185,7 @@ Namespace CxFmLib
                                 fz.listCus = pickCusts
                                 fz.currType = currType
 
-                                Dim point As Point = m_DbM.CptCadObj.PointToScreen(m_DbM.CptCadObj.Location)
+                                Dim point As Point = m_DbM.CptCadObj.PointToScreen(Point.Empty)
                                 ' The form opens 62 pixels below the top-left corner of the
                                 ' drawing control, in screen coordinates.
                                 point.Y = point.Y + 62
