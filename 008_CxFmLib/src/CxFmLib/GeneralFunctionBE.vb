@@ -175,6 +175,7 @@ Partial Public Class GeneralFunction
                         '   点击鼠标左键后,删除前基体
                         If status = MCAD_McUiPrStatus.MCAD_McUiPrStatus_RET_OK Then
                             Dim pPoint As MxDrawPoint = ue.value()
+                            isGraphic = False
                             ' Without a draw context PyFun1 commits the offset. The distance is
                             ' the gap between the picked point and the closest point on the
                             ' location curve.
@@ -224,6 +225,8 @@ Partial Public Class GeneralFunction
                                 If Not CBool(GeneralFunctionBarUi.BtnPyCopy.EditValue) Then
                                     pyEntity.Erase()
                                 End If
+                            Else
+                                copyEntity.Erase()
                             End If
                             haveCus = False
                             Exit Do
