@@ -104,7 +104,7 @@ Public Class GradientArrowParent
                 End If
                 ' Reset so that later passes prompt for a point again.
                 newlistIsNull = True
-                If GradientArrowParent.listXSymbleParameter IsNot Nothing Then
+                If GradientArrowParent.listXSymbleParameter IsNot Nothing AndAlso GradientArrowParent.listXSymbleParameter.Count > 0 Then
 
                     PubModule.m_UiM.GuidanceTool.SetInfo(Const_Strings.StrGradientArrowParent_3)
                     StartDynDraw()
@@ -315,7 +315,7 @@ LineEnd:
         If enlist.Count = 0 Then
             Return Nothing
         ElseIf enlist.Count = 2 Then
-            Dim pt As MxDrawXLib.MxDrawPoint = New MxDrawXLib.MxDrawPointClass()
+            Dim pt As MxDrawXLib.MxDrawPoint = pPoint
             If MxMath.GeometryMath.GetLineAngle(pt, angleList(0)) >= MxMath.GeometryMath.GetLineAngle(pt, angleList(1)) Then
                 Return enlist(0)
             Else
