@@ -565,9 +565,10 @@ Namespace CxFmLib
 
     Public Function Clone() As GroupGriderParagraph
       Dim newJt As New GroupGriderParagraph()
-      ' Only the list is copied, and the segments themselves are shared. mHasId and the ordering
-      ' line start out empty in the clone.
+      ' Only the list is copied, and the segments themselves are shared. mHasId starts out empty
+      ' in the clone, and the ordering line is shared.
       newJt.mList = mList.ToList()
+      newJt.mLeveLine = mLeveLine
       Return newJt
     End Function
   End Class
