@@ -66,7 +66,7 @@ Public Class GroupGriderParagraphManager
                         ' projection test.
                         If RaldaZa.MxBase.MxMath.GeometryMath.IsSameOrInverseAngle(drawLine2.Angle, 90, 1) Then
                             If Not RaldaZa.MxBase.MxMath.GeometryMath.IsSameOrInverseAngle(drawLine2.Angle, 90, 0.05) Then
-                                If drawLine2.Angle > 90 Or drawLine2.Angle > 270 Then
+                                If drawLine2.Angle > 180 Then
                                     Dim dis As Double = CalcDistance(drawLine2.StartPt, drawLine2.EndPt, False)
                                     drawLine2.EndPt = GetExtendPoint(drawLine2.StartPt, AngleToRadian(90), -dis)
                                 Else
@@ -112,9 +112,11 @@ Public Class GroupGriderParagraphManager
                         For i As Integer = 0 To GroupPararllBox.Item(t.pParallBoxItem).Count - 1
                             AddGriderParagraph(gs, GroupPararllBox.Item(t.pParallBoxItem).Item(i))
                         Next
-                        ' The absorbed group is removed from its box once its paragraphs have been
-                        ' merged into gs.
-                        GroupPararllBox.Remove(t.pParallBoxItem)
+                    Next
+                    ' The absorbed group is removed from its box once its paragraphs have been
+                    ' merged into gs.
+                    For Each t As LocationRecord In CType(hasInserctLocation, IEnumerable(Of LocationRecord)).Skip(1).Reverse()
+                        mList(t.mListItem).ListParallBox(t.ParallBoxItem).Remove(t.pParallBoxItem)
                     Next
                     Me.AddGriderParagraph(gs, gp)
                     pb.UnionBox(New CxBox(gp.ToPolyline.GetBoundingBox2))
