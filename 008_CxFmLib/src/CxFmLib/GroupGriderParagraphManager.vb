@@ -75,7 +75,7 @@ Public Class GroupGriderParagraphManager
                                 End If
                             End If
                         End If
-                        If IsPointProjectOnSegment(drawLine.StartPt, drawLine2.StartPt, drawLine2.EndPt) OrElse IsPointProjectOnSegment(drawLine2.StartPt, drawLine.StartPt, drawLine.EndPt) Then
+                        If IsPointProjectOnSegment(drawLine.StartPt, drawLine2.StartPt, drawLine2.EndPt) OrElse IsPointProjectOnSegment(drawLine.EndPt, drawLine2.StartPt, drawLine2.EndPt) OrElse IsPointProjectOnSegment(drawLine2.StartPt, drawLine.StartPt, drawLine.EndPt) Then
                             Dim record As New LocationRecord
                             record.mListItem = pLine.First
                             record.ParallBoxItem = pLine.Last
@@ -323,10 +323,10 @@ Public Class GroupGriderParagraphManager
             Dim w As Boolean
             If (IsMaxPt(pt2, drawGp.EndPt, 2) AndAlso IsMaxPt(drawGp.EndPt, pt1, 2)) Then
                 drawGp.EndPt = pt1
-                ' A trimmed remainder under 10 units returns without touching supports, and the
-                ' caller keeps checking drawGp.
+                ' A trimmed remainder under 10 units returns True without touching supports, so the
+                ' caller drops drawGp.
                 If drawGp.StartPt.DistanceTo(drawGp.EndPt) < 10 * 1 Then
-                    Return False
+                    Return True
                 End If
                 ' Only one support is checked per branch. The matching support is cleared on
                 ' drawGp in the If branch and on gp2 in the ElseIf.
@@ -345,7 +345,7 @@ Public Class GroupGriderParagraphManager
             ElseIf (IsMaxPt(drawGp.EndPt, pt2, 2) AndAlso IsMaxPt(pt2, drawGp.StartPt, 2)) Then
                 drawGp.StartPt = pt2
                 If drawGp.StartPt.DistanceTo(drawGp.EndPt) < 10 * 1 Then
-                    Return False
+                    Return True
                 End If
                 If Not drawGp.StartSupport.IsNothing Then
                     w = False

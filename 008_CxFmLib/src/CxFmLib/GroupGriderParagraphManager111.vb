@@ -58,6 +58,7 @@ Public Class GroupGriderParagraphManager111
             End If
 
             If GeometryMath.IsPointProjectOnSegment(gpLine.StartPt, pline.StartPt, pline.EndPt) OrElse
+                GeometryMath.IsPointProjectOnSegment(gpLine.EndPt, pline.StartPt, pline.EndPt) OrElse
                 GeometryMath.IsPointProjectOnSegment(pline.StartPt, gpLine.StartPt, gpLine.EndPt) Then
                 AddGriderParagraph(p, gp)
                 Return
@@ -125,7 +126,7 @@ Public Class GroupGriderParagraphManager111
                             pggp.Remove(i)
                             Continue While
                         Else
-                            If layerPercent > LayerColor.GetMLayerPercent(layer) Then
+                            If layerPercent > LayerColor.GetMLayerPercent(gp.Layer) Then
 
                                 SetGriderParagraphBeamDim(drawGp, gp)
 
@@ -193,7 +194,7 @@ Public Class GroupGriderParagraphManager111
             OrderClass.IsMaxPt(drawGp.EndPt, pedalPoint1, 2) Then
             drawGp.EndPt = pedalPoint1
             If drawGp.StartPt.DistanceTo(drawGp.EndPt) < 10 Then
-                Return False
+                Return True
             End If
             Return False
         End If
@@ -201,7 +202,7 @@ Public Class GroupGriderParagraphManager111
             OrderClass.IsMaxPt(pedalPoint2, drawGp.StartPt, 2) Then
             drawGp.StartPt = pedalPoint2
             If drawGp.StartPt.DistanceTo(drawGp.EndPt) < 10 Then
-                Return False
+                Return True
             End If
             Return False
         End If
