@@ -104,9 +104,11 @@ Namespace CxFmLib
             For i = 0 To listTempSpan.Count - 1
                 Dim tmpSpan = listTempSpan(i)
                 If tmpSpan.GetCenterPolyline.GetLength2 < 50 Then
+                    xBeamIns.GetEntity.Erase()
                     Return Nothing
                 End If
                 If tmpSpan.GetCenterPolyline.GetLength2 <= 50 Then
+                    xBeamIns.GetEntity.Erase()
                     Return Nothing
                 End If
                 Dim newxInsSpan As XDbInstance.XInstanceBaseBeamSpan
