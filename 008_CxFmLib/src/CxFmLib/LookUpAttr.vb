@@ -247,6 +247,11 @@ Public Class LookUpAttr
         End If
 
         If Not (TypeOf Me.NameComEdit.EditValue Is String) Then
+            Dim curIns As XInstance = TryCast(Me.PropertyGridControlLookUp.SelectedObject, XInstance)
+            Dim curData As XElemData = TryCast(Me.NameComEdit.EditValue, XElemData)
+            If curIns IsNot Nothing AndAlso curData IsNot Nothing AndAlso curIns.GetXSymble().Id = curData.mxEle.Id Then
+                Return
+            End If
             SelectInstanceChangeSymble()
             Return
         End If
@@ -273,7 +278,7 @@ Public Class LookUpAttr
                 End If
                 UpdateSelectInstanceSelect(arrElem)
                 ChangeInstanceName(txt, arrElem)
-                m_DbM.RaiseRefreshLookUpAttr(Me,New CxEvent.RefreshLookUpAttrEventArgs(arrElem, True, False))
+                m_DbM.RaiseRefreshLookUpAttr(Me,New CxEvent.RefreshLookUpAttrEventArgs(Me.PropertyGridControlLookUp.SelectedObjects, True, False))
             End If
             
 
@@ -539,9 +544,11 @@ Public Class LookUpAttr
             ChangeStructureType(changeSy)
         End If
 
-        ' arrElem is passed ByVal to this method, so the rebound array replaces only this local
-        ' copy. The caller still holds the original instances.
+        ' arrElem is passed ByVal to this method, so the rebound array is pushed to the drawing
+        ' selection and the grid here.
         UpdateSelectInstanceErrorAndSymble(arrElem, changeSy)
+        UpdateSelectInstanceSelect(arrElem)
+        PropertyGridControlLookUp.SelectedObjects = arrElem
 
         PropertyGridControlLookUp.RefreshAllProperties()
         m_DbM.CptCadObj.UpdateDisplay()
