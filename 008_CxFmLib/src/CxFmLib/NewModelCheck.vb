@@ -66,7 +66,7 @@ Public Class NewModelCheck
             modelCheckList.RefreshDataSource()
         Else
             Dim curNode As NewModelCheckData.CheckNode = Me.modelCheckList.GetDataRecordByNode(Me.modelCheckList.FocusedNode)
-            If curNode.Name Is Nothing Then Exit Sub
+            If curNode Is Nothing OrElse curNode.Name Is Nothing Then Exit Sub
             ' If the changed name matches the focused entry, only that record is updated and
             ' repainted. Any other name needs a full rebuild.
             If e.GetFullName = curNode.GetXSymbleFullName Then
@@ -196,8 +196,10 @@ Public Class NewModelCheck
 
         If pOriData.pLevel = 0 Then
             For Each node As DevExpress.XtraTreeList.Nodes.TreeListNode In Me.modelCheckList.Nodes
-                If node.Level = 0 Then
+                Dim data As NewModelCheckData.CheckNode = Me.modelCheckList.GetDataRecordByNode(node)
+                If node.Level = 0 AndAlso data.FullName = pOriData.oriData.FullName Then
                     Me.modelCheckList.FocusedNode = node
+                    Exit For
                 End If
             Next
         ElseIf pOriData.pLevel = 1 Then
