@@ -93,6 +93,9 @@ Public Class PickAxisForm
         m_DbM.CptCadObj.Refresh()
         m_DbM.CptCadObj.SaveDwgFile(m_DbM.CptCadObj.GetFileName)
         m_UiM.GuidanceTool.SetInfo("轴网识别完成")
+        RemoveHandler m_DbM.SelectFloorNodeChange, AddressOf SelectFloorNodeChange
+        RemoveHandler m_DbM.SelectComponentCatagrayNodeChange, AddressOf SelectComponentCatagrayNodeChange
+        RemoveHandler m_DbM.AfterCheckBaseGraphyNodeChange, AddressOf AfterCheckBaseGraphyNodeChange
         IsOpen = False
     End Sub
 
@@ -142,6 +145,9 @@ Public Class PickAxisForm
             End If
         Next
         Dim allEntity As List(Of MxDrawXLib.MxDrawEntity) = RaldaZa.MxBase.MxGraphic.GraphicFilter.GetAllEntity1(filterStr, Nothing, Nothing)
+        ' Entities the form hid are shown again before they leave the list, as on close.
+        SetAllEntityVisible(True)
+        listAllEntity.Clear()
 
         For Each _entity In allEntity
             If TypeOf _entity Is MxDrawCustomEntity Then
@@ -629,6 +635,8 @@ Public Class PickAxisForm
         Dim listLayerSide = CType(GridControl2.DataSource, List(Of DB.SLayer))
         Dim listEntitySign = GetListSampleHandle(listLayerSign)
         Dim listEntitySide = GetListSampleHandle(listLayerSide)
+        listAllSignHandle.Clear()
+        listAllSideHandle.Clear()
 
         For Each pickEntity As MxDrawEntity In listEntitySign
             pickEntity.Visible = True
@@ -812,7 +820,7 @@ Public Class PickAxisForm
             Else
                 Dim pts As MxDrawPoint() = RaldaZa.MxBase.MxMath.GeometryMath.GetPedalLine(dimAligned.DimLinePoint, dimText.Rotation, 300, 300)
                 Dim rotation1 As Double = RaldaZa.MxBase.MxMath.GeometryMath.AngleToRadian(Math.Abs(RaldaZa.MxBase.MxMath.GeometryMath.RadianToAngle(dimText.Rotation) - 90))
-                If RaldaZa.MxBase.MxMath.GeometryMath.GetPointToLineDistance(dimAligned.XLine1Point, pts(0), pts(1), True) - RaldaZa.MxBase.MxMath.GeometryMath.GetPointToLineDistance(dimAligned.XLine1Point, pts(0), pts(1), True) >= 0 Then
+                If RaldaZa.MxBase.MxMath.GeometryMath.GetPointToLineDistance(dimAligned.XLine1Point, pts(0), pts(1), True) - RaldaZa.MxBase.MxMath.GeometryMath.GetPointToLineDistance(dimAligned.XLine2Point, pts(0), pts(1), True) >= 0 Then
                     Dim pts1 As MxDrawPoint() = RaldaZa.MxBase.MxMath.GeometryMath.GetPedalLine(dimAligned.XLine2Point, rotation1, 300, 300)
                     Dim pts2 As MxDrawPoint() = RaldaZa.MxBase.MxMath.GeometryMath.GetPedalLine(dimAligned.XLine1Point, dimText.Rotation, 300, 300)
                     XLine1Point = dimAligned.XLine2Point
@@ -835,7 +843,7 @@ Public Class PickAxisForm
             Else
                 Dim pts As MxDrawPoint() = RaldaZa.MxBase.MxMath.GeometryMath.GetPedalLine(dimRotated.DimLinePoint, dimText.Rotation, 300, 300)
                 Dim rotation1 As Double = RaldaZa.MxBase.MxMath.GeometryMath.AngleToRadian(Math.Abs(RaldaZa.MxBase.MxMath.GeometryMath.RadianToAngle(dimText.Rotation) - 90))
-                If RaldaZa.MxBase.MxMath.GeometryMath.GetPointToLineDistance(dimRotated.XLine1Point, pts(0), pts(1), True) - RaldaZa.MxBase.MxMath.GeometryMath.GetPointToLineDistance(dimRotated.XLine1Point, pts(0), pts(1), True) >= 0 Then
+                If RaldaZa.MxBase.MxMath.GeometryMath.GetPointToLineDistance(dimRotated.XLine1Point, pts(0), pts(1), True) - RaldaZa.MxBase.MxMath.GeometryMath.GetPointToLineDistance(dimRotated.XLine2Point, pts(0), pts(1), True) >= 0 Then
                     Dim pts1 As MxDrawPoint() = RaldaZa.MxBase.MxMath.GeometryMath.GetPedalLine(dimRotated.XLine2Point, rotation1, 300, 300)
                     Dim pts2 As MxDrawPoint() = RaldaZa.MxBase.MxMath.GeometryMath.GetPedalLine(dimRotated.XLine1Point, dimText.Rotation, 300, 300)
                     XLine1Point = dimRotated.XLine2Point
