@@ -199,7 +199,7 @@ Public Class DLJCHandle
                 symble.IsRecoNew = True
             ElseIf TypeOf pPole.Geometry Is CxRect Then
                 Dim icfse As CxRect = pPole.Geometry
-                symble = m_DbM.MxDraw.CreateXSymbleIFFirst(Me.mMgrSy.DefaultName, pDrawData.FloorNum, icfse.Length, icfse.Width, pPole.PoleDim.Thick, False)
+                symble = m_DbM.MxDraw.CreateXSymbleIFFirst(Me.mMgrSy.GetMaxDefultName, pDrawData.FloorNum, icfse.Length, icfse.Width, pPole.PoleDim.Thick, False)
                 ' The return value is ignored; the call is made only to fill in rp's insertion
                 ' point, rotation and mirror flag for the new symbol.
                 PolylineUtil.IsSameClosedPolyline(symble.GetGeometry, pline, rp.InsertPt, rp.RotateAng, rp.IsMirror)

@@ -50,7 +50,7 @@ Namespace CxFmLib
             ' Collection indices start at 1. Erased poles are removed in place, so the index moves
             ' on only when the current item is kept.
             Dim i As Integer = 1
-            While i < (mObjCol.Count - 1)
+            While i <= mObjCol.Count
                 Dim curPole As Pole = mObjCol.Item(i)
                 If curPole.IsErased Then
                     mObjCol.Remove(i)
@@ -83,6 +83,7 @@ Namespace CxFmLib
             If resPtDrawPt Is Nothing Then
                 Return Nothing
             ElseIf resPtDrawPt.Instanse Is Nothing Then
+                If resPtDrawPt.IsRetry Then Return resPtDrawPt
                 Return Nothing
             End If
 
@@ -129,8 +130,9 @@ Namespace CxFmLib
                 ' With isForceDel the first other entity found is erased without any overlap test,
                 ' and the search ends.
                 If isForceDel Then
+                    Me.RecoResult.Remove(entTemp.ObjectID)
                     entTemp.Erase()
-                    Return False
+                    Return True
                 End If
 
                 Dim pline1 As MxDrawXLib.MxDrawPolyline = RenraRio.XComponentParam.GetComponentProfle(m_DbM.CptCadObj, entTemp)
@@ -293,7 +295,7 @@ Namespace CxFmLib
                         symbole.IsRecoNew = True
                     ElseIf TypeOf pPole.Geometry Is BelneVia.Geometry.CxRect Then
                         Dim geo As BelneVia.Geometry.CxRect = pPole.Geometry
-                        symbole = m_DbM.MxDraw.CreateXSymbleRectColunm(mMgrSy.DefaultName, pDrawData.FloorNum, CInt(geo.Length), CInt(geo.Width), False)
+                        symbole = m_DbM.MxDraw.CreateXSymbleRectColunm(mMgrSy.GetMaxDefultName(), pDrawData.FloorNum, CInt(geo.Length), CInt(geo.Width), False)
                         ' The match result is not used. The call only fills TempPto with the
                         ' placement of the new rectangle symbol.
                         RaldaZa.MxBase.MxMath.PolylineUtil.IsSameClosedPolyline(CType(symbole, RenraRio.XDbSymble.XSymblePoint).GetGeometry(),
@@ -327,6 +329,7 @@ Namespace CxFmLib
                 cHandle.mMgrSy.Clear()
                 cHandle.InitXSymble(pParamClass.FloorNum, False)
                 resPtDrawPt = cHandle.NewInstanceByPole(pPole, pParamClass, True)
+                If resPtDrawPt.Instanse Is Nothing Then Return Nothing
             End If
 
             Dim ent As MxDrawXLib.MxDrawEntity = resPtDrawPt.Instanse.GetEntity
