@@ -258,8 +258,8 @@ Namespace CxFmLib
           ElseIf endPoint.Count > 1 Then
             Dim mindis As Double = Double.MaxValue
             For index As Integer = 0 To endPoint.Count - 1
-              ' This also keeps the hit nearest endPt, the same rule as for the start support.
-              Dim tmpDisn As Double = endPoint.Item(index).DistanceTo(endPt)
+              ' This keeps the hit nearest startPt, the face of the support toward the span.
+              Dim tmpDisn As Double = endPoint.Item(index).DistanceTo(startPt)
               If tmpDisn < mindis Then
                 mindis = tmpDisn
                 newEndPt = endPoint.Item(index)
@@ -614,7 +614,7 @@ Namespace CxFmLib
             Dim spanStartPedalPoint As MxDrawPoint = GeometryMath.GetPedalPoint(tmpCenterLine.StartPoint, startPt, endPt)
             Dim spanEndPedalPoint As MxDrawPoint = GeometryMath.GetPedalPoint(tmpCenterLine.EndPoint, startPt, endPt)
             Dim startDisn As Double = GeometryMath.CalcDistance(spanStartPedalPoint, tmpCenterLine.StartPoint)
-            Dim endDisn As Double = GeometryMath.CalcDistance(spanStartPedalPoint, tmpCenterLine.EndPoint)
+            Dim endDisn As Double = GeometryMath.CalcDistance(spanEndPedalPoint, tmpCenterLine.EndPoint)
             ' The anchor point is whichever end of the note's centre line is nearer the section
             ' line. isHasPZZ records that it was the start end.
             If startDisn > endDisn Then
