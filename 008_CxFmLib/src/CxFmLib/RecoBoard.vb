@@ -59,7 +59,7 @@ Public Class RecoBoard
 
     '与pl相绑定的标注和厚度
     Private Function GetMappingBoardDim(pl As MxDrawPolyline) As BoardDim
-        If mBoardDimCol Is Nothing OrElse mBoardDimCol.LastCol.Count = 0 Then Return Nothing
+        If mBoardDimCol Is Nothing Then Return Nothing
         Dim i As Integer = 1
         Dim re As BoardDim = Nothing
         '先找精确匹配的文字
@@ -97,6 +97,19 @@ Public Class RecoBoard
                 i += 1
 
             End While
+            i = 1
+            While i <= mBoardDimCol.FuzzyCol.Count
+
+                Dim dim1 As BoardDim = mBoardDimCol.FuzzyCol(i)
+                If IsPointInPolygon(dim1.CenterPt, pl) Then
+                    mBoardDimCol.FuzzyCol.Remove(i)
+                    Return dim1
+
+                End If
+
+                i += 1
+
+            End While
         Else
             Return re
         End If
@@ -117,7 +130,7 @@ Public Class RecoBoard
         Dim groupDim As New GroupBoardDim
         For Each t As MxDrawText In textCol
             '过滤掉序号
-            If (Regex.IsMatch(t.TextString, ")") = True) Then Continue For
+            If (Regex.IsMatch(t.TextString, "\)") = True) Then Continue For
             If FiltTextAboutChinese(t.TextString, 1) Then Continue For
             Dim match As String = Nothing
             If (mFilterClass.Contains(t.TextString, match)) Then
