@@ -235,6 +235,7 @@ Public Class RecoComponentUtil
         ' recognised.
         mLayerManage.SetAllLayerVisible(False, False)
         Dim deletelay As New List(Of String)
+        Try
         Dim pre As Double = 0
         For Each idGroups In RecoSord.TypeOfDrawingRegions
 
@@ -287,6 +288,7 @@ Public Class RecoComponentUtil
 
             Next
         Next
+        Finally
         For Each disableLay In deletelay
             Dim floor = LayerManager.GetFloorByLayer(disableLay)
             If floor = PubModule.m_UiM.ActivityFloor Then
@@ -294,6 +296,7 @@ Public Class RecoComponentUtil
             End If
         Next
         PubModule.m_DbM.MxDraw.RefreshParam.IsRefreshUI = True
+        End Try
         Return recoResult
     End Function
 
