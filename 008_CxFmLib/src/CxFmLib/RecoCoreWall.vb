@@ -149,7 +149,7 @@ Public Class RecoCoreWall
         Dim num As Integer = 0
         ' Lines already in mIdSet, such as wall lines or leaders claimed by earlier labels, are
         ' dropped; num advances only when nothing is removed.
-        Do While num < listLines.Count - 1
+        Do While num < listLines.Count
             Dim tempLine As CxCurve = listLines(num)
             If mIdSet.Contains(tempLine.Id) Then
                 listLines.RemoveAt(num)
@@ -330,7 +330,9 @@ Public Class RecoCoreWall
                 ElseIf listWallS.Count = 1 Then
                     resuletCxWall = listWallS(0)
                 Else
+                    Dim oldDims As List(Of WallDim) = listWallS.Select(Function(o) o.WallDim).ToList
                     GetWallDimByMDimLine(listWallS, tempDim, resuletCxWall)
+                    If resuletCxWall IsNot Nothing Then resuletCxWall.WallDim = oldDims(listWallS.IndexOf(resuletCxWall))
                 End If
             End If
             If resuletCxWall IsNot Nothing Then
