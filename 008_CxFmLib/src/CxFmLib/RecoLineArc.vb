@@ -154,14 +154,15 @@ Public Class RecoLineArc
         
         For i As Integer = 0 To pl.NumVerts - 1
           Dim i2 As Integer = i + 1
-          ' The last vertex wraps to vertex 0, so the closing segment is also processed.
+          ' For a closed polyline the last vertex wraps to vertex 0, so the closing segment is also processed.
+          If i2 = pl.NumVerts AndAlso pl.IsClosed = False Then Exit For
           If i2 = pl.NumVerts Then i2 = 0
           If pl.GetBulgeAt(i) <> 0 Then
             Dim arc As MxDrawArc = PolylineUtil.ToArc(pl.GetPointAt(i), pl.GetPointAt(i2), pl.GetBulgeAt(i))
             If arc IsNot Nothing Then
-              ' A bulged closing segment is skipped. If ToArc returns Nothing, the bulged segment
+              ' A bulged closing segment of an open polyline is skipped. If ToArc returns Nothing, the bulged segment
               ' falls through and is handled as a straight segment.
-              If i2 = 0 Then
+              If i2 = 0 AndAlso pl.IsClosed = False Then
                 Continue For
               End If
               Dim ar As New CxArc(arc)
@@ -226,6 +227,11 @@ Public Class RecoLineArc
   End Sub
   Private Sub GetTaggedData(ByRef hasSet As HashSet(Of Long))
     Dim listObj = GraphicFilterTagged.GetVisibleTagged(mRecoLineArcParam.MinPt, mRecoLineArcParam.MaxPt, CstrCHO15_2, mRecoLineArcParam.TaggedType, Nothing, Nothing)
+    If listObj IsNot Nothing Then
+      For Each en In listObj
+        hasSet.Add(en.ObjectID)
+      Next
+    End If
 
     ' Lines added while IsTagged is True are marked as tagged. The flag is reset afterwards so
     ' later lines are not marked.
@@ -365,7 +371,10 @@ Public Class RecoLineArc
       Dim pl As MxDrawPolyline = listPl(i)
       listPl.RemoveAt(i)
       Dim j As Integer = 0
-      Do While j < listLine.Count
+      ' Only the pieces there before this outline are cut by it; the pieces it adds are not cut
+      ' by it again.
+      Dim n As Integer = listLine.Count
+      Do While j < n
         ' If the pieces grow past 100, all drawn pieces are erased and the list is cleared, so the
         ' line adds nothing. The outer loop still runs to empty listPl.
         If listLine.Count > 100 Then
@@ -393,6 +402,7 @@ Public Class RecoLineArc
           Continue Do
         End If
         listLine.RemoveAt(j)
+        n -= 1
         curLine.Erase()
         For k As Integer = 0 To _oMxDrawResbuf.Count - 1
           Dim oMxDrawLine As MxDrawLine = _oMxDrawResbuf.AtObject(k)
@@ -410,7 +420,6 @@ Public Class RecoLineArc
           End If
           listLine.Add(oMxDrawLine)
         Next
-        j += 1
       Loop
     Loop
     Return listLine
