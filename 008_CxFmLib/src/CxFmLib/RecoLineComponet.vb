@@ -24,7 +24,7 @@ Namespace CxFmLib
 					Dim curve As MxDrawCurve = rci.ListCurve.Item(index)
 					If Not pLayerColor.IsContainsLayer(curve.Layer) Then
 						rci.ListCurve.RemoveAt(index)
-						Exit While
+						Continue While
 					End If
 					If TypeOf curve Is MxDrawPolyline Then
 						Dim pl As MxDrawPolyline = CType(curve, MxDrawPolyline)
@@ -187,6 +187,7 @@ Namespace CxFmLib
 		Protected Function GetAllPointCptEageLineCol(type As String, floorNum As Integer) As Microsoft.VisualBasic.Collection
 			Dim InsList As List(Of XInstance) = m_DbM.MxDraw.GetXInstace(type, floorNum)
 			Dim newPlCol As New Microsoft.VisualBasic.Collection()
+			If InsList Is Nothing Then Return newPlCol
 			For Each ins As XInstance In InsList
 				Dim pl As MxDrawPolyline = ins.GetGeometry()
 				If pl Is Nothing Then
