@@ -489,7 +489,7 @@ Partial Public MustInherit Class RecoMcd
     ''' being added twice and ends the walk.
     ''' </summary>
     Private Function GetIntersectionByArc(ByVal arcEnt As MxDrawArc) As EntityGroup
-        Dim typeStr As String = "LINE,ARC,LWPOLYLINE,BLOCKREFERENCE"
+        Dim typeStr As String = "LINE,ARC,LWPOLYLINE"
         Dim psCol As New List(Of MxDrawPoint)
         psCol.Add(arcEnt.GetStartPoint)
         psCol.Add(arcEnt.GetEndPoint)
@@ -869,7 +869,7 @@ Partial Public MustInherit Class RecoMcd
                 If GetWindowByEntityGroup(group, True, geoMcd) Then
                     mCxMcdArray.Add(geoMcd)
                 Else
-                    If Not IsIdContains(windowTextIdList, pEntiyList) Then
+                    If IsIdContains(windowTextIdList, pEntiyList) Then
                         geoTextCol.Add(group)
                         For Each pEntity As MxDrawEntity In pEntiyList
                             windowTextIdList.Add(pEntity.ObjectID)
@@ -1094,7 +1094,7 @@ Partial Public MustInherit Class RecoMcd
                 Exit Do
             End If
             If MxDbOperation.FiltTextAboutChinese(otherPartText.TextString, 3) OrElse
-                System.Text.RegularExpressions.Regex.IsMatch(pText.TextString, "D") Then
+                System.Text.RegularExpressions.Regex.IsMatch(otherPartText.TextString, "D") Then
                 mIdSet.Add(otherPartText.ObjectID)
                 Exit Do
             End If
@@ -1102,7 +1102,7 @@ Partial Public MustInherit Class RecoMcd
             mIdSet.Add(otherPartText.ObjectID)
             textStr &= otherPartText.TextString
             listText.Add(otherPartText)
-            idList.Add(pText.ObjectID)
+            idList.Add(otherPartText.ObjectID)
             firstPts.RemoveAll()
             GetTextFiltEndPs(otherPartText, firstPts, Nothing, 100)
             otherPartText = GetOtherPartFilterText(firstPts, pText.Layer, pText.colorIndex)
@@ -1116,7 +1116,7 @@ Partial Public MustInherit Class RecoMcd
                 Exit Do
             End If
             If MxDbOperation.FiltTextAboutChinese(otherPartText1.TextString, 3) OrElse
-                System.Text.RegularExpressions.Regex.IsMatch(pText.TextString, "D") Then
+                System.Text.RegularExpressions.Regex.IsMatch(otherPartText1.TextString, "D") Then
                 mIdSet.Add(otherPartText1.ObjectID)
                 Exit Do
             End If
@@ -1124,7 +1124,7 @@ Partial Public MustInherit Class RecoMcd
             mIdSet.Add(otherPartText1.ObjectID)
             textStr = otherPartText1.TextString & textStr
             listText.Insert(0, otherPartText1)
-            idList.Add(pText.ObjectID)
+            idList.Add(otherPartText1.ObjectID)
             endPts.RemoveAll()
             GetTextFiltEndPs(otherPartText1, Nothing, endPts, 100)
             otherPartText1 = GetOtherPartFilterText(endPts, pText.Layer, pText.colorIndex)
@@ -1249,7 +1249,7 @@ Partial Public MustInherit Class RecoMcd
         mIdSet = idSet
     End Sub
     Private Function GetEntityByPs(ByVal ps As MxDrawPoints, Optional ByVal isCross As Boolean = True, Optional ByVal entityLayer As String = "") As List(Of MxDrawEntity)
-        Dim filterType As String = "text"
+        Dim filterType As String = "LINE,ARC,LWPOLYLINE,BLOCKREFERENCE"
         Dim filterReult As List(Of MxDrawEntity) = MxGraphic.GraphicFilter.GetEntityOfPs(ps, entityLayer, filterType, isCross, False)
         If filterReult Is Nothing Then Return Nothing
         Dim index As Integer = 0
