@@ -50,7 +50,7 @@ Partial Public Class SetClose
 
         '根据原线段创建多线段，用于求交点
         Dim extendPoly As MxDrawXLib.MxDrawPolyline = changeSpan.GetLocationCuve()
-        Dim extendPolyLength As Double = extendPoly.IMxDrawPolyline.GetLength2()
+        Dim extendPolyLength As Double = MxBase.MxMath.GeometryMath.CalcDistance(startPt, endPt)
         '获取所有主次梁，求交点
         Dim listBeam_o As New List(Of RenraRio.XDbInstance.XInstanceBeam)
         For i As Integer = 0 To selBeams.Count - 1
@@ -90,11 +90,11 @@ Partial Public Class SetClose
                     For i As Integer = 0 To cPots.Count - 1
 
                         Dim dis As Double = MxBase.MxMath.GeometryMath.CalcDistance(cPots.Item(i), startPt)
-                        ' A hit counts only if its distance from the fixed end is over the span
-                        ' length minus 1 and at most twice coreWidth. For a span 1000 long with
-                        ' coreWidth 600 that is 999 < dis <= 1200, so the end moves at most 200.
+                        ' A hit counts only if its straight distance from the fixed end is over the
+                        ' distance between both ends minus 1, and it lies at most twice coreWidth
+                        ' from the moving end. With coreWidth 600 the end moves at most 1200.
                         ' The minus 1 keeps a hit at the current end from counting.
-                        If dis > 2 * coreWidth Then Continue For '到起点的距离大于核心筒宽度（框边到点的距离）的两倍
+                        If MxBase.MxMath.GeometryMath.CalcDistance(cPots.Item(i), endPt) > 2 * coreWidth Then Continue For '到终点的距离大于核心筒宽度（框边到点的距离）的两倍
                         If dis <= extendPolyLength - 1 Then Continue For '交点未超出原梁长度
                         If dis < minCoreDistance Then
                             minCoreDistance = dis
@@ -113,7 +113,7 @@ Partial Public Class SetClose
                     For i As Integer = 0 To cPots.Count - 1
 
                         Dim dis As Double = MxBase.MxMath.GeometryMath.CalcDistance(cPots.Item(i), startPt)
-                        If dis > 2 * coreWidth Then Continue For
+                        If MxBase.MxMath.GeometryMath.CalcDistance(cPots.Item(i), endPt) > 2 * coreWidth Then Continue For
                         If dis <= extendPolyLength - 1 Then Continue For
                         If dis < minBeamDistance Then
                             minBeamDistance = dis
@@ -155,7 +155,7 @@ Partial Public Class SetClose
                     For i As Integer = 0 To cPots.Count - 1
 
                         Dim dis As Double = MxBase.MxMath.GeometryMath.CalcDistance(cPots.Item(i), startPt)
-                        If dis > 2 * coreWidth Then Continue For
+                        If MxBase.MxMath.GeometryMath.CalcDistance(cPots.Item(i), endPt) > 2 * coreWidth Then Continue For
                         If dis <= extendPolyLength - 1 Then Continue For
                         If dis < minBeamDistance Then
                             minBeamDistance = dis
