@@ -323,6 +323,7 @@ Partial Public Class SetClose
                 For i = 0 To startPts.Count - 1
                     Dim dis2 = CalcDistance(startPts(i), changePts(0), False)
                     If dis2 <= dis1 Then
+                        dis1 = dis2
                         startPt = startPts(i)
                         startFlag = True
                     End If
@@ -336,6 +337,7 @@ Partial Public Class SetClose
                 For i = 0 To endPts.Count - 1
                     Dim dis4 = CalcDistance(endPts(i), changePts(1), False)
                     If dis4 <= dis3 Then
+                        dis3 = dis4
                         endPt = endPts(i)
                         endFlag = True
                     End If
@@ -651,7 +653,7 @@ Partial Public Class SetClose
         If beamStr = Nothing Then
             brickWalls = GraphicFilter.GetEntityOfRect(startPt, endPt, brickWallStr, EncodedText.ol99ukmDA(1286), True, False)
         Else
-            brickWalls = GraphicFilter.GetEntityOfRect(startPt, endPt, brickWallStr, EncodedText.ol99ukmDA(1286), True, False)
+            brickWalls = GraphicFilter.GetEntityOfRect(startPt, endPt, beamStr, EncodedText.ol99ukmDA(1286), True, False)
         End If
 
         ' Without any brick wall or beam in the square nothing is done, even if core walls were
