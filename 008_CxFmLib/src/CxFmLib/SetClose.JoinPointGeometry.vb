@@ -225,7 +225,7 @@ Namespace CxFmLib
             Dim line1 As New MxDrawLine
             line1.StartPoint = ps(0)
             line1.EndPoint = ps(1)
-            Dim tPs As New MxDrawPoint
+            Dim tPs As MxDrawPoint = Nothing
             If bulge2 = 0 Then
                 ' Lines parallel within 0.001 have no crossing. Instead the member counts as
                 ' meeting the wall when the axes lie closer than the sum of the half widths.
