@@ -434,7 +434,7 @@ Partial Public Class SetClose
                         End If
                     Next
                     dealEntList.Add(cross(i))
-                    XComponentParam.SetCurveComponentLocationPoints(cross(i), spt, nearPt, 0)
+                    XComponentParam.SetCurveComponentLocationPoints(cross(i), spt, nearPt, dBulge)
                     entList.Remove(engjEnt)
 
                     ' The absorbed wall leaves both lists so it is neither handled again nor
