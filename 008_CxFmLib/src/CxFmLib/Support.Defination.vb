@@ -172,6 +172,7 @@ Namespace CxFmLib
         End Function
         Public Sub Clear()
             mDicSupportBase.Clear()
+            mCurrentSupportId = 0
         End Sub
         Public Sub AddAngle(pang As Double)
             ListAngle.Add(pang)
