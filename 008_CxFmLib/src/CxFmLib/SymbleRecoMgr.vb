@@ -57,9 +57,11 @@ Public Class SymbleRecoMgr
                 AddDefaultXSymble(sy)
             End If
 
-            ' With default "Sym", the name "Sym12" leaves "12" and can raise the counter to 12. A
-            ' non-numeric remainder is skipped.
-            Dim numstr = sy.Name.Replace(DefaultName, "")
+            ' With default "Sym", the name "Sym12" or "Sym(12)" leaves "12" and can raise the counter
+            ' to 12. A non-numeric remainder is skipped.
+            Dim numstr = sy.Name.Replace(DefaultName, "").Trim("("c, ")"c)
+            ' The bare default name is the first one handed out, so it is not handed out again.
+            If numstr = "" Then mIsFirstGetDefult = False
             If Not IsNumeric(numstr) Then
                 Continue For
             End If
