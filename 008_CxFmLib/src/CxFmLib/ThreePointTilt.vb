@@ -178,7 +178,6 @@ Public Class ThreePointTilt
                                 End If
                             Next
                             If IsSamePoint Then Continue For
-                            Vlist.Add(pt)
 
                             Dim textLevel As Double
                             ' A vertex's level is the reference level plus or minus its distance
@@ -397,6 +396,9 @@ Public Class ThreePointTilt
                         Catch ex As Exception
                             MsgBox(ex.Message, , 2)
                         End Try
+                        If PreVlist.Count = 0 Then
+                            PreVlist = GetVertexGroup(InputForm.mPt)
+                        End If
                         ThreePointList.Add(InputForm.mPt, CDbl(InputForm.Elevation))
 
                         If ThreePointList.Count > 2 Then
@@ -1247,6 +1249,16 @@ EndForBegin:
         End If
         Return Nothing
 
+    End Function
+    Private Function GetVertexGroup(ByVal pt As MxDrawPoint) As List(Of List(Of MxDrawPoint))
+        For Each grp As List(Of List(Of MxDrawPoint)) In valpt.Values
+            For Each loopPts As List(Of MxDrawPoint) In grp
+                For Each p As MxDrawPoint In loopPts
+                    If MxMath.GeometryMath.IsSamePoint(p, pt, 0.1) Then Return grp
+                Next
+            Next
+        Next
+        Return New List(Of List(Of MxDrawPoint))
     End Function
     Public Overrides Function GetName() As String
         Return PublicComponentType.ThreePointScript
