@@ -100,8 +100,9 @@ Public Class UProIFControl
         ' preview and click always use the same value.
         Dim ang As Double = CInt(btn.Tag)
         Dim drawPt() As Point = GetDrawPoints(GetTranform(ang), btn.Width, btn.Height)
-        Dim p As New Pen(Color.Black)
-        e.Graphics.DrawPolygon(p, drawPt)
+        Using p As New Pen(Color.Black)
+            e.Graphics.DrawPolygon(p, drawPt)
+        End Using
     End Sub
 
     Private Sub CheckEdit1_CheckedChanged(sender As Object, e As EventArgs) Handles ceditIsMirror.CheckedChanged
