@@ -1070,7 +1070,7 @@ mALl:
         Dim dLJCLayerBeamList As String = RaldaZa.MxBase.Layer.LayerOperate.GetLayersByPrifix(m_DbM.CptCadObj, dLJCBeamLayer)
         '塔基础-通长地梁
         Dim tBLayer As String = ConstStr.Defaults.TOWER & CInt(cbFloorText) & ConstStr.THROUGH_THE_BEAM_FOUNDATION_LAYER_
-        Dim tBBeamList As String = RaldaZa.MxBase.Layer.LayerOperate.GetLayersByPrifix(m_DbM.CptCadObj, dljcLayer)
+        Dim tBBeamList As String = RaldaZa.MxBase.Layer.LayerOperate.GetLayersByPrifix(m_DbM.CptCadObj, tBLayer)
         '塔基础-地梁边缘
         Dim dLBGLayer As String = ConstStr.Defaults.TOWER & CInt(cbFloorText) & ConstStr.GROUND_BEAM_EDGE_LAYER_
         Dim dLBGLayerList As String = RaldaZa.MxBase.Layer.LayerOperate.GetLayersByPrifix(m_DbM.CptCadObj, dLBGLayer)
