@@ -37,6 +37,7 @@ Public Class UpdataPropertyControl
                 Return
             Else
                 Me.PanelControl2.Controls.Remove(cs)
+                cs.Dispose()
             End If
         Next
         Dim cxc As Control = Nothing
@@ -57,7 +58,7 @@ Public Class UpdataPropertyControl
                 Return
         End Select
 
-        Dim p As Point = m_DbM.CptCadObj.PointToScreen(m_DbM.CptCadObj.Location())
+        Dim p As Point = m_DbM.CptCadObj.PointToScreen(Point.Empty)
         ' The panel floats 62 pixels below the drawing's screen point, so (100, 200) becomes (100,
         ' 262).
         p.Y += 62
