@@ -20,6 +20,8 @@ Namespace CxFmLib
 
         Private mWallCol As New Collection
         Private Property mWallList As New List(Of Wall)
+        Private mWallLines As New List(Of CxLine)
+        Private mRemovedLines As New List(Of CxLine)
 
         Public Property WallLayerColor As New CalLayerColor
 
@@ -35,20 +37,28 @@ Namespace CxFmLib
 
 
         Public Sub Add(arg As Wall) Implements IADUS(Of Wall).Add
-            ' Ids start at 1 and come from the current count.
-            arg.Id = Count + 1
+            ' Ids start at 1 and follow the highest id in use.
+            Dim newId As Integer = 0
+            For Each w As Wall In mWallList
+                If w.Id > newId Then newId = w.Id
+            Next
+            arg.Id = newId + 1
             WallLayerColor.AddLayerColor(arg.LayerColor)
 
             ' Needs BoxCxLineArry set and List1 and List2 non-empty. The stored line runs from the
             ' start of the first List1 curve to its closest point on the first List2 curve.
             Dim wallLine As MxDrawPoint = arg.List1(0).GetStarPt()
             Dim olineclosept As MxDrawPoint = CType(arg.List2(0).GetLineAt(0), CxCurve).GetClosePt(wallLine, True)
-            BoxCxLineArry.Add(CxLine.CreateSC(wallLine, olineclosept), True)
+            Dim wallBoxLine As CxLine = CxLine.CreateSC(wallLine, olineclosept)
+            BoxCxLineArry.Add(wallBoxLine, True)
 
             mWallList.Add(arg)
+            mWallLines.Add(wallBoxLine)
         End Sub
 
         Public Sub Remove(index As Integer) Implements IADUS(Of Wall).Remove
+            mRemovedLines.Add(mWallLines(index))
+            mWallLines.RemoveAt(index)
             mWallList.RemoveAt(index)
         End Sub
 
@@ -75,6 +85,7 @@ Namespace CxFmLib
                 If GeometryMath.IsTwoRectangleIntersect2(lineBox.CxBox.mMinPt, lineBox.CxBox.mMaxPt, pBox.mMinPt, pBox.mMaxPt) Then
                     For j As Integer = 0 To lineBox.Count - 1
                         Dim boxLine As CxLine = lineBox.Item(j)
+                        If mRemovedLines.Exists(Function(l) l Is boxLine) Then Continue For
                         ' Only wall lines parallel or opposite to the span can close it.
                         If GeometryMath.IsSameOrInverseAngle(angle, boxLine.Angle) Then
                             Dim tmpPt1 As MxDrawPoint = CType(boxLine, CxCurve).GetClosePt(pt1, True)
@@ -103,6 +114,8 @@ Namespace CxFmLib
         End Function
 
         Public Sub Clear()
+            mRemovedLines.AddRange(mWallLines)
+            mWallLines.Clear()
             mWallList.Clear()
         End Sub
 
