@@ -107,7 +107,7 @@ Public Class AiPickPole
                         str += s
                     Next
                     Dim frmChange As New ChangeValueTip
-                    frmChange.Label2.Text = "找到" + CStr(createCount) + "个脱底图的柱子，参数存在" + str + "的问题\n是否按照底图数据新建?"
+                    frmChange.Label2.Text = "找到" + CStr(createCount) + "个脱底图的柱子，参数存在" + str + "的问题" + vbCrLf + "是否按照底图数据新建?"
                     frmChange.ShowDialog()
                     If frmChange.isYes Then
                         Dim allCol As CxDrawHandle = acc.GetAllColumn(New HashSet(Of Long), True)
@@ -266,9 +266,12 @@ Public Class AiPickPole
             Dim isF As String = "无"
             Dim isT As String = "无"
 
-            ' Every line is also compared with itself. isT is set only by a line that touches this
+            ' The line itself is skipped. isT is set only by a line that touches this
             ' line's end but not its start, because the ElseIf is skipped once the start matches.
             For Each l In listLine
+                If l Is line Then
+                    Continue For
+                End If
                 If line.StartPoint.IsEqualTo(l.StartPoint, 1.0#) OrElse line.StartPoint.IsEqualTo(l.EndPoint, 1.0#) Then
                     isF = "是"
                 ElseIf line.EndPoint.IsEqualTo(l.StartPoint, 1.0#) OrElse line.EndPoint.IsEqualTo(l.EndPoint, 1.0#) Then
@@ -304,7 +307,12 @@ Public Class AiPickPole
             End If
         Loop
 
+        ' The open-ended lines go back for the walks, so a walk can reach the far end of its
+        ' chain. A line already taken as the far end of a walked chain is not walked again.
+        listLine.AddRange(listF)
+        listLine.AddRange(listT)
         For Each line In listF
+            If Not listLine.Remove(line) Then Continue For
             Dim Lines As New List(Of MxDrawXLib.MxDrawLine)
             Lines.Add(line)
             Dim Pt As MxDrawXLib.MxDrawPoint = line.StartPoint
@@ -354,6 +362,7 @@ Public Class AiPickPole
         Next
 
         For Each line In listT
+            If Not listLine.Remove(line) Then Continue For
             Dim Lines As New List(Of MxDrawXLib.MxDrawLine)
             Lines.Add(line)
             Dim Pt As MxDrawXLib.MxDrawPoint = line.EndPoint
