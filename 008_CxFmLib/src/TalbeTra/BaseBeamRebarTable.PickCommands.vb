@@ -194,6 +194,7 @@ Partial Public Class BaseBeamRebarTable
 
 
             If mRebarTable.mXInstanceBaseBeam Is Nothing Then
+                btInsert.Appearance.BackColor = Color.FromArgb(0, 0, 0, 0)
                 Return
             End If
 
