@@ -451,8 +451,8 @@ Namespace CxFmLib
                         Continue For
                     End If
                     Dim eageItem = CType(EageTextsCol.Item(i), EageToText)
-                    If (TypeOf (eageItem.Egae) Is MxDrawPolyline) Then
-                        Dim curve As MxDrawCurve = CType(eageItem.Egae, MxDrawCurve)
+                    If (TypeOf (eageItem.Egae.Profile) Is MxDrawPolyline) Then
+                        Dim curve As MxDrawCurve = CType(eageItem.Egae.Profile, MxDrawCurve)
                         If (IsPtOnCurve(curve, pt1) AndAlso IsPtOnCurve(curve, pt2)) Then
                             Return True
                         End If
@@ -466,7 +466,7 @@ Namespace CxFmLib
                 Dim listIndex As New List(Of Integer)
                 While Not (i > EageTextsCol.Count)
                     Dim ETemp As BasePole.EageToText = CType(EageTextsCol.Item(i), BasePole.EageToText)
-                    Dim ply = TryCast(ETemp.Egae, MxDrawPolyline)
+                    Dim ply = TryCast(ETemp.Egae.Profile, MxDrawPolyline)
                     If (ply Is Nothing) Then
                         i += 1
                         Continue While
@@ -507,7 +507,7 @@ Namespace CxFmLib
                     Dim ETemp As BasePole.EageToText = CType(EageTextsCol.Item(tempIndex), BasePole.EageToText)
                     ' Removed outlines are passed back through listEage; the function always
                     ' returns True.
-                    listEage.Add(CType(ETemp.Egae, MxDrawCurve))
+                    listEage.Add(CType(ETemp.Egae.Profile, MxDrawCurve))
                     EageTextsCol.Remove(tempIndex)
                     Dim id = ETemp.Egae.Id
                     DeleteEageContainsId(id)
