@@ -63,6 +63,7 @@ Public Class BeamSpan
         If list.Count = 0 Then
             If IsHaveAngle Then
                 If RaldaZa.MxBase.MxMath.GeometryMath.IsSameOrInverseAngle(ang1, pAng, 1.0) Then
+                    If RaldaZa.MxBase.MxMath.GeometryMath.IsInverseAngle(pAng, ang1, 1.0) Then oLine.Reverse2()
                 Else
 
                 End If
@@ -95,7 +96,7 @@ Public Class BeamSpan
             list.Add(oLine)
             Return True
         End If
-        Return True
+        Return False
     End Function
     ''' <summary>
     ''' Spans from the first line's start to the last line's end, so List1 must be non-empty and
