@@ -85,6 +85,12 @@ Namespace CxFmLib
                 If NewStr = "" Then
                     Return True
                 End If
+            ElseIf Regex.IsMatch(value, "h1/H=[P0-9]+/[P0-9]+") Then
+                Dim mc As Match = Regex.Match(value, "h1/H=[P0-9]+/[P0-9]+")
+                NewStr = value.Replace(mc.Value, "")
+                If NewStr = "" Then
+                    Return True
+                End If
             ElseIf Regex.IsMatch(value, "H=[P0-9]+") Then
                 Dim mc As Match = Regex.Match(value, "H=[P0-9]+")
                 NewStr = value.Replace(mc.Value, "")
@@ -109,12 +115,6 @@ Namespace CxFmLib
                 If NewStr = "" Then
                     Return True
                 End If
-            ElseIf Regex.IsMatch(value, "h1/H=[P0-9]+/[P0-9]+") Then
-                Dim mc As Match = Regex.Match(value, "h1/H=[P0-9]+/[P0-9]+")
-                NewStr = value.Replace(mc.Value, "")
-                If NewStr = "" Then
-                    Return True
-                End If
             ElseIf Regex.IsMatch(value, "h/L=[P0-9]+/[P0-9]+") Then
                 Dim mc As Match = Regex.Match(value, "h/L=[P0-9]+/[P0-9]+")
                 NewStr = value.Replace(mc.Value, "")
@@ -123,6 +123,18 @@ Namespace CxFmLib
                 End If
             ElseIf Regex.IsMatch(value, "为0") Then
                 Dim mc As Match = Regex.Match(value, "为0")
+                NewStr = value.Replace(mc.Value, "")
+                If NewStr = "" Then
+                    Return True
+                End If
+            ElseIf Regex.IsMatch(value, "h1/H=h/L") Then
+                Dim mc As Match = Regex.Match(value, "h1/H=h/L")
+                NewStr = value.Replace(mc.Value, "")
+                If NewStr = "" Then
+                    Return True
+                End If
+            ElseIf Regex.IsMatch(value, "h1,h2") Then
+                Dim mc As Match = Regex.Match(value, "h1,h2")
                 NewStr = value.Replace(mc.Value, "")
                 If NewStr = "" Then
                     Return True
@@ -151,12 +163,6 @@ Namespace CxFmLib
                 If NewStr = "" Then
                     Return True
                 End If
-            ElseIf Regex.IsMatch(value, "h1/H=h/L") Then
-                Dim mc As Match = Regex.Match(value, "h1/H=h/L")
-                NewStr = value.Replace(mc.Value, "")
-                If NewStr = "" Then
-                    Return True
-                End If
             ElseIf Regex.IsMatch(value, "L=[0-9]+") Then
                 Dim mc As Match = Regex.Match(value, "L=[0-9]+")
                 NewStr = value.Replace(mc.Value, "")
@@ -165,12 +171,6 @@ Namespace CxFmLib
                 End If
             ElseIf Regex.IsMatch(value, "at+") Then
                 Dim mc As Match = Regex.Match(value, "at+")
-                NewStr = value.Replace(mc.Value, "")
-                If NewStr = "" Then
-                    Return True
-                End If
-            ElseIf Regex.IsMatch(value, "h1,h2") Then
-                Dim mc As Match = Regex.Match(value, "h1,h2")
                 NewStr = value.Replace(mc.Value, "")
                 If NewStr = "" Then
                     Return True
