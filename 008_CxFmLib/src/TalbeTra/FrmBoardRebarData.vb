@@ -121,9 +121,18 @@ Public Class FrmBoardRebarData
                 End If
                 Dim xSymbleOld = pBoardRebar.GetXSymble
                 Dim fullName = xSymbleOld.FullName
-                ' String.Replace swaps every occurrence of the old remark in the full name, so
-                ' changing remark "A" to "B" turns "X-A" into "X-B".
-                Dim newFullName = fullName.Replace(pBoardRebar.bjBz, value)
+                ' Only the last occurrence of the old remark in the full name is swapped (an empty
+                ' old remark is appended to), so changing remark "A" to "B" turns "X-A" into "X-B".
+                Dim oldBz = pBoardRebar.bjBz
+                Dim newFullName = fullName
+                If String.IsNullOrEmpty(oldBz) Then
+                    newFullName = fullName & value
+                Else
+                    Dim idx = fullName.LastIndexOf(oldBz, StringComparison.Ordinal)
+                    If idx >= 0 Then
+                        newFullName = fullName.Remove(idx, oldBz.Length).Insert(idx, If(value, ""))
+                    End If
+                End If
                 Dim xSymbleNew As RenraRio.XDbSymble.XSymble = Nothing
                 ' Only definitions of the same component type and floor are searched, and the
                 ' first with the new full name is reused, so items given the same remark share one
