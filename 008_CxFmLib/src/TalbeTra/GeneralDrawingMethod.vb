@@ -234,9 +234,13 @@ Partial Public Class GeneralDrawingMethod
                     ' drawn as two halves. The first half runs top, left, bottom. The second runs
                     ' bottom, right, top.
                     Dim pArc As MxDrawXLib.MxDrawArc = MxGraphic.GraphicConstruct.ConstructArc(vPoint4, vPoint1, vPoint2)
-                    m_DbM.MxDraw.DrawCustomCurve(pArc.GetStartPoint, pArc.GetEndPoint, MxMath.PolylineUtil.GetBulge(pArc.StartAngle, pArc.EndAngle), pColor)
+                    If pArc IsNot Nothing Then
+                        m_DbM.MxDraw.DrawCustomCurve(pArc.GetStartPoint, pArc.GetEndPoint, MxMath.PolylineUtil.GetBulge(pArc.StartAngle, pArc.EndAngle), pColor)
+                    End If
                     Dim pArcc As MxDrawXLib.MxDrawArc = MxGraphic.GraphicConstruct.ConstructArc(vPoint2, vPoint3, vPoint4)
-                    m_DbM.MxDraw.DrawCustomCurve(pArcc.GetStartPoint, pArcc.GetEndPoint, MxMath.PolylineUtil.GetBulge(pArcc.StartAngle, pArcc.EndAngle), pColor)
+                    If pArcc IsNot Nothing Then
+                        m_DbM.MxDraw.DrawCustomCurve(pArcc.GetStartPoint, pArcc.GetEndPoint, MxMath.PolylineUtil.GetBulge(pArcc.StartAngle, pArcc.EndAngle), pColor)
+                    End If
                 End If
 
             Loop
