@@ -135,6 +135,7 @@ Partial Public Class GeneralFunction
                             ' The cut end rests on no support, so the new piece's start handle and
                             ' the shortened span's end handle are both cleared.
                             newSpan.StartSupportHandle = ""
+                            newSpan.EndSupportHandle = curSpan.EndSupportHandle
                             ' 插入点后面的线段
                             Dim newLisSpans As List(Of XInstanceBaseBeamSpan) = newBeam.GetSpans()
                             If newLisSpans.Count > 1 Then
@@ -364,6 +365,12 @@ Partial Public Class GeneralFunction
                                 lineArc = MxGraphic.GraphicConstruct.ConstructArc(m_DbM.CptCadObj, lisPt(0), lisPt(1), bUnge)
                                 Dim pOnArc As MxDrawPoint = IntersectLineAndArc(ptLine, lineArc)
                                 If pOnArc IsNot Nothing Then
+                                    Dim pNear As MxDrawPoint = lineArc.GetClosestPointTo2(pOnArc, False)
+                                    If pNear Is Nothing OrElse pNear.DistanceTo(pOnArc) > 1.0 Then
+                                        pOnArc = Nothing
+                                    End If
+                                End If
+                                If pOnArc IsNot Nothing Then
                                     Dim signAll = DrawPointSign(pOnArc)
                                     lisSignStr.AddRange(signAll)
                                     ' 构件线缩短
@@ -371,10 +378,18 @@ Partial Public Class GeneralFunction
                                     Dim dbOn As Double = MxMath.GeometryMath.GetLineRadian(lineArc.Center, pOnArc)
                                     Dim dbEnd As Double = MxMath.GeometryMath.GetLineRadian(lineArc.Center, lisPt(1))
                                     Dim interArc As New MxDrawArc()
-                                    interArc = MxGraphic.GraphicConstruct.ConstructArc(dbStart, dbOn, lineArc.Center, lineArc.Radius)
+                                    If bUnge < 0 Then
+                                        interArc = MxGraphic.GraphicConstruct.ConstructArc(dbOn, dbStart, lineArc.Center, lineArc.Radius)
+                                    Else
+                                        interArc = MxGraphic.GraphicConstruct.ConstructArc(dbStart, dbOn, lineArc.Center, lineArc.Radius)
+                                    End If
                                     Dim polyInter As MxDrawPolyline = MxMath.PolylineUtil.NewPolyline(interArc)
                                     Dim secondArc As New MxDrawArc()
-                                    secondArc = MxGraphic.GraphicConstruct.ConstructArc(dbOn, dbEnd, lineArc.Center, lineArc.Radius)
+                                    If bUnge < 0 Then
+                                        secondArc = MxGraphic.GraphicConstruct.ConstructArc(dbEnd, dbOn, lineArc.Center, lineArc.Radius)
+                                    Else
+                                        secondArc = MxGraphic.GraphicConstruct.ConstructArc(dbOn, dbEnd, lineArc.Center, lineArc.Radius)
+                                    End If
                                     Dim polySecond As MxDrawPolyline = MxMath.PolylineUtil.NewPolyline(secondArc)
                                     RenraRio.XComponentParam.SetCurveComponentLocationPoints(lineCusEnt, polyInter)
                                     ' 新构件线
