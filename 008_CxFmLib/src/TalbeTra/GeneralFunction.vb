@@ -48,9 +48,9 @@ Partial Public Class GeneralFunction
 								' The end farther from the intersection is kept and the nearer end
 								' moves onto the base line.
 								If dis0 > dis1 Then
-									RenraRio.XComponentParam.SetCurveComponentLocationPoints(customEntity, locationPoints(0), intersectPoint, 0)
+									If Not isTime Then RenraRio.XComponentParam.SetCurveComponentLocationPoints(customEntity, locationPoints(0), intersectPoint, 0)
 								Else
-									RenraRio.XComponentParam.SetCurveComponentLocationPoints(customEntity, locationPoints(1), intersectPoint, 0)
+									If Not isTime Then RenraRio.XComponentParam.SetCurveComponentLocationPoints(customEntity, locationPoints(1), intersectPoint, 0)
 								End If
 							End If
 						Else
@@ -63,9 +63,9 @@ Partial Public Class GeneralFunction
 								' The end on the same side as the picked point is kept, so the
 								' picked part survives the trim.
 								If cutOrder = order0 Then
-									RenraRio.XComponentParam.SetCurveComponentLocationPoints(customEntity, locationPoints(0), intersectPoint, 0)
+									If Not isTime Then RenraRio.XComponentParam.SetCurveComponentLocationPoints(customEntity, locationPoints(0), intersectPoint, 0)
 								Else
-									RenraRio.XComponentParam.SetCurveComponentLocationPoints(customEntity, locationPoints(1), intersectPoint, 0)
+									If Not isTime Then RenraRio.XComponentParam.SetCurveComponentLocationPoints(customEntity, locationPoints(1), intersectPoint, 0)
 								End If
 							End If
 						End If
@@ -96,7 +96,7 @@ Partial Public Class GeneralFunction
 					' This is the circle arc through both extension points. Its start or end
 					' supplies the new endpoint.
 					Dim extendArc As MxDrawXLib.MxDrawArc = GraphicConstruct.ConstructArc(extendPoints.Item(0), arc.GetStartPoint(), extendPoints.Item(1))
-					Dim newPolyline As MxDrawXLib.MxDrawPolyline = New MxDrawXLib.MxDrawPolylineClass
+					Dim newPolyline As MxDrawXLib.MxDrawPolyline = Nothing
 					If sAng <= cutAng AndAlso cutAng <= midAng Then
 						newPolyline = PolylineUtil.NewPolyline(extendArc.GetStartPoint(), arc.GetStartPoint(), arc.GetEndPoint())
 					ElseIf midAng < cutAng AndAlso cutAng <= eAng Then
@@ -280,6 +280,7 @@ Partial Public Class GeneralFunction
 			If TypeOf (obje) Is MxDrawHatch Then Continue For
 			Dim drawOrder = pCadObj.GetEntityDrawOrder(CType(pSelectionSet.Item(nIndex), MxDrawXLib.MxDrawEntity).ObjectID)
 			If drawOrder >= tempVal Then
+				tempVal = drawOrder
 				enrityList.Add(pSelectionSet.Item(nIndex))
 			End If
 		Next
@@ -405,13 +406,18 @@ Partial Public Class GeneralFunction
 					End If
 				Next
 				' The exploded pieces are in the drawing, so all but the chosen line are erased
-				' and the chosen line is left in the drawing.
+				' and the chosen line is replaced by a copy and then erased as well.
 				For Each obj As MxDrawXLib.MxDrawLine In explodeObjA
 					If obj.ObjectID = baseLine.ObjectID Then
 					Else
 						obj.Erase()
 					End If
 				Next
+				If getBasePoint Then
+					Dim chosenLine As MxDrawXLib.MxDrawLine = baseLine
+					baseLine = GraphicConstruct.ConstructLine(chosenLine.StartPoint, chosenLine.EndPoint)
+					chosenLine.Erase()
+				End If
 			End If
 		End If
 		If getBasePoint Then
