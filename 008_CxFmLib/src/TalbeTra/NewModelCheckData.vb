@@ -332,9 +332,9 @@ Namespace CxFmLib
             End If
 
             For Each lCheckNode In pList
-                ' Returns True at the first node whose FullName contains "-剩余:". A Nothing list
+                ' Returns True at the first node whose FullName contains "剩余:". A Nothing list
                 ' gives False.
-                If lCheckNode.FullName.Contains("-剩余:") Then
+                If lCheckNode.FullName.Contains("剩余:") Then
                     Return True
                 End If
             Next
