@@ -195,11 +195,11 @@ Public Class OverlapCheckTable
             CurInfo = GridView1.CalcHitInfo(p) '得到单击的单元格信息
             If CurInfo.Column Is Nothing Then Return
             '得到每行的行数和每列的列数的方法, 并显示单击单元格里面的内容
-            Dim item As OverlapData = CType(GridView1.GetRow(GridView1.FocusedRowHandle), OverlapData)
+            Dim item As OverlapData = CType(GridView1.GetRow(CurInfo.RowHandle), OverlapData)
 
             If (item Is Nothing) Then Return
 
-            Dim cellName As String = CStr(GridView1.GetRowCellValue(GridView1.FocusedRowHandle, CurInfo.Column))
+            Dim cellName As String = CStr(GridView1.GetRowCellValue(CurInfo.RowHandle, CurInfo.Column))
 
             ' The clicked cell is matched by its text. If both objects have the same name, the
             ' first object is always chosen.
@@ -289,6 +289,9 @@ Public Class OverlapCheckTable
             End If
         End While
 
+        ' Ignored rows that refer to an object about to be erased are dropped as well.
+        ListOverlapData.RemoveAll(Function(row) erases.Exists(Function(en) en.handle = row.OriData.GetEntity.handle OrElse en.handle = row.JudgeData.GetEntity.handle))
+
         ' Erasing waits until the scan ends, because later rows still call GetEntity on these
         ' objects.
         For Each entity In erases
@@ -327,6 +330,8 @@ Public Class OverlapCheckTable
                 num += 1
             End If
         End While
+
+        ListOverlapData.RemoveAll(Function(row) erases.Exists(Function(en) en.handle = row.OriData.GetEntity.handle OrElse en.handle = row.JudgeData.GetEntity.handle))
 
         For Each entity In erases
             entity.Erase()
