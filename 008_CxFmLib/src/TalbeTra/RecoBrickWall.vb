@@ -176,11 +176,13 @@ Public Class RecoBrickWall
     ''' <remarks></remarks>
     Public Function IsSegmentCoverSegment(ByVal linePt1 As MxDrawXLib.MxDrawPoint, linePt2 As MxDrawXLib.MxDrawPoint, lePt1 As MxDrawXLib.MxDrawPoint, lePt2 As MxDrawXLib.MxDrawPoint, Optional isCalEndPtCover As Integer = 10) As Boolean
         ' The first point's distance to the second segment's line must be within the tolerance.
-        ' Coverage then needs either end of the second segment to project onto the first.
+        ' Coverage then needs an end of either segment to project onto the other.
         Dim mDis As Double = MxBase.MxMath.GeometryMath.GetPointToLineDistance(linePt1, lePt1, lePt2, True)
         If mDis > isCalEndPtCover Then Return False
         If MxBase.MxMath.GeometryMath.IsPointProjectOnSegment(lePt1, linePt1, linePt2) = True Then Return True
         If MxBase.MxMath.GeometryMath.IsPointProjectOnSegment(lePt2, linePt1, linePt2) = True Then Return True
+        If MxBase.MxMath.GeometryMath.IsPointProjectOnSegment(linePt1, lePt1, lePt2) = True Then Return True
+        If MxBase.MxMath.GeometryMath.IsPointProjectOnSegment(linePt2, lePt1, lePt2) = True Then Return True
         Return False
     End Function
 
@@ -331,6 +333,7 @@ Public Class RecoBrickWall
                     Next
                     If findIndex = -1 Then
                         '如果没有找到墙，则默认200
+                        If IsContainsWidth(mWidth, 0, 5) = False Then mWidth = 200
                     Else
                         Dim tempCxCxWall As CxWall = mDrawDataClass.mWallCol(mWallList(findIndex).ObjectID.ToString)
                         ' The opening's ends are projected onto the chosen wall, and that wall's
@@ -432,13 +435,13 @@ Public Class RecoBrickWall
             Dim mWidth As Integer
             ' The wall's length, not its width, is matched against the standard widths. If it
             ' matches a value smaller than the current width, the curve is replaced by one through
-            ' the old midpoint, turned 90 degrees, with half the matched value passed for each
+            ' the old midpoint, turned 90 degrees, with half the old width passed for each
             ' side. For example, a wall 1000 wide with a 240-long curve becomes 240 wide.
             If IsContainsWidth(curWall.Curve.Distance(), mWidth) = True Then
                 If mWidth < curWall.Width Then
                     Dim mCxLine As CxLine = curWall.Curve
                     Dim pt1 As MxDrawXLib.MxDrawPoint = MxBase.MxMath.GeometryMath.GetCenterPoint(mCxLine.StartPt, mCxLine.EndPt)
-                    Dim ptR As MxDrawXLib.MxDrawPoint() = MxBase.MxMath.GeometryMath.GetPedalLine(pt1, MxBase.MxMath.GeometryMath.AddRadian(mCxLine.GetRadian(), Math.PI / 2), mWidth / 2, mWidth / 2)
+                    Dim ptR As MxDrawXLib.MxDrawPoint() = MxBase.MxMath.GeometryMath.GetPedalLine(pt1, mCxLine.GetRadian(), curWall.Width / 2, curWall.Width / 2)
                     curWall.Curve = New BelneVia.Geometry.CxLine(ptR(0), ptR(1))
                     curWall.Width = mWidth
                 End If
