@@ -15,7 +15,7 @@ Partial Public Class SetClose
         If judgeCrossBeams.Count = 1 Then
             ' With a single judge beam, no partner exists, so only the pole path decides the end.
             OneCrossCoverPoleside(crossBeams(0), selPolyline, polePath)
-        ElseIf judgeCrossBeams.Count > 1 OrElse judgeCrossBeams.Count < 8 Then
+        ElseIf judgeCrossBeams.Count > 1 AndAlso judgeCrossBeams.Count < 8 Then
             For h = 0 To crossBeams.Count - 1
                 Dim pBeam = crossBeams(h)
                 Dim bProLong = True
@@ -27,12 +27,12 @@ Partial Public Class SetClose
                 ' end (first span) is moved, and the last span is never looked at.
                 If PolylineUtil.IsPointInPolygon2(sPt, selPolyline, 1) Then
                     bProLong = True
-                    oppositePt = ePt
                     pSelSpans.Add(pBeam.GetSpan(0))
+                    oppositePt = pSelSpans(0).EndPt
                 ElseIf PolylineUtil.IsPointInPolygon2(ePt, selPolyline, 1) Then
                     bProLong = False
-                    oppositePt = sPt
                     pSelSpans.Add(pBeam.GetSpan(pBeam.SpanCount - 1))
+                    oppositePt = pSelSpans(0).StartPt
                 End If
 
                 ' Beams with neither end in the outline are left unchanged.
@@ -40,7 +40,7 @@ Partial Public Class SetClose
 
                 Dim pBeamCuve As MxDrawXLib.MxDrawPolyline = pBeam.GetLocationCuve()
                 ' dSpanWidth is the length of the end span. A candidate counts only if it lies
-                ' more than this plus 0.1 from the beam's opposite end, e.g. over 6000.1 for a
+                ' more than this plus 0.1 from the end span's other end, e.g. over 6000.1 for a
                 ' 6000 span.
                 Dim dSpanWidth = pSelSpans(0).GetLocationCuve().GetLength2()
                 Dim commonPoint As New MxDrawXLib.MxDrawPoint
@@ -230,7 +230,7 @@ Partial Public Class SetClose
         If judgeCrosss.Count = 1 Then
             ' A single member is extended to the pole path alone.
             OneCrossCoverPoleside(cross(0), polePath)
-        ElseIf judgeCrosss.Count > 1 OrElse judgeCrosss.Count < 8 Then
+        ElseIf judgeCrosss.Count > 1 AndAlso judgeCrosss.Count < 8 Then
             Dim doneCross As New List(Of MxDrawXLib.MxDrawCustomEntity)
             Dim delCross As New List(Of MxDrawXLib.MxDrawCustomEntity)
             Dim k = 0
