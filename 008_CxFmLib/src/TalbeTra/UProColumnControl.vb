@@ -85,9 +85,9 @@ Public Class UProColumnControl
         Dim tmpPl = GetTranform(index)
         Dim pts = GetDrawPoints(tmpPl, btn.Width, btn.Height)
         If TypeOf mSy Is XSymbleColunmCircle Then
-            e.Graphics.DrawEllipse(New Pen(Color.Black), 5, 5, 48, 48)
+            e.Graphics.DrawEllipse(System.Drawing.Pens.Black, 5, 5, 48, 48)
         Else
-            e.Graphics.DrawPolygon(New Pen(Color.Black), pts)
+            e.Graphics.DrawPolygon(System.Drawing.Pens.Black, pts)
         End If
 
     End Sub
