@@ -486,6 +486,7 @@ Public Class BeamTableChangeForm
             listHandle.AddRange(listPolylineHandle)
             For Each item As Object In pickBox
                 Dim selObjs As List(Of Object) = CType(item, List(Of Object))
+                Dim boxStart As Integer = lisRebarData.Count
                 listCells = PickBoxData(selObjs)
                 For Each aCell In listCells
                     If beamFilter.Contains(aCell.Text, Nothing) Then
@@ -500,11 +501,10 @@ Public Class BeamTableChangeForm
                         lisRebarData.Add(aRebarData)
                     End If
                 Next
-                ' lisRebarData is not reset for each box, so this count includes label cells kept
-                ' from earlier boxes. A box whose cells do not all pass the filter drops the
-                ' gathered labels and goes down the table path.
-                If Not lisRebarData.Count = listCells.Count Then
-                    lisRebarData.Clear()
+                ' Only the label cells added for this box are counted. A box whose cells do not
+                ' all pass the filter drops its own labels and goes down the table path.
+                If Not lisRebarData.Count - boxStart = listCells.Count Then
+                    lisRebarData.RemoveRange(boxStart, lisRebarData.Count - boxStart)
                     ' XMaxColumnCount and xtable are filled here. Loadgrdsrc adds 2 for the row
                     ' number column and the delete check column.
                     TableCurrency.DoTable(RbHTable.Checked, 2, XMaxColumnCount, xtable, listCells)
