@@ -28,7 +28,9 @@ Public Class BlockSelect
             For i As Integer = 0 To tempSelectionSet.Count - 1
                 ' Picked entities are appended to the existing list, whereas select-all replaces
                 ' the list.
-                tempObj.listBlockReferenceObj.Add(tempSelectionSet.Item(i))
+                If TypeOf tempSelectionSet.Item(i) Is MxDrawBlockReference Then
+                    tempObj.listBlockReferenceObj.Add(tempSelectionSet.Item(i))
+                End If
             Next
 
             tempObj.ShowExplosionBlock()
