@@ -223,15 +223,16 @@ Public Class BulkSampleCustom
                     If MxMath.GeometryMath.IsPointOnLine(pt, curLine.StartPoint, curLine.EndPoint, False, 1) = True Then
                         Dim cl1 As Double = curLine.StartPoint.DistanceTo(pt)
                         Dim cl2 As Double = curLine.StartPoint.DistanceTo(curLine.EndPoint)
+                        If num = 0 Then
+                            zjItem.zj.dfb = cl1 / cl2
+                            zjItem.zj.linexh = CStr(i + 1)
+                        ElseIf num = 1 Then
+                            zjItem.zj.dfb1 = cl1 / cl2
+                            zjItem.zj.linexh1 = CStr(i + 1)
+                        End If
                         num = num + 1
                         If num = 2 Then
                             Exit For
-                        ElseIf num = 1 Then
-                            zjItem.zj.dfb = cl1 / cl2
-                            zjItem.zj.linexh = CStr(i + 1)
-                        ElseIf num = 0 Then
-                            zjItem.zj.dfb1 = cl1 / cl2
-                            zjItem.zj.linexh1 = CStr(i + 1)
                         End If
                     End If
                 Next
@@ -678,7 +679,7 @@ Public Class BulkSampleCustom
             listEntity.Add(arc)
 
             Dim startRadian As Double = MxMath.GeometryMath.GetLineRadian(startPt, startExtendPt)
-            Dim endRadian As Double = MxMath.GeometryMath.GetLineRadian(startPt, startPt)
+            Dim endRadian As Double = MxMath.GeometryMath.GetLineRadian(startPt, endPt)
             Dim startArc As MxDrawXLib.MxDrawArc = MxGraphic.GraphicConstruct.ConstructArc(startRadian, endRadian, startPt, 10)
             Dim startRadian1 As Double = MxMath.GeometryMath.GetLineRadian(endPt, startPt)
             Dim endRadian1 As Double = MxMath.GeometryMath.GetLineRadian(endPt, endExtendPt)
@@ -928,6 +929,9 @@ Public Class BulkSampleCustom
                         End If
                         Dim startIntInterLineLength As Double = MxMath.GeometryMath.CalcDistance(startIntInterLine.StartPoint, startIntInterLine.EndPoint, False)
                         If startIntInterLineLength < 10 Then
+                            If listLine.IndexOf(startIntInterLine) < errorNum Then
+                                errorNum = errorNum - 1
+                            End If
                             listLine.Remove(startIntInterLine)
                         End If
                     End If
