@@ -31,7 +31,7 @@ Public Class Cell
         Dim bbox1 As MBRDoubleVar = Me.Union.DblMbr
         Dim bbox2 As MBRDoubleVar = c.Union.DblMbr
         ' True when this cell's vertical span lies inside c's, allowing 1 unit past either edge.
-        If bbox2.YMax >= bbox1.YMax - 1 AndAlso bbox1.YMin >= CInt(bbox2.YMin - 1) Then
+        If bbox2.YMax >= bbox1.YMax - 1 AndAlso bbox1.YMin >= bbox2.YMin - 1 Then
             Return True
         End If
         Return False
