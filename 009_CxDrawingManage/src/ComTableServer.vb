@@ -478,7 +478,11 @@ Public Class ComTableServer
 
         Dim Xtable As Collection = Nothing
         Dim Ytable As Collection = Nothing
-        DoTable(list, Xtable, Ytable)
+        If list Is Nothing Then Exit Sub
+        Dim cells As New List(Of Cell)(list)
+        DoTable(cells, Xtable, Ytable)
+        list.Clear()
+        list.AddRange(cells)
 
     End Sub
 
@@ -676,8 +680,8 @@ Public Class ComTableServer
         For i = 0 To listCells.Count - 1
             Dim tempC = listCells(i)
             For j = 0 To XOrderValues.Length - 1
-                If Math.Abs(tempC.Union.DblMbr.XMax - XOrderValues(j)) < deviation Then
-                    ' The column index is the 1-based position of the piece's XMax in
+                If Math.Abs(tempC.Union.DblMbr.XMin - XOrderValues(j)) < deviation Then
+                    ' The column index is the 1-based position of the piece's XMin in
                     ' XOrderValues, and the row index is the 1-based position of its YMax in
                     ' YOrderValues.
                     tempC.ColumnIndex = j + 1
