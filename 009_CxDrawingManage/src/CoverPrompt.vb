@@ -42,7 +42,7 @@ Public Class CoverPrompt
 
 				If drawingTypes(Num).Level = 0 Then
 					FBid = pCxDrawingManageDb.newAddDrawingBorderNode(drawingTypes(Num).ParentID, drawingTypes(Num).DrawingName, drawingTypes(Num).Keyvalue, drawingTypes(Num).FloorNum, drawingTypes(Num).GouJian, drawingTypes(Num).Level, curNodeDrawing.Text)
-				ElseIf drawingTypes(Num).Level = 1 Then
+				ElseIf drawingTypes(Num).Level = 1 OrElse drawingTypes(Num).Level = 2 Then
 					FBid = pCxDrawingManageDb.newAddDrawingBorderNode(drawingTypes(Num).ParentID, drawingTypes(Num).DrawingName, drawingTypes(Num).Keyvalue, drawingTypes(Num).FloorNum, drawingTypes(Num).GouJian, drawingTypes(Num).Level)
 				End If
 
@@ -68,7 +68,7 @@ Public Class CoverPrompt
 
 				If item.Level = 0 Then
 					FBid = pCxDrawingManageDb.newAddDrawingBorderNode(item.ParentID, item.DrawingName, item.Keyvalue, item.FloorNum, item.GouJian, item.Level, curNodeDrawing.Text)
-				ElseIf item.Level = 1 Then
+				ElseIf item.Level = 1 OrElse item.Level = 2 Then
 					FBid = pCxDrawingManageDb.newAddDrawingBorderNode(item.ParentID, item.DrawingName, item.Keyvalue, item.FloorNum, item.GouJian, item.Level)
 				End If
 
@@ -102,7 +102,7 @@ Public Class CoverPrompt
 
 				If drawingTypes(Num).Level = 0 Then
 					FBid = pCxDrawingManageDb.newAddDrawingBorderNode(drawingTypes(Num).ParentID, drawingTypes(Num).DrawingName, drawingTypes(Num).Keyvalue, drawingTypes(Num).FloorNum, drawingTypes(Num).GouJian, drawingTypes(Num).Level, curNodeDrawing.Text)
-				ElseIf drawingTypes(Num).Level = 1 Then
+				ElseIf drawingTypes(Num).Level = 1 OrElse drawingTypes(Num).Level = 2 Then
 					FBid = pCxDrawingManageDb.newAddDrawingBorderNode(drawingTypes(Num).ParentID, drawingTypes(Num).DrawingName, drawingTypes(Num).Keyvalue, drawingTypes(Num).FloorNum, drawingTypes(Num).GouJian, drawingTypes(Num).Level)
 				End If
 
