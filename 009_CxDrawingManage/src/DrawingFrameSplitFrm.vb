@@ -144,10 +144,14 @@ Public Class DrawingFrameSplitFrm
 
         ElseIf SelectType = 2 Then
             If rbBlock.Checked Then
-                ' ToList copies, so later filtering never shrinks the list held in BlockDic. The
-                ' selected name must be a BlockDic key; names added later by SelectEntity are not
-                ' keys.
-                lisBlockEntities = BlockDic.Item(cbBlock.SelectedItem.ToString()).ToList()
+                ' ToList copies, so later filtering never shrinks the list held in BlockDic. A name
+                ' added later by SelectEntity is not a key, so the drawing's blocks are read again.
+                If Not BlockDic.ContainsKey(cbBlock.SelectedItem.ToString()) Then BlockDic = GetAllBlock()
+                If BlockDic.ContainsKey(cbBlock.SelectedItem.ToString()) Then
+                    lisBlockEntities = BlockDic.Item(cbBlock.SelectedItem.ToString()).ToList()
+                Else
+                    lisBlockEntities = New List(Of MxDrawBlockReference)
+                End If
                 Itemcount = lisBlockEntities.Count
             Else
 
@@ -178,7 +182,7 @@ Public Class DrawingFrameSplitFrm
         Dim entities As MxDrawEntity(), blocks As MxDrawBlockReference(), vdim As MxDrawDimension() = Nothing
         GraphicFilter.GetSelectEntityByUser(entities, blocks, vdim, "", "", True, False)
         ' Only one retry is made; the second result is used even if it is still empty.
-        If (entities.Length = 0 AndAlso Not IsBlock) OrElse (blocks.Length = 0 AndAlso IsBlock) Then
+        If (entities.Length = 0 AndAlso Not IsBlock) OrElse ((blocks Is Nothing OrElse blocks.Length = 0) AndAlso IsBlock) Then
             Dim CommandR3 = MessageBox.Show(Me, "选择的实体有误，请重新选择。", "提示", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             vdim = Nothing
             GraphicFilter.GetSelectEntityByUser(entities, blocks, vdim, "", "", True, False)
