@@ -673,6 +673,7 @@ Public Class DrawingManage
 
         If Not lastNode Is Nothing Then
             If (MessageBox.Show(Me, "已存在名称为“" & eFileName & "”的图纸，是否重新导入？", "重新导入", MessageBoxButtons.OKCancel) = DialogResult.Cancel) Then
+                ImportDwg()
                 Return
             End If
             ManageDeclare.pCxDrawingManageDb.newResetDrawingNameNodeById(CInt(lastNode.Name), lastNode.Level, lastNode)
