@@ -37,6 +37,13 @@ Public Class RegexClassTests
     End Sub
 
     <Fact>
+    Public Sub SpanNumber_WithASuffixSign_CountsTheSign()
+        Assert.Equal(4, RegexClass.GetSpanNum("(3+)"))
+        Assert.Equal(5, RegexClass.GetSpanNum("(3-)"))
+        Assert.Equal(4, RegexClass.GetSpanNum("(3~)"))
+    End Sub
+
+    <Fact>
     Public Sub SizeSplitsIntoWidthAndHeight()
         Dim w As Double, h As Double
         Assert.True(RegexClass.SplitSizeStr("250 * 500", w, h))

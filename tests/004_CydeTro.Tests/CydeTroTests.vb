@@ -116,6 +116,23 @@ Public Class CydeTroTests
     End Sub
 
     <Fact>
+    Public Sub ReplaceAll_OfALongerFindText_ReplacesTheWholeRunOnly()
+        Dim app = NewApp()
+        Dim cad = app.DrawingCadObj
+        cad.MakeCurrentOcx()
+        Dim id = cad.DrawText(0, 0, "KL1 LK", 100, 0, 0, 0)
+        Dim frm = OpenWindow(cad)
+        Find(frm, "KL")
+        Ctl(frm, "txtReplaceText").Text = "ZZ"
+
+        CloseMessages(Sub() CType(Ctl(frm, "btnReplaceAll"), Button).PerformClick())
+
+        Assert.Equal("ZZ1 LK", TextOf(CType(cad.ObjectIdToObject(id), MxDrawEntity)))
+        frm.Close()
+        app.DbM.CloseAll()
+    End Sub
+
+    <Fact>
     Public Sub Find_WithAnEmptyFindText_WarnsAndDropsTheLastFind()
         Dim app = NewApp()
         Dim cad = app.DrawingCadObj

@@ -107,4 +107,81 @@ Public Class SessionTests
 
         Assert.Equal({3L}, data.Select(Function(d) d.Id).ToArray())
     End Sub
+
+    ' A beam or board outline is its location line offset by half the width to both sides.
+    <Fact>
+    Public Sub OffsetProfile_OfAStraightLine_LiesOnBothSidesOfIt()
+        Dim line As New MxDrawXLib.MxDrawPolylineClass()
+        Dim p1 As New MxDrawXLib.MxDrawPointClass()
+        Dim p2 As New MxDrawXLib.MxDrawPointClass()
+        p2.x = 6000
+        line.AddVertexAt(p1, 0, -1, -1)
+        line.AddVertexAt(p2, 0, -1, -1)
+
+        Dim profile = RenraRio.XComponentParam.GetOffsetProfile(line, 150)
+
+        Assert.NotNull(profile)
+        Dim box = profile.GetBoundingBox2()
+        Assert.Equal(-150.0, box.Item(0).y, 6)
+        Assert.Equal(150.0, box.Item(1).y, 6)
+        Assert.Equal(6000.0, box.Item(1).x - box.Item(0).x, 6)
+    End Sub
+
+    ' The property grid sets a value picked or typed in a dropdown through the property's converter.
+    <Fact>
+    Public Sub BeamStructureType_TakesTheValuePickedInItsDropdown()
+        Dim prop = ComponentModel.TypeDescriptor.GetProperties(GetType(RenraRio.XDbSymble.XSymbleBeam))("StructureType")
+        Assert.Equal("次梁", prop.Converter.ConvertFromString("次梁"))
+    End Sub
+
+    <Fact>
+    Public Sub BeamConcreteGrade_TakesTheGradePickedInItsDropdown()
+        Dim prop = ComponentModel.TypeDescriptor.GetProperties(GetType(RenraRio.XDbSymble.XSymbleBeam))("ConcreteStrengthGrade")
+        Assert.Equal("C30", prop.Converter.ConvertFromString("C30"))
+    End Sub
+
+    ' Two mezzanines of one storey lie on its Level, so a border over both orders them by their
+    ' display names "1-1" and "1-2".
+    <Fact>
+    Public Sub BorderOverTwoMezzanines_HasTheFirstAsItsLowestFloor()
+        Dim projDir As String = Nothing
+        Dim sysDir = NewFolders(projDir)
+        Dim db = OpenSession(sysDir, projDir, "P3")
+        db.FloorManager.AddInterFloor(1)
+        db.FloorManager.AddInterFloor(1)
+
+        Dim list As New DrawingList("图纸")
+        db.ProjectDb.Add(list)
+        list.Add3("一层平面")
+        Dim border = list.GetDrawing("一层平面").Add3("框1")
+        border.FloorNums.Add(10002)
+        border.FloorNums.Add(10001)
+
+        Assert.Equal("1-1", border.GetMinFloor().NumDisplay)
+        db.CloseAll()
+    End Sub
+
+    <Fact>
+    Public Sub FloorParityFilter_KeepsEvenFloorsForEvenAndOddFloorsForOdd()
+        Dim sys As New AiFmSysDataConfig()
+        Assert.Equal("2,4", sys.DeleZeroAndSamefloor("1,2,3,4", 2, False))
+        Assert.Equal("1,3", sys.DeleZeroAndSamefloor("1,2,3,4", 1, False))
+    End Sub
+
+    ' A drawing's imported layers are named "CxDwgDrawing_" plus its id and "#" plus the layer.
+    <Fact>
+    Public Sub ShowingDrawingById_ShowsItsLayersAndNotThoseOfLongerIds()
+        Using cad As New AxMxDrawXLib.AxMxDrawX()
+            For Each name In {"CxDwgDrawing_4#0", "CxDwgDrawing_4#WALL", "CxDwgDrawing_42#0", "CxDwgDrawing_40#WALL"}
+                cad.AddLayer(name)
+            Next
+            RenraRio.LayerManager.SetLayerVisibleById(cad, 4)
+
+            Dim layers = cad.GetDatabase().GetLayerTable()
+            Assert.False(layers.GetAt("CxDwgDrawing_4#0").IsOff)
+            Assert.False(layers.GetAt("CxDwgDrawing_4#WALL").IsOff)
+            Assert.True(layers.GetAt("CxDwgDrawing_42#0").IsOff)
+            Assert.True(layers.GetAt("CxDwgDrawing_40#WALL").IsOff)
+        End Using
+    End Sub
 End Class

@@ -48,4 +48,24 @@ Public Class EditTests
         Assert.Equal("500,0-600,0", Ends(cad, id))
         app.DbM.CloseAll()
     End Sub
+
+    Private Shared Function Outline(ParamArray xy() As Double) As MxDrawPolyline
+        Dim pl As New MxDrawPolyline
+        For i = 0 To xy.Length - 1 Step 2
+            Dim pt As New MxDrawPoint
+            pt.x = xy(i)
+            pt.y = xy(i + 1)
+            pl.AddVertexAt(pt, 0, -1, -1)
+        Next
+        Return pl
+    End Function
+
+    ' The outline that confirming a board edit chains from its edges carries no curve list of its
+    ' own, so the crossing check tests its own segments: a plain closed outline passes, a bow tie
+    ' does not.
+    <Fact>
+    Public Sub EditBoard_ClosedOutlineOfTheEditedEdges_PassesTheCrossingCheck()
+        Assert.True(EditBoard.JudgeIsCross(Outline(0, 0, 1000, 0, 1000, 800, 0, 800, 0, 0)))
+        Assert.False(EditBoard.JudgeIsCross(Outline(0, 0, 1000, 800, 1000, 0, 0, 800, 0, 0)))
+    End Sub
 End Class

@@ -91,4 +91,88 @@ Public Class RecognitionTests
             app.DbM.CloseAll()
         End Try
     End Sub
+
+    ' A beam end's supports are cleared when the end turns out to be cantilevered, and the end can
+    ' take new supports afterwards: the type checks then answer for the new one.
+    <Fact>
+    Public Sub BeamEndSupport_ClearedAndGivenANewOne_IsCheckedOnTheNewOne()
+        Dim outline As New MxDrawPolyline
+        Dim ends As New Support()
+        ends.AddSupport(New SupportColumn(outline))
+        Assert.True(ends.IsColumnSupport())
+
+        ends.Clear()
+        ends.AddSupport(New SupportCoreWall(outline))
+
+        Assert.True(ends.IsCoreWallSupport())
+        Assert.False(ends.IsColumnSupport())
+    End Sub
+
+    Private Shared Function Pt(x As Double, y As Double) As MxDrawPoint
+        Dim p As New MxDrawPoint
+        p.x = x : p.y = y
+        Return p
+    End Function
+
+    ' Three beams side by side make three groups of paragraphs; a wide paragraph across all three
+    ' merges them into one group.
+    <Fact>
+    Public Sub BeamParagraphs_AWideParagraphAcrossThreeGroups_MergesThemIntoOne()
+        Dim app = RebarTextTests.OpenSession("G")
+        Try
+            Dim mgr As New GroupGriderParagraphManager(New BelneVia.CalLayerColor(), Pt(-1000, -1000), Pt(9000, 3000))
+            Dim beams = {New GriderParagraph(Pt(0, 0), Pt(1000, 0), 200),
+                         New GriderParagraph(Pt(2000, 300), Pt(3000, 300), 200),
+                         New GriderParagraph(Pt(4000, 600), Pt(5000, 600), 200)}
+            For Each gp In beams
+                mgr.AddGriderParagraph(gp)
+            Next
+            Assert.Equal(3, mgr.GetALLGroupGriderParagraph().Count)
+
+            Dim wide As New GriderParagraph(Pt(1500, 300), Pt(1800, 300), 800)
+            mgr.AddGriderParagraph(wide)
+
+            Dim groups = mgr.GetALLGroupGriderParagraph()
+            Assert.Single(groups)
+            Assert.Equal({beams(0).Id, beams(1).Id, beams(2).Id, wide.Id}, groups(0).mHasId.OrderBy(Function(id) id).ToArray())
+        Finally
+            app.DbM.CloseAll()
+        End Try
+    End Sub
+
+    ' Two beams on one line, drawn in opposite directions and 150 apart across their width of 200,
+    ' overlap across the width, so they make one group, as they do when drawn the same way.
+    <Fact>
+    Public Sub BeamParagraphs_OppositeDirectionsOverlappingAcross_MakeOneGroup()
+        Dim app = RebarTextTests.OpenSession("H")
+        Try
+            Dim mgr As New GroupGriderParagraphManager(New BelneVia.CalLayerColor(), Pt(15000, 0), Pt(25000, 3000))
+            mgr.AddGriderParagraph(New GriderParagraph(Pt(20000, 1000), Pt(19000, 1000), 200))
+            mgr.AddGriderParagraph(New GriderParagraph(Pt(21000, 1150), Pt(22000, 1150), 200))
+
+            Assert.Single(mgr.GetALLGroupGriderParagraph())
+        Finally
+            app.DbM.CloseAll()
+        End Try
+    End Sub
+
+    ' The beam check of a recognised beam of one span, 6000 long, held at an end by a column
+    ' outline there: the label's "A" is one cantilever, at the start, and "B" two.
+    <Theory>
+    <InlineData("(1)", True, True, False)>
+    <InlineData("(1)", True, False, True)>
+    <InlineData("(1A)", False, True, False)>
+    <InlineData("(1A)", True, True, True)>
+    <InlineData("(1B)", False, False, False)>
+    <InlineData("(1B)", True, False, True)>
+    Public Sub BeamCheck_ASpanIsMissingOnlyWhereTheSupportsDisagreeWithTheLabel(spans As String, startHeld As Boolean, endHeld As Boolean, missing As Boolean)
+        Dim gp As New GriderParagraph(Pt(0, 0), Pt(6000, 0), 300)
+        If startHeld Then gp.StartSupport.AddSupport(New SupportColumn(RaldaZa.MxBase.MxMath.PolylineUtil.NewPolyline(RaldaZa.MxBase.MxMath.GeometryMath.GetLineBoundPoints(Pt(-200, 0), Pt(200, 0), 200), True)))
+        If endHeld Then gp.EndSupport.AddSupport(New SupportColumn(RaldaZa.MxBase.MxMath.PolylineUtil.NewPolyline(RaldaZa.MxBase.MxMath.GeometryMath.GetLineBoundPoints(Pt(5800, 0), Pt(6200, 0), 200), True)))
+        Dim label As New DorroVio.BeamInfo.BeamDim With {.Name = "KL1", .Width = 300, .Height = 600, .SpanStr = spans, .SpanNum = 1}
+
+        Dim errs = Beam.NewBeam(label, gp).GetBeamErr()
+
+        Assert.Equal(missing, errs.ContainsKey(RenraRio.DB.CptErrorType.BeamMissSpan))
+    End Sub
 End Class

@@ -171,4 +171,36 @@ Public Class DrawingManageTests
         Assert.Contains("二层平面图", names)
         app.DbM.CloseAll()
     End Sub
+
+    ' A frame block put into the drawing after the split window opened is picked by hand; taking
+    ' all of that block then counts its frames.
+    <Fact>
+    Public Sub FrameSplit_TakingAllOfABlockPickedAfterOpening_CountsItsFrames()
+        Dim dir As String = Nothing
+        Dim app = NewApp(dir)
+        Dim cad = app.DrawingCadObj
+        cad.MakeCurrentOcx()
+        BelneVia.Command.ExcuteCmdManager.Excute(cad, GetType(DrawingFrameSplitFrm))
+        Dim frm = Application.OpenForms.OfType(Of DrawingFrameSplitFrm)().Single()
+        Dim edge = CType(cad.ObjectIdToObject(cad.DrawLine(0, 0, 20000, 0)), MxDrawXLib.MxDrawEntity)
+        RaldaZa.MxBase.MxGraphic.GraphicConstruct.ConstructBlockReference(cad, {edge}, RaldaZa.MxBase.MxGraphic.GraphicConstruct.ConstructPoint(0, 0, 0), "图框", True, False)
+
+        cad.SendStringToExecute("10000,0" & vbLf)
+        frm.btnBlock.PerformClick()
+        Assert.Equal("图框", CStr(frm.cbBlock.SelectedItem))
+        ' A failing command reports itself in a message box, which is closed here.
+        Using closer As New Timer With {.Interval = 50}
+            AddHandler closer.Tick, Sub()
+                                        For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                                            f.Close()
+                                        Next
+                                    End Sub
+            closer.Start()
+            frm.btnAll.PerformClick()
+        End Using
+
+        Assert.Equal("图框数量：1", frm.lbDrawingNum.Text)
+        frm.Close()
+        app.DbM.CloseAll()
+    End Sub
 End Class

@@ -48,4 +48,30 @@ Public Class ButtonTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The component list opens beside the drawing before any component type is chosen, as it is
+    ''' when the window opens: it loads without a fault and lists nothing yet.
+    ''' </summary>
+    <Fact>
+    Public Sub ComponentListButton_OpensTheListBeforeATypeIsChosen()
+        Dim frm = MainWindowTests.OpenMainWindow()
+        Dim fault As Exception = Nothing
+        Dim onFault As Threading.ThreadExceptionEventHandler = Sub(s, e) fault = e.Exception
+        AddHandler Windows.Forms.Application.ThreadException, onFault
+        Try
+            Assert.Null(m_App.UiM.ActivityType)
+
+            frm.btnCptList.PerformClick()
+
+            Assert.Null(fault)
+            Dim list = frm.FrmFmMainUser.Controls.OfType(Of DevExpress.XtraBars.Docking.DockPanel)().
+                SelectMany(Function(p) p.ControlContainer.Controls.OfType(Of CxFmLib.ComponentList)()).Single()
+            Assert.True(list.Created)
+            Assert.Empty(list.list)
+        Finally
+            RemoveHandler Windows.Forms.Application.ThreadException, onFault
+            frm.Dispose()
+        End Try
+    End Sub
+
 End Class
