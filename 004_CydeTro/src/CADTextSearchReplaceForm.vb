@@ -412,40 +412,15 @@ Public Class CADTextSearchReplaceForm
                 newMatchString &= rgxChar
             End If
         Next
-        Dim replacedString As String = newMatchString.ToUpper
-        Dim replacingString As String = newMatchString.ToLower
-
         Dim matchRgx As New Regex(newMatchString, If(caseSensitive, RegexOptions.None, RegexOptions.IgnoreCase))
         If TypeOf textEntities Is MxDrawXLib.MxDrawText Then
 
             Dim textEntity As MxDrawXLib.MxDrawText = CType(textEntities, MxDrawXLib.MxDrawText)
-            Dim textContent = textEntity.TextString
-            While True
-                Dim oldTextContent As String = textContent
-                If matchRgx.IsMatch(textContent) Then
-                    textContent = matchRgx.Replace(textContent, txtReplaceText.Text) '替换全部匹配
-                    ' The loop stops once nothing matches, or after the single pass that replaced
-                    ' every match.
-                    Exit While
-                Else
-                    Exit While
-                End If
-            End While
-            textEntity.TextString = textContent
+            textEntity.TextString = matchRgx.Replace(textEntity.TextString, txtReplaceText.Text) '替换全部匹配
 
         ElseIf TypeOf textEntities Is MxDrawXLib.MxDrawMText Then
             Dim textEntity As MxDrawXLib.MxDrawMText = CType(textEntities, MxDrawXLib.MxDrawMText)
-            Dim textContent = textEntity.Contents
-            While True
-                Dim oldTextContent As String = textContent
-                If matchRgx.IsMatch(textContent) Then
-                    textContent = matchRgx.Replace(textContent, txtReplaceText.Text) '替换全部匹配
-                    Exit While
-                Else
-                    Exit While
-                End If
-            End While
-            textEntity.Contents = textContent
+            textEntity.Contents = matchRgx.Replace(textEntity.Contents, txtReplaceText.Text) '替换全部匹配
         End If
 
 

@@ -10,13 +10,10 @@ Public Class DoubleProgress
         Close()
         mProgressData = New ProgressData(form, GetType(DoubleProgressForm))
         Dim data As ProgressData = mProgressData
-        Dim thread As New Threading.Thread(Sub() ProgressLoop(data))
+        Dim thread As New Threading.Thread(Sub() ProgressThread(data))
         thread.Start()
     End Sub
-    Private Shared Sub ProgressThread()
-        ProgressLoop(mProgressData)
-    End Sub
-    Private Shared Sub ProgressLoop(data As ProgressData)
+    Private Shared Sub ProgressThread(data As ProgressData)
         ' Sends the elapsed time about every 100 ms until Close clears IsRun.
         Do While data.IsRun
             data.mSplashScreenManager.SendCommand(DoubleProgressForm.SplashScreenCommand.Time, data.GetTimeStr())

@@ -9,15 +9,11 @@ Public Class SingleProgress
         If mProgressData IsNot Nothing Then mProgressData.IsRun = False
         Dim data = New ProgressData(form, GetType(SingleProgressForm))
         mProgressData = data
-        Dim worker = New Thread(Sub() ProgressLoop(data))
+        Dim worker = New Thread(Sub() ProgressThread(data))
         worker.Start()
     End Sub
 
-    Private Shared Sub ProgressThread()
-        ProgressLoop(mProgressData)
-    End Sub
-
-    Private Shared Sub ProgressLoop(data As ProgressData)
+    Private Shared Sub ProgressThread(data As ProgressData)
         While data.IsRun
             data.mSplashScreenManager.SendCommand(SingleProgressForm.SplashScreenCommand.Time, data.GetTimeStr())
             Thread.Sleep(100)

@@ -301,14 +301,8 @@ Public Class EditBoard
             Dim baseCircles As List(Of MxDrawCircle) = Nothing
             Dim basePolyline() As MxDrawPolyline = {pPolyline}
             BelneVia.MxDbOperation.GetBaseData(basePolyline, baseLines, baseArcs, baseTexts, baseCircles)
-            Dim baseObjs As New List(Of Object)
-            baseObjs.AddRange(baseLines)
-            baseObjs.AddRange(baseArcs)
-            For Each obj In baseObjs
-                If TypeOf obj Is MxDrawCurve Then
-                    listCurve.Add(DirectCast(obj, MxDrawCurve))
-                End If
-            Next
+            listCurve.AddRange(baseLines)
+            listCurve.AddRange(baseArcs)
         Else
             For j = 0 To resbuf.Count - 1
                 Dim obj = resbuf.AtObject(j)
