@@ -23,6 +23,11 @@ Public Class EditButtonTests
         frm.BtnSupplementRecoBrickWall.PerformClick()
         cad.LayerName = "0"
         cad.DrawLine(0, 6000, 6000, 6000)
+        ' The recognition's own timers (closing its command) run out before the wall is picked.
+        Dim quiet = Now.AddMilliseconds(300)
+        While Now < quiet
+            Application.DoEvents()
+        End While
         Dim first = Entities(cad).OfType(Of MxDrawCustomEntity)().Single(Function(w) w.GetPoint("ptVertex1").y = 100)
         cad.AddCurrentSelect(first.ObjectID, True, False)
         Return cad
