@@ -31,7 +31,10 @@ Public Class GetDrawingBorder
         resbuf.AddStringEx("图框", 5020)
         ss.AllSelect(resbuf)
         ' With nothing selected all lists stay empty, and every later lookup returns Nothing.
-        If ss.Count = 0 Then Return
+        If ss.Count = 0 Then
+            Marshal.ReleaseComObject(resbuf)
+            Return
+        End If
         Dim drawingName As String = ""
         For i = 0 To ss.Count - 1
             ' Every selected item must be MxDrawText or MxDrawMText. Anything else fails the
@@ -395,9 +398,9 @@ Public Class GetDrawingBorder
             If cosValue < 0.1 OrElse cosValue > 0.9 Then
                 Return True
             End If
-        Else
-            ' Any curve that is not a line is treated as a polyline. One with fewer than two
-            ' vertices has no segments and counts as orthogonal.
+        ElseIf TypeOf curveObj Is MxDrawPolyline Then
+            ' A polyline with fewer than two vertices has no segments and counts as
+            ' orthogonal. Other curves are not orthogonal.
             Dim ployCurve As MxDrawPolyline = curveObj
             For i As Integer = 0 To ployCurve.NumVerts - 2
                 radian = GeometryMath.GetLineRadian(ployCurve.GetPointAt(i), ployCurve.GetPointAt(i + 1))
@@ -577,7 +580,10 @@ Public Class GetDrawingBorder
             Next
         End If
 
-        If sset.Count = 0 Then Return Nothing
+        If sset.Count = 0 Then
+            Marshal.ReleaseComObject(resbuf)
+            Return Nothing
+        End If
         ' Block references are tried before any loose lines. A block counts as a frame when
         ' its texts hit the keywords; its position is checked first as is, then after
         ' extension. Other blocks are accepted by their own bounds alone.
@@ -586,15 +592,18 @@ Public Class GetDrawingBorder
                 sset.Item(i).GetBoundingBox(bouderMinPt, bouderMaxPt)
                 If BlockIsDrawingBound(sset.Item(i)) = True Then
                     If DrawingNameLocationIsMatch(textEntity, bouderMinPt, bouderMaxPt) = True Then
+                        Marshal.ReleaseComObject(resbuf)
                         Return GetBlockExtendBouder(sset.Item(i), offsetValue)
                     Else
                         Dim blockorderExtend As KeyValuePair(Of MxDrawPoint, MxDrawPoint) = GetBlockExtendBouder(sset.Item(i), offsetValue)
                         If DrawingNameLocationIsMatch(textEntity, blockorderExtend.Key, blockorderExtend.Value) = True Then
+                            Marshal.ReleaseComObject(resbuf)
                             Return blockorderExtend
                         End If
                     End If
                 Else
                     If DrawingNameLocationIsMatch(textEntity, bouderMinPt, bouderMaxPt) = True Then
+                        Marshal.ReleaseComObject(resbuf)
                         Return New KeyValuePair(Of MxDrawPoint, MxDrawPoint)(bouderMinPt, bouderMaxPt)
                     End If
                 End If
@@ -612,9 +621,11 @@ Public Class GetDrawingBorder
                 Else
                     rotationAngle = Math.PI / 2
                 End If
-            Else
+            ElseIf TypeOf sset.Item(i) Is MxDrawLine Then
                 Dim tempLinePolyLine As MxDrawLine = sset.Item(i)
                 rotationAngle = GeometryMath.GetLineRadian(tempLinePolyLine.StartPoint, tempLinePolyLine.EndPoint)
+            Else
+                Continue For
             End If
             ' Vertical text looks for horizontal frame lines, where |sin| < 0.1; other text
             ' looks for vertical ones.
@@ -639,6 +650,7 @@ Public Class GetDrawingBorder
             End If
             Dim centerKey As KeyValuePair(Of MxDrawPoint, MxDrawPoint) = GetDrawingBorderCoordinate(dicCurveObj)
             If Not centerKey.Key Is Nothing AndAlso DrawingNameLocationIsMatch(textEntity, centerKey.Key, centerKey.Value) Then
+                Marshal.ReleaseComObject(resbuf)
                 Return centerKey
             End If
         Next
