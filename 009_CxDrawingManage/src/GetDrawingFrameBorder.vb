@@ -260,7 +260,7 @@ Public Class GetDrawingFrameBorder
                 If iteam2.IsMate(A2.x - A1.x, A2.y - A1.y) Then
                     NewListBlock.Add(item)
                     Dim i As Integer = 0
-                    While i < listPolyline.Count - 1
+                    While i < listPolyline.Count
                         Dim item1 = listPolyline(i)
                         Dim lineDrawing1 As MxDrawPoint = New MxDrawPoint
                         Dim lineDrawing2 As MxDrawPoint = New MxDrawPoint
@@ -274,7 +274,7 @@ Public Class GetDrawingFrameBorder
                     End While
                     If Not listLine Is Nothing Then
                         i = 0
-                        While i < listLine.Count - 1
+                        While i < listLine.Count
                             Dim item1 = listLine(i)
                             Dim lineDrawing1 As MxDrawPoint = New MxDrawPoint
                             Dim lineDrawing2 As MxDrawPoint = New MxDrawPoint
