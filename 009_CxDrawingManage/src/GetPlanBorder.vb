@@ -83,7 +83,7 @@ Partial Public Class GetPlanBorder
             ElseIf TypeOf (blockRecordIterator.GetEntity) Is MxDrawXLib.MxDrawText Then
                 textCount += 1
                 Dim temp_bt As MxDrawXLib.MxDrawText = blockRecordIterator.GetEntity
-                If System.Text.RegularExpressions.Regex.IsMatch(temp_bt.TextString.Trim(), "D\\S*") Then
+                If System.Text.RegularExpressions.Regex.IsMatch(temp_bt.TextString.Trim(), "D\S*") Then
                     ptCount += 1
                 End If
             ElseIf TypeOf (blockRecordIterator.GetEntity) Is MxDrawXLib.MxDrawLine Then
@@ -95,7 +95,7 @@ Partial Public Class GetPlanBorder
         End While
         ' Attribute texts feed their own counter, apart from plain texts.
         For i As Integer = 0 To blockObj.AttributeCount - 1
-            If System.Text.RegularExpressions.Regex.IsMatch(blockObj.AttributeItem(i).TextString, "D\\S*") Then
+            If System.Text.RegularExpressions.Regex.IsMatch(blockObj.AttributeItem(i).TextString, "D\S*") Then
                 ptTcount += 1
             End If
         Next
@@ -275,9 +275,9 @@ Partial Public Class GetPlanBorder
         Implements IComparer(Of DrawingType)
 
         Public Function Compare(x As DrawingType, y As DrawingType) As Integer Implements IComparer(Of DrawingType).Compare
-            ' A frame without a floor compares equal to any other.
+            ' A frame without a floor sorts after every frame that has one.
             If x.FloorNum = "" OrElse y.FloorNum = "" Then
-                Return 0
+                Return If(x.FloorNum = "", If(y.FloorNum = "", 0, 1), -1)
             End If
             Dim xParts As String() = x.FloorNum.Split(","c)
             Dim xFloor As Integer = CInt(xParts(0))
