@@ -885,8 +885,8 @@ Public Class BeamTableChangeForm
                 Dim dropHeader As DataGridViewDropList.DataGridViewDropListColumnHeader = CType(dropColumn.HeaderCell, DataGridViewDropList.DataGridViewDropListColumnHeader)
                 For j As Integer = 0 To columnNames.Length - 1
                     dropHeader.dropDownListBox.Items.Add(columnNames(j))
-                    AddHandler dropHeader.dropDownListBox.SelectedIndexChanged, AddressOf SelectedIndexChanged
                 Next
+                AddHandler dropHeader.dropDownListBox.SelectedIndexChanged, AddressOf SelectedIndexChanged
             End If
             dropColumn.Width = 120
             grdSrcData.Columns.Add(dropColumn)

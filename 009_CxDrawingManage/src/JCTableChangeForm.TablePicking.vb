@@ -222,9 +222,9 @@ Partial Public Class JCTableChangeForm
     Private Sub Loadgrdsrc(maxColumn As Integer)
         ' isNoEditAdding is set while rows are added so edit handlers can tell filling from user
         ' edits.
-        isNoEditAdding = True
         If listCells Is Nothing OrElse listCells.Count = 0 Then Exit Sub
         If xtable Is Nothing OrElse xtable.Count = 0 Then Exit Sub
+        isNoEditAdding = True
 
         InitdgvColumn(TableCurrency.JcColumnHeaders, XMaxColumnCount)
 
@@ -319,8 +319,8 @@ Partial Public Class JCTableChangeForm
                 With CType(col.HeaderCell, DataGridViewDropList.DataGridViewDropListColumnHeader)
                     For j = 0 To columnNames.Length - 1
                         .dropDownListBox.Items.Add(columnNames(j))
-                        AddHandler .dropDownListBox.SelectedIndexChanged, AddressOf SelectedIndexChanged
                     Next
+                    AddHandler .dropDownListBox.SelectedIndexChanged, AddressOf SelectedIndexChanged
                 End With
             End If
             col.Width = 120

@@ -304,8 +304,8 @@ Public Class MCDTableChangeForm
                     Dim pColumnHeader As DataGridViewDropListColumnHeader = CType(column.HeaderCell, DataGridViewDropListColumnHeader)
                     For temIndex As Integer = 0 To columnNames.Length - 1
                         pColumnHeader.dropDownListBox.Items.Add(columnNames(temIndex))
-                        AddHandler pColumnHeader.dropDownListBox.SelectedIndexChanged, AddressOf SelectedIndexChanged
                     Next
+                    AddHandler pColumnHeader.dropDownListBox.SelectedIndexChanged, AddressOf SelectedIndexChanged
                 End If
                 column.Width = 120
                 grdSrcData.Columns.Add(column)

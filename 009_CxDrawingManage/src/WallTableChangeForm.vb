@@ -535,8 +535,8 @@ Public Class WallTableChangeForm : Inherits ExcuteFormCmdBase
                 Dim ath As DataGridViewDropList.DataGridViewDropListColumnHeader = CType(dropListColumn.HeaderCell, DataGridViewDropList.DataGridViewDropListColumnHeader)
                 For k = 0 To (columnNames.Length - 1)
                     ath.dropDownListBox.Items.Add(columnNames(k))
-                    AddHandler ath.dropDownListBox.SelectedIndexChanged, AddressOf SelectedIndexChanged
                 Next
+                AddHandler ath.dropDownListBox.SelectedIndexChanged, AddressOf SelectedIndexChanged
             End If
             dropListColumn.Width = 120
             grdSrcData.Columns.Add(dropListColumn)
