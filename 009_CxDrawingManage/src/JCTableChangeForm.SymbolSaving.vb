@@ -78,23 +78,23 @@ Partial Public Class JCTableChangeForm
                     isFirst = True
                 ElseIf j = 5 Then
                     ' Takes the trailing run of digits, which may contain 、，,- separators. For
-                    ' example, "600" gives 600. The whole match, separators included, goes to
+                    ' example, "600" gives 600. Only the first number of the match goes to
                     ' CInt.
                     Dim variable As String = Regex.Match(sss, "\d+([、，,-]?\d+?)*$").Value
                     If variable <> "" Then
-                        lrSymbleDB.WidthA1 = CInt(variable)
+                        lrSymbleDB.WidthA1 = CInt(Regex.Match(variable, "\d+").Value)
                         isW1 = True
                     End If
                 ElseIf j = 6 Then
                     Dim variable As String = Regex.Match(sss, "\d+([、，,-]?\d+?)*$").Value
                     If variable <> "" Then
-                        lrSymbleDB.HeightB1 = CInt(variable)
+                        lrSymbleDB.HeightB1 = CInt(Regex.Match(variable, "\d+").Value)
                         isH1 = True
                     End If
                 ElseIf j = 7 Then
                     Dim variable As String = Regex.Match(sss, "\d+([、，,-]?\d+?)*$").Value
                     If variable <> "" Then
-                        lrSymbleDB.ThicknessH1 = CInt(variable)
+                        lrSymbleDB.ThicknessH1 = CInt(Regex.Match(variable, "\d+").Value)
                     End If
                 ElseIf j = 8 Then
                     lrSymbleDB.SectionSizeS2 = CType(sss, String)
@@ -102,19 +102,19 @@ Partial Public Class JCTableChangeForm
                 ElseIf j = 9 Then
                     Dim variable As String = Regex.Match(sss, "\d+([、，,-]?\d+?)*$").Value
                     If variable <> "" Then
-                        lrSymbleDB.WidthA2 = CInt(variable)
+                        lrSymbleDB.WidthA2 = CInt(Regex.Match(variable, "\d+").Value)
                         isW2 = True
                     End If
                 ElseIf j = 10 Then
                     Dim variable As String = Regex.Match(sss, "\d+([、，,-]?\d+?)*$").Value
                     If variable <> "" Then
-                        lrSymbleDB.HeightB2 = CInt(variable)
+                        lrSymbleDB.HeightB2 = CInt(Regex.Match(variable, "\d+").Value)
                         isH2 = True
                     End If
                 ElseIf j = 11 Then
                     Dim variable As String = Regex.Match(sss, "\d+([、，,-]?\d+?)*$").Value
                     If variable <> "" Then
-                        lrSymbleDB.ThicknessH2 = CInt(variable)
+                        lrSymbleDB.ThicknessH2 = CInt(Regex.Match(variable, "\d+").Value)
                     End If
                 ElseIf j = 12 Then
                     lrSymbleDB.SectionSizeS3 = CType(sss, String)
@@ -122,19 +122,19 @@ Partial Public Class JCTableChangeForm
                 ElseIf j = 13 Then
                     Dim variable As String = Regex.Match(sss, "\d+([、，,-]?\d+?)*$").Value
                     If variable <> "" Then
-                        lrSymbleDB.WidthA3 = CInt(variable)
+                        lrSymbleDB.WidthA3 = CInt(Regex.Match(variable, "\d+").Value)
                         isW3 = True
                     End If
                 ElseIf j = 14 Then
                     Dim variable As String = Regex.Match(sss, "\d+([、，,-]?\d+?)*$").Value
                     If variable <> "" Then
-                        lrSymbleDB.HeightB3 = CInt(variable)
+                        lrSymbleDB.HeightB3 = CInt(Regex.Match(variable, "\d+").Value)
                         isH3 = True
                     End If
                 ElseIf j = 15 Then
                     Dim variable As String = Regex.Match(sss, "\d+([、，,-]?\d+?)*$").Value
                     If variable <> "" Then
-                        lrSymbleDB.ThicknessH3 = CInt(variable)
+                        lrSymbleDB.ThicknessH3 = CInt(Regex.Match(variable, "\d+").Value)
                     End If
                 ElseIf j = 16 Then
                     lrSymbleDB.hxdj = CType(sss, String)
@@ -455,7 +455,7 @@ Partial Public Class JCTableChangeForm
                 Next
                 lonorr = Mid(lonorr, 2)
 
-                MsgBox("成功修改" & changeNum+diffdyjc & "行" & "，第" & lonorr & "行没有成功!", MsgBoxStyle.OkOnly, "提示")
+                MsgBox("成功修改" & changeNum+diffdyjc & "行" & "，第" & lonorr & "没有成功!", MsgBoxStyle.OkOnly, "提示")
             Else
                 ' When nothing changed and nothing failed, no message is shown.
                 If  changeNum + diffdyjc <> 0
