@@ -64,8 +64,8 @@ Partial Public Class JCTableChangeForm
                     End If
                 End If
             Next
+            listHandle.Clear()
         End If
-        listHandle.Clear()
         ' The drawing is refreshed so erased markers disappear at once.
         projDBManage.DrawingCadObj.Refresh()
         ' Clearing the flag lets the form be opened again.
@@ -97,6 +97,9 @@ Partial Public Class JCTableChangeForm
     Private Sub GridDestView_FocusedRowChanged(sender As Object, e As DevExpress.XtraGrid.Views.Base.FocusedRowChangedEventArgs) Handles GridDestView.FocusedRowChanged
         grdSrcData.ClearSelection()
         Dim entity As JCData = CType(GridDestView.GetRow(e.FocusedRowHandle), JCData)
+        If entity Is Nothing Then
+            Return
+        End If
         For i As Integer = 0 To grdSrcData.Rows.Count - 1
             ' A JCData ID is matched against the zero-based row index of grdSrcData, so ID 0
             ' selects the first source row.
@@ -114,7 +117,7 @@ Partial Public Class JCTableChangeForm
         Dim vPoint As New PointF
         vPoint.X = 0
         vPoint.Y = 0
-        Panel1.CreateGraphics.DrawImage(bitmap, vPoint)
+        e.Graphics.DrawImage(bitmap, vPoint)
     End Sub
     ''' <summary>
     ''' 改变改单元格，突出显示行内容
