@@ -90,6 +90,7 @@ Public Class PickLayerUse
         ' running. The other list's layers are shown and this list's layers stay hidden, so only
         ' new layers can be picked.
         mouseInSign = True
+        mouseInSide = False
         Dim lisGjLayer As List(Of RenraRio.DB.SideLineLayer) = GridControl.DataSource
         If lisGjLayer IsNot Nothing Then
             For Each GjLayer As RenraRio.DB.SideLineLayer In lisGjLayer
@@ -129,6 +130,7 @@ Public Class PickLayerUse
         ' Mirror of SpbPickSign_Click for the branch-line list. Sign layers are shown and the
         ' branch-line layers stay hidden.
         mouseInSide = True
+        mouseInSign = False
         Dim lisGjLayer1 As List(Of RenraRio.DB.SignLayer) = GridControlSign.DataSource
         If lisGjLayer1 IsNot Nothing Then
             For Each GjLayer As RenraRio.DB.SignLayer In lisGjLayer1
