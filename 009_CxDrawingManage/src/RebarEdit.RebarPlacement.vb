@@ -364,7 +364,7 @@ Partial Public Class RebarEdit
                 ' Each family gives at most one reference, taken from the first line the point
                 ' projects onto. A vertical line (lineX = 0) sets only linexh1 from the y
                 ' fraction. Any other line sets linexh from the x fraction first, and linexh1 only
-                ' after that.
+                ' after that, and never a horizontal one (lineY = 0), which has no y fraction.
                 For Each pBhc In pList
                     Dim pline = pBhc.GetLine
                     If GeometryMath.IsPointProjectOnSegment(pt, pline.StartPoint, pline.EndPoint) Then
@@ -392,7 +392,7 @@ Partial Public Class RebarEdit
                                 bFindLinexh = True
                                 Exit For
                             Else
-                                If bFindLinexh1 = False Then
+                                If bFindLinexh1 = False AndAlso lineY <> 0 Then
                                     Dim yy = PedalPoint.y - pline.StartPoint.y
                                     linexh1 = pBhc.Id + 1
                                     dfb1 = yy / lineY
