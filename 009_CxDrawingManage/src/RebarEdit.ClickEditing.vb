@@ -45,6 +45,7 @@ Partial Public Class RebarEdit
                     frm.tbName.Text = oldStr
                     frm.ShowDialog()
                     txt.TextString = frm.tbName.Text
+                    frm.Dispose()
                     Dim newStr As String = txt.TextString
                     UpdataRebarData(txt, oldStr, newStr)
                     Me.AxMxDrawX1.UpdateDisplay()
@@ -59,6 +60,7 @@ Partial Public Class RebarEdit
                             frm.tbName.Text = gj.info
                             frm.ShowDialog()
                             gj.info = frm.tbName.Text
+                            frm.Dispose()
                             isContant = True
                             UpdataGjStr(True)
                             Exit For
@@ -72,6 +74,7 @@ Partial Public Class RebarEdit
                                 frm.tbName.Text = zj.info
                                 frm.ShowDialog()
                                 zj.info = frm.tbName.Text
+                                frm.Dispose()
                                 isContant = True
                                 ' The bar is redrawn with its new info before the label and name
                                 ' list are rebuilt from the updated data.
