@@ -166,7 +166,7 @@ Partial Public Class RebarEdit
                                     End If
                                 Else
                                     ' A non-vertical edge fills the X reference first. A later
-                                    ' non-vertical edge from another group fills the Y reference.
+                                    ' sloped edge from another group fills the Y reference.
                                     If Not pdXXOk Then
                                         Dim Ds As Double = (PJ.x - pSideLine.startpoint.x)
                                         pdXXbh = bhc1.Id + 1
@@ -177,7 +177,7 @@ Partial Public Class RebarEdit
                                         pdXXOk = True
                                         Exit For
                                     Else
-                                        If Not pdXYOk Then
+                                        If Not pdXYOk AndAlso sCy <> 0 Then
                                             Dim Ds As Double = (PJ.y - pSideLine.startpoint.y)
                                             pdXYbh = bhc1.Id + 1
                                             pdXYFrist = Ds / sCy
@@ -448,7 +448,7 @@ Partial Public Class RebarEdit
                                         pdXXOk = True
                                         Exit For
                                     Else
-                                        If Not pdXYOk Then
+                                        If Not pdXYOk AndAlso sCy <> 0 Then
                                             Dim Ds As Double = (PJ.y - pSideLine.startpoint.y)
                                             pdXYbh = bhc1.Id + 1
                                             pdXYFrist = Ds / sCy
