@@ -78,7 +78,7 @@ Partial Public Class RebarEdit
                             If bjCount <> 0 Then
                                 Dim pline As MxDrawLine = startPointAndBhc.bhc.GetLine
                                 Dim dist1 As Double = MxMath.CalcDistance(pline.StartPoint, pline.EndPoint, False)
-                                Dim dist2 As Double = MxMath.CalcDistance(pline.StartPoint, startPointAndBhc.pPoint, False)
+                                Dim dist2 As Double = Math.Min(MxMath.CalcDistance(pline.StartPoint, startPointAndBhc.pPoint, False), MxMath.CalcDistance(pline.StartPoint, endPointAndBhc.pPoint, False))
                                 Dim pDist As Double = MxMath.CalcDistance(startPointAndBhc.pPoint, endPointAndBhc.pPoint, False)
                                 Dim bjDist As Double = 1 / (bjCount + 1)
                                 Dim dxDist As Double = pDist * bjDist
@@ -90,6 +90,7 @@ Partial Public Class RebarEdit
 
                             End If
                             listPointAndBhc.Clear()
+                            Exit For
                         End If
                     Next
 
