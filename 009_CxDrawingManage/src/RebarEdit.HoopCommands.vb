@@ -339,6 +339,7 @@ Partial Public Class RebarEdit
                         ' as in the drawing commands.
                         form.currXSymbleColunm.ColumnRebar = form.currColumnRebar
                     End If
+                    frmDataModify.Dispose()
                 Else
                     If listZjValue.Count > 0 Then
                         Dim frmDataModify As New DataModifyFrm
@@ -356,6 +357,7 @@ Partial Public Class RebarEdit
                             form.UpdataZjStr(False)
                             form.currXSymbleColunm.ColumnRebar = form.currColumnRebar
                         End If
+                        frmDataModify.Dispose()
                     ElseIf listGjValue.Count > 0 Then
                         Dim frmDataModify As New DataModifyFrm
                         frmDataModify.isZjOrGjOrAll = 1
@@ -371,6 +373,7 @@ Partial Public Class RebarEdit
                             form.UpdataGjStr(False)
                             form.currXSymbleColunm.ColumnRebar = form.currColumnRebar
                         End If
+                        frmDataModify.Dispose()
                     End If
                 End If
 
