@@ -180,6 +180,7 @@ Public Class SplitDrawing
             frmSetName.SplitDrawingName = pSplitData.splitName
             pResult = frmSetName.ShowDialog(form)
             If pResult = DialogResult.Cancel Then
+                frmSetName.Dispose()
                 Return Nothing
             ElseIf pResult = DialogResult.Retry Then
                 Dim pPrText As New MxDrawUiPrEntity
@@ -202,6 +203,7 @@ Public Class SplitDrawing
                 pSplitData.strFloor = frmSetName.strFloor
                 pSplitData.strGJ = frmSetName.strGJ
             End If
+            frmSetName.Dispose()
         Loop Until (pResult = DialogResult.OK)
         Return pSplitData
     End Function
