@@ -33,6 +33,9 @@ Public Class SplitDrawing1
         layerStr = "拆分视口" & projUiManage.ActivityDwgNode.GetCurrentDrawingId & "的矩形框"
         
         If Not RaldaZa.MxBase.Layer.LayerOperate.IsHaveLayer(projDBManage.DrawingCadObj, layerStr) Then RaldaZa.MxBase.Layer.LayerOperate.CreateLayer(projDBManage.DrawingCadObj, layerStr, color, False)
+        Dim oldOsnapOn As Boolean = RaldaZa.MxBase.MxCadSystemVar.GetBlnSysVar(projDBManage.DrawingCadObj, RaldaZa.MxBase.MxCadSystemVar.MxblnSysVarName.mxOsnapOn)
+        Dim oldTooltips As Boolean = RaldaZa.MxBase.MxCadSystemVar.GetBlnSysVar(projDBManage.DrawingCadObj, RaldaZa.MxBase.MxCadSystemVar.MxblnSysVarName.mxEnableTooltips)
+        Dim oldEditMode As Boolean = RaldaZa.MxBase.MxCadSystemVar.GetBlnSysVar(projDBManage.DrawingCadObj, RaldaZa.MxBase.MxCadSystemVar.MxblnSysVarName.mxEditMode)
 NewChosePos:
         projDBManage.DrawingCadObj.ClearCurrentSelect()
         If Not RaldaZa.MxBase.MxCadSystemVar.GetBlnSysVar(projDBManage.DrawingCadObj, RaldaZa.MxBase.MxCadSystemVar.MxblnSysVarName.mxEditMode) Then RaldaZa.MxBase.MxCadSystemVar.SetBlnSysVar(projDBManage.DrawingCadObj, RaldaZa.MxBase.MxCadSystemVar.MxblnSysVarName.mxEditMode, True)
@@ -60,6 +63,7 @@ NewChosePos:
                             If listPt.Count = 0 Then
                                 Call projUiManage.GuidanceTool.SetInfo("退出拆分视口")
                                 form.Close
+                                RestoreSysVars(oldOsnapOn, oldTooltips, oldEditMode)
                                 Exit Sub
                             ElseIf listPt.Count = 1 Then
                                 ' Dropping the single corner makes the next pick a new first
@@ -87,6 +91,13 @@ NewChosePos:
         form.btnExtractName.Enabled = False
         GetCoor(minPt, maxPt)
         form.btnExtractName.Enabled = True
+        RestoreSysVars(oldOsnapOn, oldTooltips, oldEditMode)
+    End Sub
+
+    Private Sub RestoreSysVars(osnapOn As Boolean, tooltips As Boolean, editMode As Boolean)
+        RaldaZa.MxBase.MxCadSystemVar.SetBlnSysVar(projDBManage.DrawingCadObj, RaldaZa.MxBase.MxCadSystemVar.MxblnSysVarName.mxOsnapOn, osnapOn)
+        RaldaZa.MxBase.MxCadSystemVar.SetBlnSysVar(projDBManage.DrawingCadObj, RaldaZa.MxBase.MxCadSystemVar.MxblnSysVarName.mxEnableTooltips, tooltips)
+        RaldaZa.MxBase.MxCadSystemVar.SetBlnSysVar(projDBManage.DrawingCadObj, RaldaZa.MxBase.MxCadSystemVar.MxblnSysVarName.mxEditMode, editMode)
     End Sub
 
    
