@@ -1288,7 +1288,7 @@ Public Class TableCurrency
         If stirrupType Is Nothing OrElse stirrupType = "" Then
             Return 0
         Else
-            Dim match As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(stirrupType, "\((.*)\)(.*)")
+            Dim match As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(stirrupType, "\((?<a>.*)\)(?<b>.*)")
             If match.Success Then
                 hGj = match.Groups("a").Value
                 zGj = match.Groups("b").Value
