@@ -62,6 +62,9 @@ Public Class TableFindFrm
     End Sub
     Private Sub btnReplaceAll_Click(sender As Object, e As EventArgs) Handles btnReplaceAll.Click
         Dim boolRef As Boolean = False
+        If txtFindText.Text = "" Then
+            Exit Sub
+        End If
         FindData(boolRef)
         For Each _FindCell As FindCell In listFindCell
             _FindCell.mDataGridViewCell.Value = txtReplaceText.Text
@@ -75,6 +78,9 @@ Public Class TableFindFrm
 
     Private Sub btnReplaceOne_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReplaceOne.Click
         Dim boolRef As Boolean = False
+        If txtFindText.Text = "" Then
+            Exit Sub
+        End If
         FindData(boolRef)
         For Each _FindCell As FindCell In listFindCell
             If _FindCell.isSelect Then
