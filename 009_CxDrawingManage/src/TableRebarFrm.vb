@@ -73,7 +73,9 @@ Public Class TableRebarFrm
         End If
 
         Dim collEnts() As MxDrawXLib.MxDrawEntity = MxGraphic.GraphicFilter.GetAllEntity("", Nothing, False)
-
+        If collEnts Is Nothing Then
+            Exit Sub
+        End If
 
         ' These start at the opposite extremes so the first bounding box always replaces them.
         Dim minX As Double = Double.MaxValue
@@ -88,6 +90,14 @@ Public Class TableRebarFrm
             ent.GetBoundingBox(da_minPt, da_maxPt)
 
             If da_minPt Is Nothing OrElse da_maxPt Is Nothing Then
+                da_minPt = New MxDrawXLib.MxDrawPoint
+                da_maxPt = New MxDrawXLib.MxDrawPoint
+                If minX <= maxX Then
+                    da_minPt.x = minX
+                    da_minPt.y = minY
+                    da_maxPt.x = maxX
+                    da_maxPt.y = maxY
+                End If
                 Continue For
             End If
 
