@@ -1203,6 +1203,7 @@ Public Class BeamTableChangeForm
             End While
             coverCount = coverProgress.temLisCount
             coverProgress.Close()
+            coverProgress.Dispose()
         End If
         ' The result message is shown only when the project save reports success. The refresh and
         ' event below run either way.

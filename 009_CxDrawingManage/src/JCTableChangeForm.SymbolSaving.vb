@@ -441,6 +441,7 @@ Partial Public Class JCTableChangeForm
             ' Rows that were overwritten through the dialog are added to the success count below.
             diffdyjc = coverP.temLisCount
             coverP.Close()
+            coverP.Dispose()
         End If
         ' The result message is shown only when the save succeeds.
         If projDBManage.Save() Then

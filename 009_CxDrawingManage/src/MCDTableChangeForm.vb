@@ -690,6 +690,7 @@ Public Class MCDTableChangeForm
             End While
             countU = isMessageForm.temLisCount
             isMessageForm.Close()
+            isMessageForm.Dispose()
         End If
 
         ' Results are reported only when the project save succeeds.

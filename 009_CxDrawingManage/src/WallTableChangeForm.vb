@@ -301,7 +301,7 @@ Public Class WallTableChangeForm : Inherits ExcuteFormCmdBase
             End While
             While True
                 Dim reExk1 = Regex.Match(strdest, "(±|(|)|±\*\d+|\*\d+##[^##\(]+\([^\(\)]+\))")
-                If reExk1.Success Then
+                If reExk1.Success AndAlso Regex.Replace(strdest, "(±|(|)|±\*\d+|\*\d+##[^##\(]+\([^\(\)]+\))", "") <> strdest Then
                     strdest = Regex.Replace(strdest, "(±|(|)|±\*\d+|\*\d+##[^##\(]+\([^\(\)]+\))", "")
                 Else
                     Exit While
@@ -328,7 +328,7 @@ Public Class WallTableChangeForm : Inherits ExcuteFormCmdBase
                 ' with rowNum 2, "C10@200" becomes "@12100@C10@200". Input shorter than 3
                 ' characters returns "" and later fails the rebar regex.
                 strdest = "@1" & ich & "100@" & strr
-            ElseIf lst(0) = "@1" AndAlso IsNumeric(lst(1)) Then
+            ElseIf value.StartsWith("@1") AndAlso IsNumeric(lst(2)) Then
                 strdest = value
             Else
                 strdest = "@1" & rowNum & "100@" & value
@@ -1030,6 +1030,7 @@ Public Class WallTableChangeForm : Inherits ExcuteFormCmdBase
             ' Walls handled through the dialog are added to the success count reported below.
             listok = frm.temLisCount
             frm.Close()
+            frm.Dispose()
         End If
 
 
