@@ -22,9 +22,8 @@ Public Class WfPickLayer
 
     Private Sub WfPickLayer_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         AddHandler mxCadObj.OpenFileComplete, AddressOf mxCadObj_OpenFileComplete
-        ' isOpen is shared by every instance, so the panel is built only while it is True;
-        ' FormClosed sets it back.
-        If isOpen = True Then
+        ' Each instance builds its own panel once; isOpen is shared and FormClosed sets it back.
+        If pickLayerForm Is Nothing Then
             pickLayerForm = New CxDrawingManage.PickLayerUse()
             pickLayerForm.Dock = DockStyle.Fill
             pickLayerForm.mxCadObj = Me.mxCadObj
