@@ -456,7 +456,7 @@ Public Class frmDrawingList2
         Dim btEdit As DevExpress.XtraEditors.ButtonEdit = CType(sender, DevExpress.XtraEditors.ButtonEdit)
         Dim frmSetF As New CydeTro.frmDrawingTypeSet
         ' The cell text is split on commas to preselect the building types.
-        frmSetF.ComponentTypes = CType(btEdit.EditValue, String).Split(",")
+        frmSetF.ComponentTypes = If(CType(btEdit.EditValue, String), "").Split(",")
         Dim ret As System.Windows.Forms.DialogResult = frmSetF.ShowDialog(Me)
         If ret = DialogResult.OK Then
             If frmSetF IsNot Nothing Then
@@ -645,7 +645,7 @@ Public Class frmDrawingList2
 
                         ' Must be set before FocusedRowHandle changes, because that assignment
                         ' raises FocusedRowChanged synchronously.
-                        Me.reCoordinates = True
+                        Me.reCoordinates = (GridView1.FocusedRowHandle <> index)
 
                         GridView1.FocusedRowHandle = index
                         ' Selection is rebuilt so that only the matched boundary stays selected.
