@@ -167,6 +167,7 @@ Public Class frmDrawingList3
                         ' be wiped and the view jump.
                         reCoordinates = True
                         GridView1.FocusedRowHandle = i
+                        reCoordinates = False
                         mxCadObj.ClearCurrentSelect()
                         mxCadObj.AddCurrentSelect(oId, True, False)
                         mxCadObj.UpdateDisplay()
@@ -245,7 +246,7 @@ Public Class frmDrawingList3
     '浏览按钮
     Private Sub SimpleButton7_Click(sender As Object, e As EventArgs) Handles SimpleButton7.Click
         Dim selectedpath As String = GetShowDialogPath()
-        If selectedpath <> "" AndAlso selectedpath <> projDbManage.ProjectSrcPath Then tbPath.Text = selectedpath
+        If selectedpath <> "" Then tbPath.Text = selectedpath
     End Sub
     '选择路径
     Private Function GetShowDialogPath() As String
@@ -261,8 +262,8 @@ Public Class frmDrawingList3
         sf.SelectedPath = defaultPath
         Dim result As DialogResult = sf.ShowDialog()
         If result = DialogResult.Cancel Then
-            ' Cancel returns the project path, which the Browse handler treats as no change.
-            Return defaultPath
+            ' Cancel returns an empty path, which the Browse handler treats as no change.
+            Return ""
         ElseIf result = DialogResult.OK Then
             Dim rs = sf.SelectedPath
             If isIn AndAlso rs <> defaultPath Then
