@@ -1289,14 +1289,16 @@ Public Class CloseClassNew
                     minLen = BackPs(i).Count
                 End If
             Next
-            Ps = New Collection
-            rePs = New Collection
-            For i As Integer = 1 To BackPs(minPos).Count
-                Ps.Add(BackPs(minPos)(i))
-            Next
-            For i As Integer = 1 To ReBackPs(minPos).Count
-                rePs.Add(ReBackPs(minPos)(i))
-            Next
+            If minLen < Integer.MaxValue Then
+                Ps = New Collection
+                rePs = New Collection
+                For i As Integer = 1 To BackPs(minPos).Count
+                    Ps.Add(BackPs(minPos)(i))
+                Next
+                For i As Integer = 1 To ReBackPs(minPos).Count
+                    rePs.Add(ReBackPs(minPos)(i))
+                Next
+            End If
         End If
         '重新设置单元是否处理数据
         ReSetData()
@@ -1729,6 +1731,7 @@ Public Class CloseClassNew
         If IsEnd = True Then
             '标记原来的点已经处理
             RePt = spt
+            lineIndex = Pt.index
             lineData = CType(DataPs(lineIndex - 1), DataNew)
             If IsSamePoint(lineData.pt1.pt, Pt.pt) = True Then
                 If lineData.Left = True Then
@@ -2571,6 +2574,7 @@ Public Class CloseClassNew
         If IsEnd = True Then
             '标记原来的点已经处理
             RePt = spt
+            lineIndex = Pt.index
             lineData = CType(DataPs(lineIndex - 1), DataNew)
             If IsSamePoint(lineData.pt1.pt, Pt.pt) = True Then
                 If lineData.Left = True OrElse lineData.Right = True Then
@@ -2687,11 +2691,12 @@ Public Class CloseClassNew
                             Union.data.Add(LayerObjectClass.ConstructGraphy(sPt, ePt))
                             curPt = ePt
                         Else
-                            Union.data.Add(LayerObjectClass.ConstructGraphy(sPt, ePt))
+                            Union.data.Add(LayerObjectClass.ConstructGraphy(ePt, sPt))
                             curPt = sPt
                         End If
                     Else
                         Union.data.Add(LayerObjectClass.ConstructGraphy(ArcPt, ArcR, ArcSAng, ArcEAng))
+                        If IsSamePoint(curPt, sPt) = True Then curPt = ePt Else curPt = sPt
                     End If
                 End If
                 tempEndObj = Obj1
@@ -2852,10 +2857,11 @@ Public Class CloseClassNew
                 Dim tempArc_aP As CadLib.PointDouble = ComponentMath.GetLineArcMiddlePoint(obj)
                 If IsOnLine(tempArc_aP, sPt, ePt) = True Then
                     '是同一个对象
-                    tmpObj = ConstructGraphy(sPt, ePt)
+                    If IsSamePoint(sPt, curPt) = True Then tmpObj = ConstructGraphy(sPt, ePt) Else tmpObj = ConstructGraphy(ePt, sPt)
                 Else
                     tmpObj = ConstructGraphy(ArcPt, ArcR, ArcSAng, ArcEAng)
                 End If
+                If IsSamePoint(sPt, curPt) = True Then curPt = ePt Else curPt = sPt
             End If
             ' type packs two codes: ObjCode is the last decimal digit and PatternCode is the rest,
             ' so 47 gives 7 and 4. For -13, Mod gives -3, (-13 - -3) / 10 is -1, and Abs makes
