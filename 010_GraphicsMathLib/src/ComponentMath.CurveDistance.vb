@@ -54,10 +54,9 @@ Partial Public Class ComponentMath
                 End If
             Else
                 ' Oblique lines are split by X order and by comparing absolute Y values. Equal
-                ' absolute Y values match none of these cases and fall through to the default
-                ' point at the end.
+                ' absolute Y values are taken by the first two cases.
                 Dim ang As Double = 0
-                If pt0.X < pt1.X AndAlso Math.Abs(pt0.Y) < Math.Abs(pt1.Y) Then
+                If pt0.X < pt1.X AndAlso Math.Abs(pt0.Y) <= Math.Abs(pt1.Y) Then
                     If IsSamePoint(referenceStartPt, pt0) Then
                         ' GetLineAngle returns degrees, which are converted to radians for Cos and
                         ' Sin.
@@ -68,7 +67,7 @@ Partial Public Class ComponentMath
                         Return New PointDouble(pt1.X + lenPar * Math.Cos(ang), pt1.Y + lenPar * Math.Sin(ang))
                     End If
 
-                ElseIf pt1.X < pt0.X AndAlso Math.Abs(pt1.Y) < Math.Abs(pt0.Y) Then
+                ElseIf pt1.X < pt0.X AndAlso Math.Abs(pt1.Y) <= Math.Abs(pt0.Y) Then
                     If IsSamePoint(referenceStartPt, pt0) Then
                         ang = GetLineAngle(pt1, pt0) * Math.PI / 180.0
                         Return New PointDouble(pt0.X + lenPar * Math.Cos(ang), pt0.Y + lenPar * Math.Sin(ang))
@@ -88,9 +87,9 @@ Partial Public Class ComponentMath
                 ElseIf pt1.X < pt0.X AndAlso Math.Abs(pt1.Y) > Math.Abs(pt0.Y) Then
                     ang = GetLineAngle(pt1, pt0) * Math.PI / 180.0
                     If IsSamePoint(referenceStartPt, pt0) Then
-                        Return New PointDouble(pt1.X - lenPar * Math.Cos(ang), pt1.Y - lenPar * Math.Sin(ang))
-                    Else
                         Return New PointDouble(pt0.X + lenPar * Math.Cos(ang), pt0.Y + lenPar * Math.Sin(ang))
+                    Else
+                        Return New PointDouble(pt1.X - lenPar * Math.Cos(ang), pt1.Y - lenPar * Math.Sin(ang))
                     End If
                 End If
             End If
@@ -549,12 +548,12 @@ Partial Public Class ComponentMath
         Dim pt3 As New PointDouble()
         plb2.GetBegEndPoint(pt2, pt3)
         If IsParallel(pt0, pt1, pt2, pt3) Then
-            ' For parallel segments, an endpoint of plb2 lying on plb1 means they touch.
-            If IsOnSect(pt2, pt0, pt1) OrElse IsOnSect(pt3, pt0, pt1) Then
+            ' For parallel segments, an endpoint of either segment lying on the other means they touch.
+            If IsOnSect(pt2, pt0, pt1) OrElse IsOnSect(pt3, pt0, pt1) OrElse IsOnSect(pt0, pt2, pt3) OrElse IsOnSect(pt1, pt2, pt3) Then
                 Return 0
             End If
             ' For parallel segments, the distance is the same for every perpendicular foot that
-            ' lands inside plb1.
+            ' lands inside the other segment.
             Dim mPt As PointDouble = NormalLineInterSect(pt2, pt0, pt1)
             If Not IsPtDblNothing(mPt) AndAlso IsOnSect(mPt, pt0, pt1) Then
                 Return CalcDistance(mPt, pt2)
@@ -562,6 +561,10 @@ Partial Public Class ComponentMath
             mPt = NormalLineInterSect(pt3, pt0, pt1)
             If Not IsPtDblNothing(mPt) AndAlso IsOnSect(mPt, pt0, pt1) Then
                 Return CalcDistance(mPt, pt3)
+            End If
+            mPt = NormalLineInterSect(pt0, pt2, pt3)
+            If Not IsPtDblNothing(mPt) AndAlso IsOnSect(mPt, pt2, pt3) Then
+                Return CalcDistance(mPt, pt0)
             End If
             Dim nearistPointDistance As Double = Integer.MaxValue
             nearistPointDistance = Math.Min(CalcDistance(pt0, pt2), nearistPointDistance)
