@@ -48,12 +48,13 @@ Partial Public Class ComponentMath
         Dim interPt As PointDouble = NormalLineInterSect(centerPt, PLPt1, PLPt2)
         If Not IsPtDblNothing(interPt) Then
             If IsOnSect(interPt, PLPt1, PLPt2) AndAlso IsOnArc(interPt, ac) Then
-                minDist = CalcDistance(interPt, centerPt)
-                If minDist > rd2 Then
-                    minDist -= rd2
+                Dim footDist As Double = CalcDistance(interPt, centerPt)
+                If footDist > rd2 Then
+                    footDist -= rd2
                 Else
-                    minDist = rd2 - minDist
+                    footDist = rd2 - footDist
                 End If
+                minDist = Math.Min(minDist, footDist)
             End If
         End If
         ' Endpoint-to-endpoint pairs cover cases where neither shape's interior is nearest.
@@ -94,12 +95,12 @@ Partial Public Class ComponentMath
         ' point.
         GetArcLineIntersectPt(centerPt, pt, centerPt, rd2, st_angle, en_angle, intesectPt)
         Dim resultPt As New PointDouble
-        ' Zero marks that no point on the arc has been taken yet.
-        Dim minDist As Double = 0
+        ' A negative value marks that no point on the arc has been taken yet.
+        Dim minDist As Double = -1
         If intesectPt IsNot Nothing Then
 
             For Each pt1 As PointDouble In intesectPt
-                If IsOnArc(pt1, ac) AndAlso minDist = 0 Then
+                If IsOnArc(pt1, ac) AndAlso minDist < 0 Then
                     resultPt = pt1
                     minDist = CalcDistance(resultPt, pt)
                 ElseIf IsOnArc(pt1, ac) Then
@@ -167,6 +168,7 @@ Partial Public Class ComponentMath
                 Dim radius = GetRadiusByMbr(arc.DblMbr)
                 Dim st_angle = 360 - arc.EndAng
                 Dim en_angle = 360 - arc.StartAng
+                If en_angle < st_angle Then en_angle += 360
                 Dim ang As Double = Math.Abs(st_angle - en_angle)
                 ' The arc is sampled at its midpoint and at a quarter of the sweep on each side.
                 ' Circle extremes between the samples are not included.
