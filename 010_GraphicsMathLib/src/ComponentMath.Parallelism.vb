@@ -161,7 +161,7 @@ Partial Public Class ComponentMath
                 Ps = Nothing
                 GetTowArcIntersectPt(OriginPt1, Radius1 + sDist, OriginPt2, Radius2 + eDist, Ps)
                 If Ps Is Nothing Then
-                    rPT = GetExtendPt(OriginPt1, sAng2, Radius1 + sDist)
+                    rPT = GetExtendPt(OriginPt1, sAng1, Radius1 + sDist)
                 Else
 
                     Dim Pt As PointDouble = GetExtendPt(OriginPt1, EndAngle1, Radius1)
@@ -226,6 +226,7 @@ Partial Public Class ComponentMath
         ' no Graphics involved.
         g.AddString(textstr, strfont.FontFamily, CInt(strfont.Style), strfont.Size, New Point(0, 0), StringFormat.GenericDefault)
         Dim rect As RectangleF = g.GetBounds
+        g.Dispose()
         ' Fixed padding of 30 in width and 10 in height. CInt rounds half to even, so 52.5 +
         ' 30 = 82.5 gives 82.
         width = CInt(rect.Width + 30)
@@ -248,22 +249,22 @@ Partial Public Class ComponentMath
             End If
         End If
         Dim Ps() As PointDouble = Nothing
-        ' Ps Nothing means the circles do not meet. The function then returns tmp, a new
-        ' PointDouble, not the value set in the block above.
+        ' Ps Nothing means the circles do not meet. The function then returns rPT, which
+        ' holds the value set in the block above or a new PointDouble.
         GetTowArcIntersectPt(OriginPt1, Radius1, OriginPt2, Radius2, Ps)
         If Ps Is Nothing Then
-            Return tmp
+            Return rPT
         End If
         Dim Angle As Double = GetLineAngle(Ps(0), OriginPt1)
-        ' An arc whose end angle is past 360 wraps through 0°, so 360 is added to the point's
-        ' angle to bring it into the same range. Example: for an arc from 300 to 420, a point
-        ' at 30° compares as 390.
-        If EndAngle1 > 360 Then Angle += 360
+        ' An arc whose end angle is past 360 wraps through 0°, so 360 is added to a point's
+        ' angle below the start angle to bring it into the same range. Example: for an arc
+        ' from 300 to 420, a point at 30° compares as 390.
+        If EndAngle1 > 360 AndAlso Angle < StarAngle1 Then Angle += 360
         ' The bounds are strict, so a point exactly on an end angle counts as outside. Only
         ' Ps(0) is tested against both arcs, and any miss returns Ps(1).
         If Angle < EndAngle1 AndAlso Angle > StarAngle1 Then
             Angle = GetLineAngle(Ps(0), OriginPt2)
-            If EndAngle2 > 360 Then Angle += 360
+            If EndAngle2 > 360 AndAlso Angle < StarAngle2 Then Angle += 360
             If Angle < EndAngle2 AndAlso Angle > StarAngle2 Then
                 rPT = Ps(0)
             Else
