@@ -115,7 +115,7 @@ Partial Public Class ComponentMath
                     If (((linesangle < angle) AndAlso Not IsOnLine(p1, closeNextPt, pt2)) OrElse ((linesangle < angle) AndAlso IsPtDblNothing(closeNextPt))) Then
                         angle = linesangle
                         closeNextPt = p1
-                    ElseIf IsOnLine(p1, closeNextPt, pt2) Then
+                    ElseIf IsOnSect(p1, closeNextPt, pt2) Then
                         Dim distance1 As Double
                         Dim distance2 As Double
                         distance1 = CalcDistance(p1, pt2)
@@ -306,6 +306,7 @@ Partial Public Class ComponentMath
             ' only if its own sweep from outpt is strictly smaller.
             Dim tempOutPtAngle As Double = GetTowLinesAngle(outpt, OPt, Cenpt)
             Dim codeAngles() As Double = Nothing
+            Dim codeIdx() As Integer = Nothing
             For i = 0 To Ps.Length - 1
                 Dim curAngle As Double = GetTowLinesAngle(outpt, Ps(i), Cenpt)
                 ''当上述两点在起点或是终点处时，作特殊处理
@@ -329,6 +330,8 @@ Partial Public Class ComponentMath
                         Continue For
                     End If
                 End If
+                ReDim Preserve codeIdx(codeAngles.Length - 1)
+                codeIdx(codeAngles.Length - 1) = i
 
             Next
             ' No point fell on the arc, so Ps is left unchanged.
@@ -346,12 +349,12 @@ Partial Public Class ComponentMath
                         codeAngles(i) = codeAngles(j)
                         codeAngles(j) = tempCodeAngle
                         Dim temppt As New PointDouble
-                        temppt = Ps(i)
-                        Ps(i) = Ps(j)
-                        Ps(j) = temppt
-                        Dim temptype As Integer = pttypes(i)
-                        pttypes(i) = pttypes(j)
-                        pttypes(j) = temptype
+                        temppt = Ps(codeIdx(i))
+                        Ps(codeIdx(i)) = Ps(codeIdx(j))
+                        Ps(codeIdx(j)) = temppt
+                        Dim temptype As Integer = pttypes(codeIdx(i))
+                        pttypes(codeIdx(i)) = pttypes(codeIdx(j))
+                        pttypes(codeIdx(j)) = temptype
                     Else
                         Continue For
                     End If
@@ -438,6 +441,7 @@ Partial Public Class ComponentMath
             OPt = GetExtendPt(Cenpt, tempangle1, Radius)
             Dim tempOutPtAngle As Double = GetTowLinesAngle(outpt, OPt, Cenpt)
             Dim codeAngles() As Double = Nothing
+            Dim codeIdx() As Integer = Nothing
             For i = 0 To Ps.Length - 1
                 Dim curAngle As Double = GetTowLinesAngle(outpt, Ps(i), Cenpt)
                 ''当上述两点在起点或是终点处时，作特殊处理
@@ -461,6 +465,8 @@ Partial Public Class ComponentMath
                         Continue For
                     End If
                 End If
+                ReDim Preserve codeIdx(codeAngles.Length - 1)
+                codeIdx(codeAngles.Length - 1) = i
 
             Next
             If codeAngles Is Nothing Then
@@ -474,9 +480,9 @@ Partial Public Class ComponentMath
                         codeAngles(i) = codeAngles(j)
                         codeAngles(j) = tempCodeAngle
                         Dim temppt As New PointDouble
-                        temppt = Ps(i)
-                        Ps(i) = Ps(j)
-                        Ps(j) = temppt
+                        temppt = Ps(codeIdx(i))
+                        Ps(codeIdx(i)) = Ps(codeIdx(j))
+                        Ps(codeIdx(j)) = temppt
 
                     Else
                         Continue For
@@ -860,8 +866,8 @@ Partial Public Class ComponentMath
         ptM.X = (pt1.X + pt2.X) / 2
         ptM.Y = (pt1.Y + pt2.Y) / 2
         ' Both ends and the midpoint must be within 2 units of the circle, since WCValue is 0.
-        ' The test uses only the distance from the centre.
-        If IsONCirle(pt1, Orign, Radius, 0) AndAlso IsONCirle(pt2, Orign, Radius, 0) AndAlso IsONCirle(ptM, Orign, Radius, 0) Then
+        ' The midpoint must also fall within the arc's angular span.
+        If IsONCirle(pt1, Orign, Radius, 0) AndAlso IsONCirle(pt2, Orign, Radius, 0) AndAlso IsONCirle(ptM, Orign, Radius, 0) AndAlso IsBreakArc(Orign, Radius, Startangle, EndAngle, ptM) Then
             Return True
         End If
         Return False
