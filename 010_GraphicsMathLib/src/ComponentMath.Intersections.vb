@@ -308,7 +308,7 @@ Partial Public Class ComponentMath
             Return False
         End If
 
-        Dim graphpath As System.Drawing.Drawing2D.GraphicsPath = New System.Drawing.Drawing2D.GraphicsPath() '声明一个GraphicsPath对象
+        Using graphpath As System.Drawing.Drawing2D.GraphicsPath = New System.Drawing.Drawing2D.GraphicsPath() '声明一个GraphicsPath对象
         ' GDI+ measures angles clockwise from +X in Y-down coordinates. The sweep is EndAngle −
         ' StartAngle, so a negative difference sweeps the other way.
         graphpath.AddPie(CSng(OriginPt.X - CSng(Radius)), CSng(OriginPt.Y - CSng(Radius)), 2 * CSng(Radius), 2 * CSng(Radius), _
@@ -316,6 +316,7 @@ Partial Public Class ComponentMath
 
         ' TestPt is rounded to whole Integer coordinates before the hit test.
         Return graphpath.IsVisible(PointDblToPoint(TestPt))
+        End Using
 
 
     End Function
@@ -687,8 +688,8 @@ Partial Public Class ComponentMath
             ReDim Ps(0)
             If Math.Abs(mLen - Radius1 - Radius2) < 0.1 Then
                 '如果2个圆外切，即一个圆在另一个圆组外面,
-                Ps(0).X = OriginPt1.X + CInt((OriginPt2.X - OriginPt1.X) * (Radius1 / (Radius1 + Radius2)))
-                Ps(0).Y = OriginPt1.Y + CInt((OriginPt2.Y - OriginPt1.Y) * (Radius1 / (Radius1 + Radius2)))
+                Ps(0).X = OriginPt1.X + (OriginPt2.X - OriginPt1.X) * (Radius1 / (Radius1 + Radius2))
+                Ps(0).Y = OriginPt1.Y + (OriginPt2.Y - OriginPt1.Y) * (Radius1 / (Radius1 + Radius2))
                 ConstructPointdouble(Ps(0))
                 Exit Sub
             End If
@@ -793,8 +794,8 @@ Partial Public Class ComponentMath
             ReDim Ps(0)
             If Math.Abs(mLen - Radius1 - Radius2) < 0.1 Then
                 '如果2个圆外切，即一个圆在另一个圆组外面,
-                Ps(0).X = OriginPt1.X + CInt((OriginPt2.X - OriginPt1.X) * (Radius1 / (Radius1 + Radius2)))
-                Ps(0).Y = OriginPt1.Y + CInt((OriginPt2.Y - OriginPt1.Y) * (Radius1 / (Radius1 + Radius2)))
+                Ps(0).X = OriginPt1.X + (OriginPt2.X - OriginPt1.X) * (Radius1 / (Radius1 + Radius2))
+                Ps(0).Y = OriginPt1.Y + (OriginPt2.Y - OriginPt1.Y) * (Radius1 / (Radius1 + Radius2))
                 ConstructPointdouble(Ps(0))
                 Exit Sub
             End If
@@ -972,15 +973,21 @@ Partial Public Class ComponentMath
             If Math.Abs(line1pt.X - line2pt.X) < 0.1 Then
                 Return line2pt
             Else
-                Return Nothing
+                Result.X = line1pt.X
+                Result.Y = line2pt.Y + k2 * (line1pt.X - line2pt.X)
+                ConstructPointdouble(Result)
+                Return Result
             End If
         End If
-        '如果第二条线是垂线,则x就等于直线上的任一点的x值，y就不能确定的。
+        '如果第二条线是垂线,则x就等于直线上的任一点的x值，y由第一条直线求得。
         If k2 = Double.MaxValue Then
             If Math.Abs(line1pt.X - line2pt.X) < 0.1 Then
                 Return line1pt
             Else
-                Return Nothing
+                Result.X = line2pt.X
+                Result.Y = line1pt.Y + k1 * (line2pt.X - line1pt.X)
+                ConstructPointdouble(Result)
+                Return Result
             End If
         End If
         '求2条直线的交点
