@@ -321,11 +321,9 @@ Partial Public Class ComponentMath
                         If Not retTempPT2.Count < 2 Then
                             retPT.Add(CType(retTempPT2(1), PointDouble).X)
                             retPT.Add(CType(retTempPT2(1), PointDouble).Y)
-                            retPT.Add(CType(retTempPT2(2), PointDouble).X)
-                            retPT.Add(CType(retTempPT2(2), PointDouble).Y)
                             Dim i2 As Int32 = retTempPT2.Count
                             For j As Int32 = 2 To i2
-                                If Not IsSamePoint(CType(retTempPT2(1), PointDouble), CType(retTempPT2(j), PointDouble)) Then
+                                If j = i2 OrElse Not IsSamePoint(CType(retTempPT2(1), PointDouble), CType(retTempPT2(j), PointDouble)) Then
                                     retPT.Add(CType(retTempPT2(j), PointDouble).X)
                                     retPT.Add(CType(retTempPT2(j), PointDouble).Y)
                                     Exit For
@@ -339,8 +337,8 @@ Partial Public Class ComponentMath
                                 retPT.Add(polyobj.ps(0).X)
                                 retPT.Add(polyobj.ps(0).Y)
                             ElseIf (LayerObjectClass.IsVisible(areaObj, objpt2)) Then
-                                retPT.Add(polyobj.ps(1).X)
-                                retPT.Add(polyobj.ps(1).Y)
+                                retPT.Add(objpt2.X)
+                                retPT.Add(objpt2.Y)
                             Else
                                 retPT.Add(CType(retTempPT2(1), PointDouble).X)
                                 retPT.Add(CType(retTempPT2(1), PointDouble).Y)
@@ -384,15 +382,13 @@ Partial Public Class ComponentMath
                     If retTempPT2 Is Nothing Then
                         Return 0
                     Else
-                        If retTempPT2.Count > 2 Then
+                        If Not retTempPT2.Count < 2 Then
                             retPT.Add(CType(retTempPT2(1), PointDouble).X)
                             retPT.Add(CType(retTempPT2(1), PointDouble).Y)
-                            retPT.Add(CType(retTempPT2(2), PointDouble).X)
-                            retPT.Add(CType(retTempPT2(2), PointDouble).Y)
 
                             Dim i2 As Int32 = retTempPT2.Count
                             For j As Int32 = 2 To i2
-                                If Not IsSamePoint(CType(retTempPT2(1), PointDouble), CType(retTempPT2(j), PointDouble)) Then
+                                If j = i2 OrElse Not IsSamePoint(CType(retTempPT2(1), PointDouble), CType(retTempPT2(j), PointDouble)) Then
 
                                     retPT.Add(CType(retTempPT2(j), PointDouble).X)
                                     retPT.Add(CType(retTempPT2(j), PointDouble).Y)
