@@ -219,9 +219,15 @@ Partial Public Class ComponentMath
                 h = r
             Else
                 ' Sagitta = r - Sqrt(r^2 - h^2). For example, r 10 and chord 16 give h 8,
-                ' Sqrt(100-64) = 6, and a sagitta of 4.
+                ' Sqrt(100-64) = 6, and a sagitta of 4. A sweep over 180 uses r + Sqrt(r^2 - h^2).
+                Dim sweep As Double = CType(obj, ArcBlock).EndAng - CType(obj, ArcBlock).StartAng
+                If (sweep < 0) Then sweep = sweep + 360
                 h = Math.Sqrt((GetRadiusByMbr(obj.DblMbr) * GetRadiusByMbr(obj.DblMbr)) - (h * h))
-                h = GetRadiusByMbr(obj.DblMbr) - h
+                If (sweep > 180) Then
+                    h = GetRadiusByMbr(obj.DblMbr) + h
+                Else
+                    h = GetRadiusByMbr(obj.DblMbr) - h
+                End If
             End If
             ' ps(2) and ps(3) are the chord ends moved by the sagitta at 90 degrees to the chord,
             ' so ps(2) sits over ps(0) and ps(3) over ps(1).
@@ -231,9 +237,8 @@ Partial Public Class ComponentMath
         ElseIf (TypeOf (obj) Is EllipseBlock) Then
             ReDim Preserve ps(3)
             Dim pt As PointDouble = GetOriginPtByMbr(obj.DblMbr)
-            ' CInt rounds half to even, so a radius of 2.5 becomes 2 and the square is built from
-            ' the rounded value.
-            Dim r As Integer = CInt(GetRadiusByMbr(obj.DblMbr))
+            ' The radius is kept as a Double, so the square is built from the exact value.
+            Dim r As Double = GetRadiusByMbr(obj.DblMbr)
             ' The corners are offsets from the centre of (-r,+r), (-r,-r), (+r,-r) and (+r,+r),
             ' which gives a square of side 2r.
             ps(0).X = pt.X - r
@@ -317,9 +322,9 @@ Partial Public Class ComponentMath
 
         ' The points of destObj are tested against srcObj, so the result is True only when every
         ' point of destObj passes IsVisible with srcObj. If destObj gives no points (a text block,
-        ' an empty union or Nothing), ps stays Nothing and ps.Length throws
-        ' NullReferenceException.
+        ' an empty union or Nothing), ps stays Nothing and the result is False.
         Call GetObjPs(destObj, ps)
+        If (ps Is Nothing) Then Return False
         Dim i As Integer
         For i = 0 To ps.Length - 1 Step 1
             If (LayerObjectClass.IsVisible(srcObj, ps(i)) = False) Then
