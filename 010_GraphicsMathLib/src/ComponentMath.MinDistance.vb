@@ -121,8 +121,8 @@ Partial Public Class ComponentMath
         Dim angle1 As Double = GetLineAngle(bpt, orig)
         Dim angle2 As Double = GetLineAngle(ept, orig)
         Dim angle3 As Double = GetLineAngle(pt, orig)
-        Dim detaAng As Double = angle2 - angle1
-        Dim detaAng1 As Double = angle3 - angle1
+        Dim detaAng As Double = GetArcAngle(angle1, angle2)
+        Dim detaAng1 As Double = GetArcAngle(angle1, angle3)
 
         Dim detaHei As Integer = height2 - height1
 
@@ -132,6 +132,11 @@ Partial Public Class ComponentMath
             Return 0
         End If
 
+        ' pt lies on the sweep that runs from bpt's direction through its own to ept's.
+        If detaAng1 > detaAng Then
+            detaAng = detaAng - 360
+            detaAng1 = detaAng1 - 360
+        End If
         ' Linear by angle around orig. Example: end angles 0 and 90, pt at 45, heights 10 and 30
         ' give 20.
         Dim HestHei As Integer = detaAng1 / detaAng * detaHei
@@ -285,10 +290,10 @@ Partial Public Class ComponentMath
             Return CalcDistance(pt0, linept0)
         End If
         If IsSamePoint(pt0, pt1) Then
-            Return GetPtToLine(linept0, linept1, pt0)
+            Return GetMinPtToLine(pt0, linept0, linept1)
         End If
         If IsSamePoint(linept0, linept1) Then
-            Return GetPtToLine(pt0, pt1, linept0)
+            Return GetMinPtToLine(linept0, pt0, pt1)
         End If
         ' The shortest gap between two segments that do not cross lies at an endpoint of one of
         ' them, so the four endpoint-to-other-segment perpendiculars are tried first. flag marks
@@ -346,12 +351,15 @@ Partial Public Class ComponentMath
                 minValue = value
             End If
         End If
-        If flag Then
-            Return minValue
+        If Not flag Then
+            minValue = Double.MaxValue
         End If
-        ' Reached only when no perpendicular foot lands on the other segment. The nearest endpoint
-        ' pair then gives the gap.
-        minValue = CalcDistance(pt0, linept0)
+        ' The nearest endpoint pair is also compared, since an endpoint whose foot misses the
+        ' other segment is nearest to one of its ends.
+        value = CalcDistance(pt0, linept0)
+        If value < minValue Then
+            minValue = value
+        End If
         value = CalcDistance(pt0, linept1)
         If value < minValue Then
             minValue = value
@@ -459,7 +467,7 @@ Partial Public Class ComponentMath
                     ' When pt1's direction from the center falls inside the sweep, the gap is
                     ' measured radially. Otherwise the nearer arc end is used.
                     If detAngle2 < detAngle1 Then
-                        v = CalcDistance(orig, pt1) - r
+                        v = Abs(CalcDistance(orig, pt1) - r)
                     Else
                         Dim distance1 As Double = CalcDistance(pt1, pt10)
                         Dim distance2 As Double = CalcDistance(pt1, pt11)
@@ -713,11 +721,11 @@ Partial Public Class ComponentMath
                     End If
                 Else
                     Dim angle As Double = 0
-                    If (pt10.X < pt11.X) AndAlso (Abs(pt10.Y) < Abs(pt11.Y)) Then
+                    If (pt10.X < pt11.X) AndAlso (Abs(pt10.Y) <= Abs(pt11.Y)) Then
                         angle = GetLineAngle(pt11, pt10) * PI / 180
                         Return New PointDouble(pt10.X + len * Cos(angle), pt10.Y + len * Sin(angle))
                     Else
-                        If (pt11.X < pt10.X) AndAlso (Abs(pt11.Y) < Abs(pt10.Y)) Then
+                        If (pt11.X < pt10.X) AndAlso (Abs(pt11.Y) <= Abs(pt10.Y)) Then
                             angle = GetLineAngle(pt10, pt11) * PI / 180
                             Return New PointDouble(pt11.X + len * Cos(angle), pt11.Y + len * Sin(angle))
                         Else
