@@ -415,11 +415,11 @@ Partial Public Class ComponentMath
                 lastInt = tstr.Substring(ws, 1)
                 If lastInt < 5 Then
                     Dim tmpstr As String = ""
-                    tmpstr = intstr + "." + tstr.Substring(0, ws)
+                    tmpstr = intstr + "." + tstr.Substring(0, ws) + "0"
                     Return ClearXSLPart(tmpstr)
                 Else
                     Dim tempint As Integer
-                    tempint = CType(tstr.Substring(0, ws), Integer) + 1
+                    tempint = CType("0" + tstr.Substring(0, ws), Integer) + 1
                     Dim maxv As Integer = 1
                     For i As Integer = 1 To ws
                         maxv = maxv * 10
@@ -470,10 +470,10 @@ Partial Public Class ComponentMath
         ' w = 2 and h = 1, R = 1.
         R = (Height * Height + Width / 2 * (Width / 2)) / Height / 2
         Dim a, b, c As Double
-        ' Atan gives half the central angle, so a is the sector area, half-angle times R squared.
-        ' With w = 2 and h = 1, R - h is 0, the division gives +Infinity, Atan returns π/2 and the
+        ' Atan2 gives half the central angle, so a is the sector area, half-angle times R squared.
+        ' With w = 2 and h = 1, R - h is 0, Atan2 returns π/2 and the
         ' area is π/2, a half disc.
-        a = Math.Atan(Width / 2 / (R - Height)) * R * R
+        a = Math.Atan2(Width / 2, R - Height) * R * R
         ' b is the triangle between the chord and the center, taken off the sector.
         b = Width * (R - Height) / 2
         c = a - b
@@ -486,9 +486,9 @@ Partial Public Class ComponentMath
         Dim R As Double
         Dim ChangeValue As Double
         R = (Height * Height + Width / 2 * (Width / 2)) / Height / 2
-        ' Arc length is the full angle, twice the Atan half-angle, times R. For w = 2 and h = 1
+        ' Arc length is the full angle, twice the Atan2 half-angle, times R. For w = 2 and h = 1
         ' this is π, half of a unit circle.
-        ChangeValue = Math.Atan(Width / 2 / (R - Height)) * R * 2
+        ChangeValue = Math.Atan2(Width / 2, R - Height) * R * 2
         Return ChangeValue
     End Function
 
