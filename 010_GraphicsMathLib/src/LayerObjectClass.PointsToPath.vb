@@ -112,16 +112,22 @@ Partial Public Class LayerObjectClass
         Dim Pt12 As New PointDouble
         Dim Pt21 As New PointDouble
         Dim Pt22 As New PointDouble
-        ' These are not reset for each segment, so an end with no joining neighbour keeps the
-        ' point found for an earlier segment.
+        ' These are reset for each segment; an end with no joining neighbour takes the offset of
+        ' the other end, or the segment's own point when neither end joins.
         Dim retPt1 As New PointDouble
         Dim retPt2 As New PointDouble
+        Dim got1 As Boolean = False
+        Dim got2 As Boolean = False
 
         ' The union data is indexed from 1; every shape is checked against every other shape for a
         ' shared endpoint.
         For i As Integer = 1 To OldUnion.data.Count
             graphy1 = OldUnion.data(i)
             graphy1.GetBegEndPoint(Pt11, Pt12)
+            retPt1 = New PointDouble
+            retPt2 = New PointDouble
+            got1 = False
+            got2 = False
             For j As Integer = 1 To OldUnion.data.Count
                 If i = j Then Continue For
                 graphy2 = OldUnion.data(j)
@@ -151,6 +157,7 @@ Partial Public Class LayerObjectClass
                         Else
                             GetLineLineIntOutPt(Pt12, Length, tmpPt, Length, Pt11, retPt2)
                         End If
+                        got2 = True
                     ElseIf TypeOf graphy1 Is PolyLineBlock And TypeOf graphy2 Is ArcBlock Then
                         ' Arc angles are turned round with 360 minus the angle, so the stored end
                         ' angle becomes the start, as in GraphyTransPath.
@@ -166,6 +173,7 @@ Partial Public Class LayerObjectClass
                         Else
                             GetLineArcIntOutPt(Pt12, Length, GetOriginPtByMbr(graphy2.DblMbr), GetRadiusByMbr(graphy2.DblMbr), 360 - CType(graphy2, ArcBlock).EndAng, 360 - CType(graphy2, ArcBlock).StartAng, Length, Pt11, retPt2)
                         End If
+                        got2 = True
                     ElseIf TypeOf graphy1 Is ArcBlock And TypeOf graphy2 Is PolyLineBlock Then
                         '计算相同的几何体的外偏移直线需要计算连接点
                         Continue For
@@ -186,6 +194,7 @@ Partial Public Class LayerObjectClass
                         Else
                             GetLineLineIntOutPt(Pt11, Length, tmpPt, Length, Pt12, retPt1)
                         End If
+                        got1 = True
                     ElseIf TypeOf graphy1 Is PolyLineBlock And TypeOf graphy2 Is ArcBlock Then
                         '计算相同的几何体的外偏移直线需要计算连接点
                         Continue For
@@ -199,6 +208,12 @@ Partial Public Class LayerObjectClass
             Next
             '获得start grahy没有的两个端点
             If TypeOf graphy1 Is PolyLineBlock Then
+                If got2 And Not got1 Then retPt1 = OffsetEndPt(Pt11, Pt12, retPt2)
+                If got1 And Not got2 Then retPt2 = OffsetEndPt(Pt12, Pt11, retPt1)
+                If Not got1 And Not got2 Then
+                    retPt2 = OffsetEndPt(Pt12, Pt11, Pt12)
+                    retPt1 = OffsetEndPt(Pt11, Pt12, Pt11)
+                End If
                 Dim ln As New PolyLineBlock
                 ReDim ln.ps(1)
                 ln.ps(0) = retPt2
@@ -220,6 +235,23 @@ Partial Public Class LayerObjectClass
             End If
         Next
     End Sub
+    ' Moves the offset of fromPt to endPt, keeping only its part square to the segment.
+    Private Shared Function OffsetEndPt(fromPt As PointDouble, endPt As PointDouble, offPt As PointDouble) As PointDouble
+        Dim dx As Double = endPt.X - fromPt.X
+        Dim dy As Double = endPt.Y - fromPt.Y
+        Dim vx As Double = offPt.X - fromPt.X
+        Dim vy As Double = offPt.Y - fromPt.Y
+        Dim len2 As Double = dx * dx + dy * dy
+        If len2 > 0 Then
+            Dim t As Double = (vx * dx + vy * dy) / len2
+            vx -= t * dx
+            vy -= t * dy
+        End If
+        Dim ret As New PointDouble
+        ret.X = endPt.X + vx
+        ret.Y = endPt.Y + vy
+        Return ret
+    End Function
     Public Shared Sub GraphyTransPath(Graphy As GraphicsBlock, ByRef path As GraphicsPath)
         path = Nothing
         If Graphy Is Nothing Then Exit Sub
