@@ -346,6 +346,8 @@ Partial Public Class LayerObjectClass
             Next
         Catch ex As Exception
             MsgBox(kgbOBx7BanbFa22Hp9.ol99ukmDA(244) + ex.Message)
+            Path.Dispose()
+            Path = Nothing
         End Try
     End Sub
     Public Shared Sub PsTransPath(CadObj As CadLib.CadCore, ps As Collection, ByRef Path As GraphicsPath)
@@ -387,6 +389,8 @@ Partial Public Class LayerObjectClass
             Next
         Catch ex As Exception
             MsgBox(kgbOBx7BanbFa22Hp9.ol99ukmDA(244) + ex.Message)
+            Path.Dispose()
+            Path = Nothing
         End Try
     End Sub
 #End Region

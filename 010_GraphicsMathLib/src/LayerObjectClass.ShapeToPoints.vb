@@ -53,9 +53,11 @@ Partial Public Class LayerObjectClass
             End If
          Next
       Catch ex As Exception
-         ' The error is shown and swallowed. Path keeps the segments added before the failure and
-         ' is not reset.
+         ' The error is shown and swallowed. Path is released and reset to Nothing, as for an
+         ' empty list.
          MsgBox(btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(244) + ex.Message)
+         Path.Dispose()
+         Path = Nothing
       End Try
    End Sub
    ''' <summary>
@@ -427,6 +429,7 @@ Partial Public Class LayerObjectClass
          Next
       Catch ex As Exception
          MsgBox(btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(244) + ex.Message)
+         ps = Nothing
       End Try
    End Sub
    Public Shared Sub TransOrderPs(ByRef ps As PointDouble())
