@@ -198,8 +198,9 @@ Partial Public Class LayerObjectClass
         End If
     End Sub
     Public Shared Function GetUnionIntPt(Union As UnionBlock) As PointDouble
-        Dim path As Drawing2D.GraphicsPath = New Drawing2D.GraphicsPath
+        Dim path As Drawing2D.GraphicsPath = Nothing
         UnionTransPath(Union, path)
+        If path IsNot Nothing Then path.Dispose()
         Dim psArr() As PointDouble = Nothing
         GraphyTransOrderPs(Union, psArr)
         Dim pt1 As PointDouble = New PointDouble
