@@ -106,8 +106,9 @@ Partial Public Class LayerObjectClass
                 Dim obj1PtB As CadLib.PointDouble = ComponentMath.GetExtendPt(obj1PtO, obj1StartAng, obj1PtRad)
 
                 ' Both ends of obj2 are placed on obj1's circle with obj1's centre and radius.
-                ' obj2's own centre is never compared, so two arcs are matched only by angle once
-                ' their radii agree.
+                ' obj2's own centre must match obj1's, so two arcs are matched by angle only when
+                ' they lie on the same circle.
+                If ComponentMath.IsSamePoint(obj1PtO, ComponentMath.GetOriginPtByMbr(obj2.DblMbr)) = False Then Return Nothing
                 Dim obj2PtA As CadLib.PointDouble = ComponentMath.GetExtendPt(obj1PtO, obj2EndAng, obj1PtRad)
                 Dim obj2PtB As CadLib.PointDouble = ComponentMath.GetExtendPt(obj1PtO, obj2StartAng, obj1PtRad)
 
@@ -119,11 +120,11 @@ Partial Public Class LayerObjectClass
 
                 Dim obj14CrossAng As Double = ComponentMath.GetTowLinesAngle(obj1PtA, obj2PtB, obj1PtO)
 
-                ' If neither arc contains the other, the function returns here. The
-                ' partial-overlap branches below are reached only when IsArcContainArc reports
-                ' containment in at least one direction. GetCrossPartLen has no such check.
+                ' If neither arc contains the other and neither end of obj2 lies in obj1's sweep,
+                ' the function returns here. GetCrossPartLen has no such check.
                 If ComponentMath.IsArcContainArc(obj1PtO, obj2PtRad, obj2EndAng, obj2StartAng, obj1PtO, obj1PtRad, obj1EndAng, obj1StartAng) = False AndAlso
-                                                    ComponentMath.IsArcContainArc(obj1PtO, obj1PtRad, obj1EndAng, obj1StartAng, obj1PtO, obj2PtRad, obj2EndAng, obj2StartAng) = False Then
+                                                    ComponentMath.IsArcContainArc(obj1PtO, obj1PtRad, obj1EndAng, obj1StartAng, obj1PtO, obj2PtRad, obj2EndAng, obj2StartAng) = False AndAlso
+                                                    obj12CrossAng < obj13CrossAng AndAlso obj12CrossAng < obj14CrossAng Then
                     Return Nothing
                 End If
 
@@ -137,9 +138,9 @@ Partial Public Class LayerObjectClass
                         Return Nothing
                     End If
                 ElseIf obj12CrossAng >= obj13CrossAng Then
-                    Return LayerObjectClass.ConstructGraphy(obj1PtO, obj1PtRad, obj2EndAng, obj1StartAng)
+                    Return LayerObjectClass.ConstructGraphy(obj1PtO, obj1PtRad, obj2EndAng Mod 360, obj1StartAng Mod 360)
                 ElseIf obj12CrossAng >= obj14CrossAng Then
-                    Return LayerObjectClass.ConstructGraphy(obj1PtO, obj1PtRad, obj1EndAng, obj2StartAng)
+                    Return LayerObjectClass.ConstructGraphy(obj1PtO, obj1PtRad, obj1EndAng Mod 360, obj2StartAng Mod 360)
                 Else
                     If obj13CrossAng > obj14CrossAng Then
                         ' This returns the caller's obj1 instance itself.
@@ -216,6 +217,7 @@ Partial Public Class LayerObjectClass
                 ' Written as Not (… < 3), a NaN radius difference also returns 0. In
                 ' GetCrossPartObj, 5 < NaN is False, so that case carries on.
                 If Not (Math.Abs(obj1PtRad - obj2PtRad) < 3) Then Return 0
+                If ComponentMath.IsSamePoint(obj1PtO, obj2PtO) = False Then Return 0
 
                 Dim obj1EndAng As Double = (360 - CType(obj1, CadLib.ArcBlock).EndAng)
                 Dim obj1StartAng As Double = (360 - CType(obj1, CadLib.ArcBlock).StartAng)
@@ -246,9 +248,9 @@ Partial Public Class LayerObjectClass
                 ElseIf obj12CrossAng >= obj13CrossAng Then
                     ' Degrees are converted to arc length as angle × r / 360 × 2π. For example,
                     ' 90° on r = 100 gives 157.08, returned as 157.
-                    Return CInt((obj1StartAng - obj2EndAng) * obj1PtRad / 360 * Math.PI * 2)
+                    Return CInt(((obj1StartAng - obj2EndAng + 360) Mod 360) * obj1PtRad / 360 * Math.PI * 2)
                 ElseIf obj12CrossAng >= obj14CrossAng Then
-                    Return CInt((obj2StartAng - obj1EndAng) * obj1PtRad / 360 * Math.PI * 2)
+                    Return CInt(((obj2StartAng - obj1EndAng + 360) Mod 360) * obj1PtRad / 360 * Math.PI * 2)
                 Else
                     If obj13CrossAng > obj14CrossAng Then
                         Return CInt(obj1.CalcLen)
@@ -300,13 +302,25 @@ Partial Public Class LayerObjectClass
                     Dim CurOrignPt As CadLib.PointDouble = ComponentMath.GetOriginPtByMbr(CurObj.DblMbr)
                     Dim CurAng1 As Double = ComponentMath.GetLineAngle(CType(Ps(i - 1), UserPoint).Pt, CurOrignPt)
                     Dim CurAng2 As Double = ComponentMath.GetLineAngle(CType(Ps(i), UserPoint).Pt, CurOrignPt)
-                    ' The angles are swapped so the arc always runs from the smaller to the larger
-                    ' angle, whatever order the points came in. For example, 200 and 30 become
-                    ' 30..200.
+                    ' The angles are first put in ascending order, whatever order the points came
+                    ' in. For example, 200 and 30 become 30..200. When that range holds the source
+                    ' arc's gap (the direction opposite its middle), the order is reversed so the
+                    ' piece runs across the zero-degree direction.
                     If CurAng1 > CurAng2 Then
                         Dim ExAng As Double = CurAng1
                         CurAng1 = CurAng2
                         CurAng2 = ExAng
+                    End If
+                    If TypeOf CurObj Is CadLib.ArcBlock Then
+                        Dim SrcEndAng As Double = (360 - CType(CurObj, CadLib.ArcBlock).EndAng)
+                        Dim SrcStartAng As Double = (360 - CType(CurObj, CadLib.ArcBlock).StartAng)
+                        If SrcStartAng < SrcEndAng Then SrcStartAng += 360
+                        Dim GapAng As Double = ((SrcEndAng + SrcStartAng) / 2 + 180) Mod 360
+                        If GapAng > CurAng1 AndAlso GapAng < CurAng2 Then
+                            Dim SwapAng As Double = CurAng1
+                            CurAng1 = CurAng2
+                            CurAng2 = SwapAng
+                        End If
                     End If
                     ' The radius comes from the source arc's bounding box, not from the distance
                     ' of the points to the centre.
@@ -367,17 +381,30 @@ Partial Public Class LayerObjectClass
                 ' If the helper finds no crossing, the result is Nothing.
                 If LineToArcPts Is Nothing Then Return Nothing
 
+                LineToArcPt = LineToArcPts(0)
+                For Each pt As CadLib.PointDouble In LineToArcPts
+                    If ComponentMath.IsArcLineBreak(ArcOriginPt, ArcRadious, ArcEndAng, ArcStartAng, CType(obj1, CadLib.PolyLineBlock).ps(0), CType(obj1, CadLib.PolyLineBlock).ps(1), pt) Then LineToArcPt = pt : Exit For
+                Next
                 ResultPt = LineToArcPt
 
 
             End If
         ElseIf TypeOf obj1 Is CadLib.ArcBlock Then
             If TypeOf obj2 Is CadLib.PolyLineBlock Then
-
+                ResultPt = GetTowGraphyPt(obj2, obj1)
             ElseIf TypeOf obj2 Is CadLib.ArcBlock Then
                 Dim ArcToArcIntPt() As CadLib.PointDouble = Nothing
 
                 ComponentMath.GetTowArcIntersectPt(ComponentMath.GetOriginPtByMbr(obj1.DblMbr), ComponentMath.GetRadiusByMbr(obj1.DblMbr), ComponentMath.GetOriginPtByMbr(obj2.DblMbr), ComponentMath.GetRadiusByMbr(obj2.DblMbr), ArcToArcIntPt)
+
+                If ArcToArcIntPt IsNot Nothing Then
+                    ResultPt = ArcToArcIntPt(0)
+                    ' The crossing that lies on both arcs is preferred.
+                    For Each pt As CadLib.PointDouble In ArcToArcIntPt
+                        If ComponentMath.IsArcArcBreak(ComponentMath.GetOriginPtByMbr(obj1.DblMbr), ComponentMath.GetRadiusByMbr(obj1.DblMbr), 360 - CType(obj1, CadLib.ArcBlock).EndAng, 360 - CType(obj1, CadLib.ArcBlock).StartAng,
+                                                       ComponentMath.GetOriginPtByMbr(obj2.DblMbr), ComponentMath.GetRadiusByMbr(obj2.DblMbr), 360 - CType(obj2, CadLib.ArcBlock).EndAng, 360 - CType(obj2, CadLib.ArcBlock).StartAng, pt) Then ResultPt = pt : Exit For
+                    Next
+                End If
             End If
         Else
             ' Types other than polyline and arc give Nothing.
@@ -632,9 +659,9 @@ Partial Public Class LayerObjectClass
                     Dim obj2EndAng As Double = (360 - CType(obj2, CadLib.ArcBlock).EndAng)
                     Dim obj2StartAng As Double = (360 - CType(obj2, CadLib.ArcBlock).StartAng)
                     Dim ang1 As Double = ComponentMath.GetLineAngle(BasePtB, obj2PtO)
-                    ' The raw angles are compared within 1 degree, with no wrap-around. For
-                    ' example, 359.5 against 0.2 counts as the start end.
-                    If Math.Abs(ang1 - obj2EndAng) < 1 Then
+                    ' The angles are compared within 1 degree, across the wrap at 360. For
+                    ' example, 359.5 against 0.2 counts as the end.
+                    If Math.Abs(Math.IEEERemainder(ang1 - obj2EndAng, 360)) < 1 Then
                         ' The radial offset has opposite signs at the two ends. With r = 100 and
                         ' len2 = 10, the end gives 110 and the start gives 90.
                         ps(1) = ComponentMath.GetExtendPt(obj2PtO, obj2EndAng, obj2PtRad + len2)
@@ -652,7 +679,7 @@ Partial Public Class LayerObjectClass
                     Dim obj1EndAng As Double = (360 - CType(obj1, CadLib.ArcBlock).EndAng)
                     Dim obj1StartAng As Double = (360 - CType(obj1, CadLib.ArcBlock).StartAng)
                     Dim ang1 As Double = ComponentMath.GetLineAngle(BasePtB, obj1PtO)
-                    If Math.Abs(ang1 - obj1EndAng) < 1 Then
+                    If Math.Abs(Math.IEEERemainder(ang1 - obj1EndAng, 360)) < 1 Then
                         ' The signs mirror the line-then-arc case: the end takes −len1 and the
                         ' start takes +len1.
                         ps(0) = ComponentMath.GetExtendPt(obj1PtO, obj1EndAng, obj1PtRad - len1)
