@@ -450,7 +450,7 @@ Partial Public Class LayerObjectClass
             If IsSamePoint(Ac1, Ac2) Then
                 Dim R1 As Double = GetRadiusByMbr(obj1.DblMbr)
                 Dim R2 As Double = GetRadiusByMbr(obj2.DblMbr)
-                If R1 = R1 Then
+                If R1 = R2 Then
                     Return True
                 Else
                     Return False
