@@ -185,6 +185,7 @@ Partial Public Class LayerObjectClass
             End If
           Next
           If CType(psColline.Item(intTwoindex.ToString), Collection).Count = 0 Then psColline.Remove(intTwoindex.ToString)
+          i1 = 0
           Exit For
         End If
       Next
@@ -258,7 +259,13 @@ Partial Public Class LayerObjectClass
             ReDim Preserve reObjs(reObjs.Length)
           End If
           reObjs(reObjs.Length - 1) = newUnion
-        ElseIf ComponentMath.IsSamePoint(pt2, pt3) OrElse ComponentMath.IsSamePoint(pt2, pt4) Then
+        ElseIf newUnion.data.Count > 2 AndAlso (ComponentMath.IsSamePoint(pt2, pt3) OrElse ComponentMath.IsSamePoint(pt2, pt4)) Then
+          Dim loopUnion As New UnionBlock
+          For j As Integer = 2 To newUnion.data.Count
+            Dim seg As GraphicsBlock = newUnion.data.Item(j)
+            loopUnion.data.Add(seg)
+          Next
+          newUnion = loopUnion
           LayerObjectClass.SetUnionDblMbr(newUnion)
           If reObjs Is Nothing Then
             ReDim reObjs(0)
