@@ -15,7 +15,8 @@ Partial Public Class LayerObjectClass
             Dim dblP0 As New PointDouble, dlbP1 As New PointDouble
             Call lineOrArcObj.GetBegEndPoint(dblP0, dlbP1)
             ' The two ends use opposite angles, so both ends move by len along the line
-            ' symmetrically.
+            ' symmetrically. GetLineAngle(a, b) points from b to a, so each end moves away from
+            ' the other and a positive len lengthens the line.
             Dim dblAng = GetLineAngle(dblP0, dlbP1)
             Dim dblp2 = GetExtendPt(dblP0, dblAng, len)
             dblAng = GetLineAngle(dlbP1, dblP0)
@@ -354,6 +355,7 @@ Partial Public Class LayerObjectClass
             Dim unionx = ConstructGraphy(collUnion, Nothing)
             UnionTransOrderUnion(unionx, g)
         End If
+        If g Is Nothing Then Return
         ' The sign is flipped so the same outward routine below produces an inward offset.
         If Inside Then
             length = -length
@@ -403,7 +405,7 @@ Partial Public Class LayerObjectClass
                     If IsSamePoint(pts5(0), pts5(1)) Then
                         ReDim PtS(1)
                         PtS(0) = Pt
-                        PtS(1) = BizPt
+                        PtS(1) = pts5(0)
                         Pt = PtS(1)
                     Else
                         ' When the offsets do not meet in one point, the piece ends at the first
