@@ -52,6 +52,9 @@ Partial Public Class LayerObjectClass
                 ' This exit runs for every two-arc pair. When the centres or radii differ,
                 ' reGraphy stays Nothing.
                 Exit Sub
+            Else
+                ' Any other pair of members has no line and arc to work from.
+                Exit Sub
             End If
             Dim pb1 As New PointDouble, pe1 As New PointDouble '线的两个端点
             line.GetBegEndPoint(pb1, pe1) '获取线首尾为
