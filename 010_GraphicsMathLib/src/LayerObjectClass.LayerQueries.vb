@@ -372,6 +372,7 @@ Partial Public Class LayerObjectClass
                 Return False
             End If
             Dim isv As Boolean = pth.IsVisible(New PointF(CSng(pt.X), CSng(pt.Y)))
+            pth.Dispose()
             Return isv
         End If
         If TypeOf obj Is UnionBlock Then
@@ -421,9 +422,8 @@ Partial Public Class LayerObjectClass
         rec.X = CSng(ellip.DblMbr.XMin)
         rec.Y = CSng(ellip.DblMbr.YMin)
         rec.Width = CInt(ellip.DblMbr.XMax - ellip.DblMbr.XMin)
-        ' The height is forced to the width, so the shape is tested as a circle whose width,
-        ' rounded by CInt, is the MBR width.
-        rec.Height = rec.Width
+        ' The width and height, rounded by CInt, are the MBR width and height.
+        rec.Height = CInt(ellip.DblMbr.YMax - ellip.DblMbr.YMin)
         pth.AddEllipse(rec)
         Dim isv As Boolean = pth.IsVisible(ComponentMath.PointDblToPoint(pt))
         pth.Dispose()
@@ -603,12 +603,12 @@ Partial Public Class LayerObjectClass
     Public Shared Function Swalefno(ByVal fno As Integer, ByVal Mfno As Integer) As Integer
         ' Keeps the 100000 block of fno and replaces the lower part. Example: fno 300201 and
         ' Mfno 5 give 300005.
-        Return CInt(fno / 100000) * 100000 + Mfno
+        Return (fno \ 100000) * 100000 + Mfno
     End Function
 
     Public Shared Function GetPaperIdByFno(ByVal fno As Integer) As Integer
         ' Example: 300201 gives 3.
-        Return CInt(fno / 100000)
+        Return fno \ 100000
     End Function
 
     ''' <summary>
