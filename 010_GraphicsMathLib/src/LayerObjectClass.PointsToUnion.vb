@@ -99,10 +99,10 @@ Partial Public Class LayerObjectClass
             Dim objEnd As New PointDouble
             CType(ps(ii), CloseInfo).Obj.GetBegEndPoint(objBeg, objEnd)
             Dim rec As New GraphyRec
-            CadObj.GetObjValue(CType(ps(ii), CloseInfo).fno, CType(ps(ii), CloseInfo).fid, rec)
-            obj = ConstructGraphy(objBeg, objEnd)
+            obj = CadObj.GetObjValue(CType(ps(ii), CloseInfo).fno, CType(ps(ii), CloseInfo).fid, rec)
             If obj Is Nothing Then Continue For
             If TypeOf obj Is PolyLineBlock Then
+                obj = ConstructGraphy(objBeg, objEnd)
                 Union.data.Add(obj)
                 If Pts Is Nothing Then
                     ReDim Pts(1)
@@ -264,12 +264,16 @@ Partial Public Class LayerObjectClass
                 If beginAngle = 0.0 AndAlso Math.Abs(endAngle - beginAngle) = 180 Then
                     'begAngle=0  endAngle=180
                     Pts(Pts.Length - 2) = CType(ps(ii - 1), UserPoint).Pt
-                    ' In this case only the first picked point and the top of the circle are
-                    ' stored. The second picked point is not added.
+                    ' In this case the first picked point, the top of the circle and the
+                    ' second picked point are stored.
                     Pts(Pts.Length - 1) = New PointDouble(obj.DblMbr.XMin + radius, obj.DblMbr.YMax)
+                    ReDim Preserve Pts(Pts.Length - 1 + 1)
+                    Pts(Pts.Length - 1) = CType(ps(ii), UserPoint).Pt
                 ElseIf beginAngle = 180 AndAlso Math.Abs(endAngle - beginAngle) = 180 Then
                     Pts(Pts.Length - 2) = CType(ps(ii - 1), UserPoint).Pt
                     Pts(Pts.Length - 1) = New PointDouble(obj.DblMbr.XMin + radius, obj.DblMbr.YMin)
+                    ReDim Preserve Pts(Pts.Length - 1 + 1)
+                    Pts(Pts.Length - 1) = CType(ps(ii), UserPoint).Pt
                 ElseIf beginAngle = 90 AndAlso Math.Abs(endAngle - beginAngle) = 180 Then
                     Pts(Pts.Length - 2) = New PointDouble(obj.DblMbr.XMin + radius, obj.DblMbr.YMax)
                     Pts(Pts.Length - 1) = New PointDouble(obj.DblMbr.XMin + radius, obj.DblMbr.YMin)
@@ -293,6 +297,9 @@ Partial Public Class LayerObjectClass
                     Pts(Pts.Length - 1) = New PointDouble(obj.DblMbr.XMin + radius, obj.DblMbr.YMin)
                 ElseIf Math.Abs(endAngle - beginAngle) = 90 Then
                     '正常处理
+                    Pts(Pts.Length - 2) = CType(ps(ii - 1), UserPoint).Pt
+                    Pts(Pts.Length - 1) = CType(ps(ii), UserPoint).Pt
+                Else
                     Pts(Pts.Length - 2) = CType(ps(ii - 1), UserPoint).Pt
                     Pts(Pts.Length - 1) = CType(ps(ii), UserPoint).Pt
                 End If
