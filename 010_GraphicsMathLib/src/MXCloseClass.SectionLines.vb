@@ -126,10 +126,10 @@ NextP:      curPt = ReTempPs(ReTempPs.Count - 1)
                 ' and is skipped. One at 300 gives -210, which wraps to 150.
                 Angdiftemp = Angle - temp.m
                 '判断线条的夹角是否大于30°
-                If Abs(Angdiftemp) < 30 Then
+                If Angdiftemp < 0 Then Angdiftemp += 360
+                If Abs(Angdiftemp) < 30 OrElse Abs(Angdiftemp - 360) < 30 Then
                     GoTo nextPt
                 End If
-                If Angdiftemp < 0 Then Angdiftemp += 360
 
                 If Angdiftemp < angdif Then
                     angdif = Angdiftemp
@@ -178,10 +178,10 @@ NextP:      curPt = ReTempPs(ReTempPs.Count - 1)
                 Angdiftemp = Angle - temp.m
 
                 '判断线条的夹角是否大于30°
+                If Angdiftemp < 0 Then Angdiftemp += 360
                 If Abs(Angdiftemp) < 30 OrElse Abs(Angdiftemp - 360) < 30 Then
                     GoTo nextPt
                 End If
-                If Angdiftemp < 0 Then Angdiftemp += 360
 
                 ' At a fork, the first entry in collection order that passes both filters and has
                 ' a free side is taken. angdif plays no part on this branch.
