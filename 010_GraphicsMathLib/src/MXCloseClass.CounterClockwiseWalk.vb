@@ -481,7 +481,7 @@ Partial Public Class MXCloseClass
                         If IsPtDblNothing(rePts) Then Continue For '不存在交点
                         If IsBreakLine(LPs, RPs, rePts) OrElse IsBreakLine(LPs1, RPs1, rePts) Then
                             '一条线打断了
-                            If Not IsSamePoint(LPs, rePts) AndAlso Not IsSamePoint(RPs, rePts) Then
+                            If Not IsSamePoint(LPs, rePts) AndAlso Not IsSamePoint(RPs, rePts) AndAlso Not Array.Exists(IPs, Function(p As PointDouble) IsSamePoint(p, rePts)) Then
                                 ' Grows IPs by one slot and stores the crossing point in it.
                                 ReDim Preserve IPs(IPs.Length)
                                 IPs(IPs.Length - 1) = rePts
@@ -534,7 +534,7 @@ Partial Public Class MXCloseClass
                             If IsPtDblNothing(rePts) Then Continue For '不存在交点
                             If IsBreakLine(LPs, RPs, rePts) OrElse IsBreakLine(LPs1, RPs1, rePts) Then
                                 '一条线打断了
-                                If Not IsSamePoint(LPs, rePts) AndAlso Not IsSamePoint(RPs, rePts) Then
+                                If Not IsSamePoint(LPs, rePts) AndAlso Not IsSamePoint(RPs, rePts) AndAlso Not Array.Exists(IPs, Function(p As PointDouble) IsSamePoint(p, rePts)) Then
                                     ReDim Preserve IPs(IPs.Length)
                                     IPs(IPs.Length - 1) = rePts
                                 End If
