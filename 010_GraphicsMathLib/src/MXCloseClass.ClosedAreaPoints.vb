@@ -120,6 +120,7 @@ hg000:
         RePath = Nothing
 
         RePath = New System.Drawing.Drawing2D.GraphicsPath()
+        Try
 
 
         RePath.AddLines(pts)
@@ -220,6 +221,9 @@ hg000:
                 End If
             End If
         End If
+        Finally
+            RePath.Dispose()
+        End Try
 
     End Function
 
