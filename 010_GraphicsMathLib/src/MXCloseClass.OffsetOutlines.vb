@@ -272,6 +272,7 @@ Partial Public Class MXCloseClass
                         ' stays a Double, so "5" gives 2.5, unlike the rounded table lookup in
                         ' TransformIntOutClose2.
                         Dim s1 As String = MxCadObj.GetEntityProperty(IDa, ALLARIA.OpenFlag.XdataKeyValue.kLineWithToExt, 1)
+                        Leng1 = 0
                         If Not s1 Is Nothing AndAlso IsNumeric(s1) Then
                             Leng1 = CDbl(s1) / 2
                         End If
@@ -306,6 +307,7 @@ Partial Public Class MXCloseClass
                         Leng2 = 0
                     Else
                         Dim s1 As String = MxCadObj.GetEntityProperty(IDa, ALLARIA.OpenFlag.XdataKeyValue.kLineWithToExt, 1)
+                        Leng2 = 0
                         If Not s1 Is Nothing AndAlso IsNumeric(s1) Then
                             Leng2 = CDbl(s1) / 2
                         End If
@@ -340,6 +342,7 @@ Partial Public Class MXCloseClass
                         Leng1 = 0
                     Else
                         Dim s1 As String = MxCadObj.GetEntityProperty(IDa, ALLARIA.OpenFlag.XdataKeyValue.kLineWithToExt, 1)
+                        Leng1 = 0
                         If Not s1 Is Nothing AndAlso IsNumeric(s1) Then
                             Leng1 = CDbl(s1) / 2
                         End If
@@ -372,6 +375,7 @@ Partial Public Class MXCloseClass
                         Leng2 = 0
                     Else
                         Dim s1 As String = MxCadObj.GetEntityProperty(IDa, ALLARIA.OpenFlag.XdataKeyValue.kLineWithToExt, 1)
+                        Leng2 = 0
                         If Not s1 Is Nothing AndAlso IsNumeric(s1) Then
                             Leng2 = CDbl(s1) / 2
                         End If
