@@ -419,7 +419,7 @@ Partial Public Class MXCloseClass
                     ' arc passes through the start point instead of keeping the source radius.
                     Dim rd As Double = ComponentMath.CalcDistance(spt1, cpy)
                     Dim ds As Double = 0, de As Double = 0
-                    LayerObjectClass.GetBegEndPtAngle(spt1, cpt1, DirectCast(obj1, ArcBlock), ds, de)
+                    LayerObjectClass.GetBegEndPtAngle(spt1, Pos(1), DirectCast(obj1, ArcBlock), ds, de)
                     nobj = LayerObjectClass.ConstructGraphy(cpy, rd, ds, de)
                 End If
             Else
@@ -430,7 +430,7 @@ Partial Public Class MXCloseClass
                     Dim rd As Double = ComponentMath.CalcDistance(spt1, cpy)
                     Dim ds As Double = ComponentMath.GetLineAngle(spt1, cpy), de As Double = ComponentMath.GetLineAngle(cpt1, cpy)
                     '2019-09-19，须注意顺序
-                    LayerObjectClass.GetBegEndPtAngle(spt1, cpt1, DirectCast(obj2, ArcBlock), ds, de)
+                    LayerObjectClass.GetBegEndPtAngle(spt1, Pos(1), DirectCast(obj2, ArcBlock), ds, de)
                     nobj = LayerObjectClass.ConstructGraphy(cpy, rd, ds, de)
                 End If
             End If
