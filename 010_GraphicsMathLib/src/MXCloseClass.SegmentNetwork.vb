@@ -218,13 +218,13 @@ Partial Public Class MXCloseClass
             End If
         Next
 
-        If (DeleteFid Is Nothing) = False AndAlso DeleteFid.Count > 1 Then
+        If (DeleteFid Is Nothing) = False AndAlso DeleteFid.Count > 0 Then
             For i As Integer = 1 To DeleteFid.Count
                 DataPsCol.Remove(DeleteFid.Item(i).ToString)
             Next
         End If
 
-        If (DeleteFid Is Nothing) = False AndAlso DeleteFid.Count > 1 Then
+        If (DeleteFid Is Nothing) = False AndAlso DeleteFid.Count > 0 Then
             ' This second pass drops every entry whose Index was marked, at every point. That
             ' covers the duplicate's entry at its other endpoint as well.
             For i As Integer = 0 To LinkPsAngle.Length - 1
@@ -410,6 +410,7 @@ Partial Public Class MXCloseClass
         InitParam()
 
         FindAllLine()
+        FilterAllLine()
     End Sub
 
     ''' <summary>
