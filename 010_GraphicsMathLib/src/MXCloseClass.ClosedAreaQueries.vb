@@ -69,16 +69,18 @@ Partial Public Class MXCloseClass
            For i As Integer = 0 To BackPs.Length - 1
                If BackPs(i).Count < 3 Then Continue For
                ' The area with the fewest points wins, and on a tie the first one found is kept.
-               ' If no area has three or more points, mini stays 0 and area 0 is copied.
+               ' If no area has three or more points, nothing is copied and Ps stays Nothing.
                If BackPs(i).Count < minv Then
                    mini = i
                    minv = BackPs(i).Count
                End If
            Next
-           Ps = New Collection
-           For j As Integer = 1 To BackPs(mini).Count
-               Ps.Add(BackPs(mini)(j))
-           Next
+           If minv < Integer.MaxValue Then
+               Ps = New Collection
+               For j As Integer = 1 To BackPs(mini).Count
+                   Ps.Add(BackPs(mini)(j))
+               Next
+           End If
        End If
        ' The working data is reset after the result is copied, so a later call starts from a
        ' clean state.
@@ -108,14 +110,16 @@ Partial Public Class MXCloseClass
                    minv = BackPs(i).Count
                End If
            Next
-           Ps = New Collection
-           rePs = New Collection
-           For j As Integer = 1 To BackPs(mini).Count
-               Ps.Add(BackPs(mini)(j))
-           Next
-           For j As Integer = 1 To ReBackPs(mini).Count
-               rePs.Add(ReBackPs(mini)(j))
-           Next
+           If minv < Integer.MaxValue Then
+               Ps = New Collection
+               rePs = New Collection
+               For j As Integer = 1 To BackPs(mini).Count
+                   Ps.Add(BackPs(mini)(j))
+               Next
+               For j As Integer = 1 To ReBackPs(mini).Count
+                   rePs.Add(ReBackPs(mini)(j))
+               Next
+           End If
        End If
        ReSetData()
    End Sub
