@@ -119,7 +119,7 @@ Partial Public Class MXCloseClass
         ' close the loop.
         beyondobj = CadObj.GetObjValue(CType(ps(ps.Count), UserPoint).fNo, CType(ps(ps.Count), UserPoint).fid)
         tmp1 = CadObj.GetObjValue(CType(ps(2), UserPoint).fNo, CType(ps(2), UserPoint).fid)
-        If Not beyondobj Is Nothing AndAlso Not tmp1 Is Nothing Then
+        If i <= ps.Count AndAlso Not beyondobj Is Nothing AndAlso Not tmp1 Is Nothing Then
             If TypeOf beyondobj Is ArcBlock AndAlso TypeOf tmp1 Is ArcBlock Then
                 Dim org As PointDouble = GetOriginPtByMbr(beyondobj.DblMbr)
                 Dim r As Double = GetRadiusByMbr(beyondobj.DblMbr)
@@ -140,7 +140,7 @@ Partial Public Class MXCloseClass
                             ReDim Preserve linearr(linearr.Length + 1)
                         End If
                         linearr(linearr.Length - 2) = CType(ps(i - 1), UserPoint).Pt
-                        linearr(linearr.Length - 1) = CType(ps(i + 1), UserPoint).Pt
+                        linearr(linearr.Length - 1) = CType(ps(2), UserPoint).Pt
                         SetDblMbr(linearr, Union.DblMbr)
                         Exit Sub
                     ElseIf Abs(stagfirst - endagsecond) < 0.1 OrElse Abs(Abs(stagfirst - endagsecond) - 360) < 0.1 Then
@@ -151,7 +151,7 @@ Partial Public Class MXCloseClass
                             ReDim Preserve linearr(linearr.Length + 1)
                         End If
                         linearr(linearr.Length - 2) = CType(ps(i - 1), UserPoint).Pt
-                        linearr(linearr.Length - 1) = CType(ps(i + 1), UserPoint).Pt
+                        linearr(linearr.Length - 1) = CType(ps(2), UserPoint).Pt
                         SetDblMbr(linearr, Union.DblMbr)
                         Exit Sub
                     End If
