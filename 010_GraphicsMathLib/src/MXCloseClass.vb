@@ -137,8 +137,9 @@ Partial Public Class MXCloseClass
     ''' </summary>
     Function IsInt(ps As Collection) As Boolean
         '判断3点是否相交,传入点集合
-        Dim resultPath As GraphicsPath = New GraphicsPath()
+        Dim resultPath As GraphicsPath = Nothing
         PsTransPath(MxCadObj, ps, resultPath)
+        Using resultPath
         For tcount As Integer = 1 To ps.Count - 2
             Dim Gra As GraphicsBlock = Nothing
             Dim Gra1 As GraphicsBlock = Nothing
@@ -168,7 +169,7 @@ Partial Public Class MXCloseClass
                 End If
             End If
             PlyType = 10
-            Dim Fid1 As Long = CType(ps(3), UserPoint).fid
+            Dim Fid1 As Long = CType(ps(tcount + 2), UserPoint).fid
             If Fid1 = -1 Then
                 Gra1 = LayerObjectClass.ConstructGraphy(CType(ps.Item(tcount + 1), UserPoint).Pt, CType(ps.Item(tcount + 2), UserPoint).Pt)
             Else
@@ -214,13 +215,15 @@ Partial Public Class MXCloseClass
                 End If
             End If
         Next
+        End Using
     End Function
     ''' <summary>
     ''' ps carries six numbers: x and y of the start, corner and end points, in that order.
     ''' </summary>
     Function IsInt2(ps As Collection, Union As UnionBlock) As Boolean
-        Dim resultPath As GraphicsPath = New GraphicsPath()
+        Dim resultPath As GraphicsPath = Nothing
         UnionTransPath(Union, resultPath)
+        Using resultPath
         Dim Sp = New PointDouble(CDbl(ps.Item(1)), CDbl(ps.Item(2)))
         Dim Cp = New PointDouble(CDbl(ps.Item(3)), CDbl(ps.Item(4)))
         Dim Ep = New PointDouble(CDbl(ps.Item(5)), CDbl(ps.Item(6)))
@@ -249,14 +252,16 @@ Partial Public Class MXCloseClass
         Else
             Return False
         End If
+        End Using
     End Function
     ''' <summary>
     ''' Same test as the overload above, but the three points are the first three ordered points of
     ''' the union, which must have at least three.
     ''' </summary>
     Function IsInt2(Union As UnionBlock) As Boolean
-        Dim resultPath As GraphicsPath = New GraphicsPath()
+        Dim resultPath As GraphicsPath = Nothing
         UnionTransPath(Union, resultPath)
+        Using resultPath
         Dim Pts() As PointDouble = Nothing
         UnionTransOrderPs(Union, Pts)
         Dim Sp = Pts(0)
@@ -281,6 +286,7 @@ Partial Public Class MXCloseClass
         Else
             Return False
         End If
+        End Using
     End Function
     Private Function GetPlyByType(Type As Integer) As Integer
         Return 0
