@@ -288,7 +288,7 @@ Public Class MXGirderBreakClass
             sGra = MXCadDrawClass.MXCadDrawClass.GetGraphyByEntity(objT)
             If sGra Is Nothing Then Continue For
 
-            If TypeOf sGra Is MxDrawXLib.MxDrawArc Then
+            If TypeOf sGra Is ArcBlock Then
                 '获取要修剪的另一个参照弧段的圆心，半径，起点角，终点角
                 If IsArcParallel(rArcs.OriginPt, rArcs.Radius, rArcs.StartAngle, rArcs.EndAngle, GetOriginPtByMbr(sGra.DblMbr), GetRadiusByMbr(sGra.DblMbr)) Then
                     ArcParallel(rArcs.OriginPt, rArcs.Radius, rArcs.StartAngle, rArcs.EndAngle, sGra, objT.ObjectID)
@@ -405,8 +405,8 @@ Public Class MXGirderBreakClass
     End Sub
     Private Sub EditArcObj(ByVal fid As Long, ByVal StartAngle As Double, ByVal EndAngle As Double)
         Dim pobj As MxDrawXLib.MxDrawEntity = MxCadObj.EntityIdToEntity(fid)
-        CType(pobj, MxDrawXLib.MxDrawArc).StartAngle = StartAngle / 180
-        CType(pobj, MxDrawXLib.MxDrawArc).EndAngle = EndAngle / 180
+        CType(pobj, MxDrawXLib.MxDrawArc).StartAngle = StartAngle * Math.PI / 180
+        CType(pobj, MxDrawXLib.MxDrawArc).EndAngle = EndAngle * Math.PI / 180
     End Sub
     ''' <summary>
     ''' Replaces an existing arc with two arcs on the given centre and radius, drawn with the type
@@ -596,7 +596,7 @@ Public Class MXGirderBreakClass
                 ' Neither existing end lies on the new arc. The replacement pieces run from sa to
                 ' ta1 and from ta2 to Ea, where ta1 and ta2 are the new arc's start and end seen
                 ' from the existing centre.
-                If IsBreakArc(Orign, Radius, sa, Ea, EndP1) AndAlso IsBreakArc(Orign, Radius, sa, Ea, EndP1) Then
+                If IsBreakArc(Orign, Radius, sa, Ea, EndP1) AndAlso IsBreakArc(Orign, Radius, sa, Ea, BegP1) Then
                     Dim tmp1 As PointDouble = GetExtendPt(Orign, StartAngle, Radius)
                     Dim ta1 As Double = GetLineAngle(tmp1, ORig2)
                     Dim tmp2 As PointDouble = GetExtendPt(Orign, EndAngle, Radius)
@@ -1277,6 +1277,7 @@ Public Class MXGirderBreakClass
         For li = 0 To MediPs.Length - 1 Step 2
             GetArcLineIntersectPt(MediPs(li), MediPs(li + 1), rArcs.OriginPt, rArcs.Radius, rArcs.StartAngle, rArcs.EndAngle, newPs)
             If newPs Is Nothing OrElse newPs.Length = 0 Then Continue For
+            SortByDistanceDesc(MediPs(li), newPs)
             For i As Integer = 0 To newPs.Length - 1
                 Dim HadF, Con As Boolean
                 HadF = True
@@ -1329,6 +1330,7 @@ Public Class MXGirderBreakClass
         For li = 0 To MediPs.Length - 1 Step 2
             GetArcLineIntersectPt(MediPs(li), MediPs(li + 1), rArcs.OriginPt, rArcs.Radius, rArcs.StartAngle, rArcs.EndAngle, newPs)
             If newPs Is Nothing OrElse newPs.Length = 0 Then Continue For
+            SortByDistanceDesc(MediPs(li), newPs)
             For i As Integer = 0 To newPs.Length - 1
                 Dim HadF, Con As Boolean
                 HadF = True
@@ -1379,6 +1381,7 @@ Public Class MXGirderBreakClass
                 rArcs.OriginPt, rArcs.Radius, rArcs.StartAngle, rArcs.EndAngle, _
                 MidArcs(li).OriginPt, MidArcs(li).Radius, MidArcs(li).StartAngle, MidArcs(li).EndAngle, newPs)
             If newPs Is Nothing Then Continue For
+            SortBySweepDesc(MidArcs(li).OriginPt, MidArcs(li).StartAngle, newPs)
             Dim pts() As PointDouble = Nothing
             GetArcTowPs(MidArcs(li).OriginPt, MidArcs(li).Radius, MidArcs(li).StartAngle, MidArcs(li).EndAngle, pts)
             For n As Integer = 0 To newPs.Length - 1
@@ -1419,6 +1422,7 @@ Public Class MXGirderBreakClass
                 rArcs.OriginPt, rArcs.Radius, rArcs.StartAngle, rArcs.EndAngle, _
                 MidArcs(li).OriginPt, MidArcs(li).Radius, MidArcs(li).StartAngle, MidArcs(li).EndAngle, newPs)
             If newPs Is Nothing Then Continue For
+            SortBySweepDesc(MidArcs(li).OriginPt, MidArcs(li).StartAngle, newPs)
             Dim pts() As PointDouble = Nothing
             GetArcTowPs(MidArcs(li).OriginPt, MidArcs(li).Radius, MidArcs(li).StartAngle, MidArcs(li).EndAngle, pts)
             For n As Integer = 0 To newPs.Length - 1
@@ -2197,5 +2201,35 @@ Public Class MXGirderBreakClass
         Next
         Return False
     End Function
+
+    Private Function GetSweepAngle(ByVal pt As PointDouble, ByVal Orig As PointDouble, ByVal StartAngle As Double) As Double
+        Dim a As Double = (GetLineAngle(pt, Orig) - StartAngle) Mod 360
+        If a < 0 Then a += 360
+        Return a
+    End Function
+
+    Private Sub SortByDistanceDesc(ByVal Pt As PointDouble, ByVal Ps() As PointDouble)
+        For i As Integer = 0 To Ps.Length - 2
+            For j As Integer = i + 1 To Ps.Length - 1
+                If CalcDistance(Pt, Ps(j)) > CalcDistance(Pt, Ps(i)) Then
+                    Dim tp As PointDouble = Ps(i)
+                    Ps(i) = Ps(j)
+                    Ps(j) = tp
+                End If
+            Next
+        Next
+    End Sub
+
+    Private Sub SortBySweepDesc(ByVal Orig As PointDouble, ByVal StartAngle As Double, ByVal Ps() As PointDouble)
+        For i As Integer = 0 To Ps.Length - 2
+            For j As Integer = i + 1 To Ps.Length - 1
+                If GetSweepAngle(Ps(j), Orig, StartAngle) > GetSweepAngle(Ps(i), Orig, StartAngle) Then
+                    Dim tp As PointDouble = Ps(i)
+                    Ps(i) = Ps(j)
+                    Ps(j) = tp
+                End If
+            Next
+        Next
+    End Sub
 
 End Class
