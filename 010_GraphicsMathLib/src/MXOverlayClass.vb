@@ -36,7 +36,7 @@ Public Class MXOverlayClass
 		If path1 Is Nothing Then Exit Sub
 		Dim path2 As System.Drawing.Drawing2D.GraphicsPath = Nothing
 		LayerObjectClass.GraphyTransPath(Obj2, path2)
-		If path2 Is Nothing Then Exit Sub
+		If path2 Is Nothing Then path1.Dispose() : Exit Sub
 
 		Dim LineSegs1() As CadLib.PolyLineBlock = Nothing
 		Dim LineSegs2() As CadLib.PolyLineBlock = Nothing
@@ -105,7 +105,7 @@ Public Class MXOverlayClass
 						ReDim UnionObjs(0)
 						UnionObjs(0) = Uni
 					Else
-						Dim Lines(CType(Obj2, CadLib.PolyLineBlock).ps.Length - 1) As CadLib.PolyLineBlock
+						Dim Lines(CType(Obj2, CadLib.PolyLineBlock).ps.Length - 2) As CadLib.PolyLineBlock
 						For i As Integer = 0 To CType(Obj2, CadLib.PolyLineBlock).ps.Length - 2
 							Lines(i) = LayerObjectClass.ConstructGraphy(CType(Obj2, CadLib.PolyLineBlock).ps(i), CType(Obj2, CadLib.PolyLineBlock).ps(i + 1))
 						Next i
