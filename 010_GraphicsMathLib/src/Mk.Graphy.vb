@@ -696,6 +696,7 @@ Partial Public Class LayerObjectClass
 
 
         End If
+        re.DblMbr = Obj.DblMbr
         reObj = re
     End Sub
 
