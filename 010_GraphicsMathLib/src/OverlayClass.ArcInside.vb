@@ -215,14 +215,14 @@ Partial Public Class OverlayClass
                 Dim pps() As PointDouble = Nothing
                 ComponentMath.GetTowArcIntersectPt(ArcOrg, ArcRading, cent, rading, pps)
                 ' With fewer than two crossings, concentric arcs give a single full circle from 0
-                ' to 360 on this arc's radius, and any other pair gives no result. Either way the
-                ' sub ends here without walking the pieces.
+                ' to 360 on the smaller of the two radii, and any other pair gives no result.
+                ' Either way the sub ends here without walking the pieces.
                 If pps Is Nothing OrElse pps.Length < 2 Then
                     If ComponentMath.IsSamePoint(ArcOrg, cent) Then
                         If ArcObjs Is Nothing Then ReDim ArcObjs(0) Else ReDim Preserve ArcObjs(ArcObjs.Length)
                         Dim radingtmp As Double = 0
                         If ArcRading < rading Then radingtmp = ArcRading Else radingtmp = rading
-                        ArcObjs(ArcObjs.Length - 1) = LayerObjectClass.ConstructGraphy1(ArcOrg, ArcRading, 0, 360)
+                        ArcObjs(ArcObjs.Length - 1) = LayerObjectClass.ConstructGraphy1(ArcOrg, radingtmp, 0, 360)
                     End If
                     Exit Sub
                 End If

@@ -331,7 +331,7 @@ Partial Public Class OverlayClass
             Dim tPs() As PointDouble = Nothing
             GetTowArcIntersectPt(BasePt, Radius, oriPt1, Radius1, tPs)
             ' With fewer than two crossings, only a concentric pair gives a result: the whole
-            ' circle at this circle's radius. Circles with different centres give nothing.
+            ' circle at the smaller of the two radii. Circles with different centres give nothing.
             If tPs Is Nothing OrElse tPs.Length < 2 Then
                 '完全重叠，没有交点，是圆圈
                 If IsSamePoint(BasePt, oriPt1) Then
@@ -346,7 +346,7 @@ Partial Public Class OverlayClass
                     Else
                         minR = Radius1
                     End If
-                    ArcObjs(ArcObjs.Length - 1) = LayerObjectClass.ConstructGraphy(BasePt, Radius, 0, 360)
+                    ArcObjs(ArcObjs.Length - 1) = LayerObjectClass.ConstructGraphy(BasePt, minR, 0, 360)
                     Return
                 Else
                     Return
@@ -355,7 +355,7 @@ Partial Public Class OverlayClass
             For k As Integer = 0 To tPs.Length - 1
                 '获得          线段在弧上，                  交点在线段上，              交点在弧上，                 交点以前没有这个节点
                 If IsBreakArc(BasePt, Radius, startAng, endAng, tPs(k)) Then
-                    If IsBreakArc(oriPt1, Radius1, 360 - CType(obj1, ArcBlock).EndAng, 360 - CType(obj1, ArcBlock).StartAng, tPs(k)) = False Then
+                    If TypeOf obj1 Is ArcBlock AndAlso IsBreakArc(oriPt1, Radius1, 360 - CType(obj1, ArcBlock).EndAng, 360 - CType(obj1, ArcBlock).StartAng, tPs(k)) = False Then
                         Continue For
                     End If
                     If IsSamePoint(tPs(k), TopoPolyBase(0)) Or IsSamePoint(tPs(k), TopoPolyBase(1)) Then
