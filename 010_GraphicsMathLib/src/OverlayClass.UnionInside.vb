@@ -477,6 +477,9 @@ Partial Public Class OverlayClass
                 angs(angs.Length - 2) = ComponentMath.GetLineAngle(lines(i), ori)
                 angs(angs.Length - 1) = ComponentMath.GetLineAngle(lines(i + 1), ori)
             Next
+            ReDim Preserve angs(angs.Length + 1)
+            angs(angs.Length - 2) = ComponentMath.GetLineAngle(startPt, ori)
+            angs(angs.Length - 1) = ComponentMath.GetLineAngle(endPt, ori)
         End If
     End Sub
     ''' <summary>
