@@ -353,6 +353,7 @@ Partial Public Class OverlayClass
             If mbrpts Is Nothing Then Exit Sub
             Dim unionpts() As Double = Nothing
             UnionArc(mbrpts, ArcOrg, unionpts)
+            If unionpts Is Nothing Then Exit Sub
             For i = 0 To unionpts.Length - 1 Step 2
                 ' bpttypes and epttypes grow in step with ArcObjs, so index n of each refers to
                 ' the same new arc.
@@ -366,6 +367,12 @@ Partial Public Class OverlayClass
                     ReDim Preserve epttypes(epttypes.Length)
                 End If
                 ArcObjs(ArcObjs.Length - 1) = LayerObjectClass.ConstructGraphy(ArcOrg, ArcRading, unionpts(i), unionpts(i + 1))
+                Dim bept(1) As PointDouble
+                ArcObjs(ArcObjs.Length - 1).GetBegEndPoint(bept(0), bept(1))
+                For k = 0 To polypts.Length - 1
+                    If ComponentMath.IsSamePoint(polypts(k), bept(0)) Then bpttypes(bpttypes.Length - 1) = polypts(k).flag
+                    If ComponentMath.IsSamePoint(polypts(k), bept(1)) Then epttypes(epttypes.Length - 1) = polypts(k).flag
+                Next
             Next
         ElseIf TypeOf obj Is ArcBlock Then
             Exit Sub
@@ -438,24 +445,26 @@ Partial Public Class OverlayClass
                 objtmp = CType(obj, UnionBlock).data(i)
                 If TypeOf objtmp Is PolyLineBlock Then
                     Dim lns() = CType(objtmp, PolyLineBlock).ps
-                    If IsoverflagA = False Then
-                        If ComponentMath.IsOnSect(pt1, lns(0), lns(1)) Then
-                            IsoverflagA = True
-                            If IsoverflagA AndAlso IsoverflagB AndAlso IsoverflagM Then Return True
+                    For j = 0 To lns.Length - 2
+                        If IsoverflagA = False Then
+                            If ComponentMath.IsOnSect(pt1, lns(j), lns(j + 1)) Then
+                                IsoverflagA = True
+                                If IsoverflagA AndAlso IsoverflagB AndAlso IsoverflagM Then Return True
+                            End If
                         End If
-                    End If
-                    If IsoverflagB = False Then
-                        If ComponentMath.IsOnSect(pt2, lns(0), lns(1)) Then
-                            IsoverflagB = True
-                            If IsoverflagA AndAlso IsoverflagB AndAlso IsoverflagM Then Return True
+                        If IsoverflagB = False Then
+                            If ComponentMath.IsOnSect(pt2, lns(j), lns(j + 1)) Then
+                                IsoverflagB = True
+                                If IsoverflagA AndAlso IsoverflagB AndAlso IsoverflagM Then Return True
+                            End If
                         End If
-                    End If
-                    If IsoverflagM = False Then
-                        If ComponentMath.IsOnSect(midpt, lns(0), lns(1)) Then
-                            IsoverflagM = True
-                            If IsoverflagA AndAlso IsoverflagB AndAlso IsoverflagM Then Return True
+                        If IsoverflagM = False Then
+                            If ComponentMath.IsOnSect(midpt, lns(j), lns(j + 1)) Then
+                                IsoverflagM = True
+                                If IsoverflagA AndAlso IsoverflagB AndAlso IsoverflagM Then Return True
+                            End If
                         End If
-                    End If
+                    Next
                 Else
                     Dim cent As PointDouble = ComponentMath.GetOriginPtByMbr(objtmp.DblMbr)
                     Dim rading As Double = ComponentMath.GetRadiusByMbr(objtmp.DblMbr)

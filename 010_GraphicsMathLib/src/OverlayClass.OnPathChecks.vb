@@ -122,36 +122,37 @@ Partial Public Class OverlayClass
                 Dim lineFirstFlag As Boolean = False
                 Dim lineSecondFlag As Boolean = False
                 Dim lineThirdFlag As Boolean = False
-                ' For a polyline child only its first segment ps(0)-ps(1) is tested. Ps must hold
-                ' at least two points.
+                ' For a polyline child each of its segments is tested.
                 temObj = CType(CType(obj, UnionBlock).data(i), GraphicsBlock)
                 If TypeOf temObj Is PolyLineBlock Then
                     Dim ps As PointDouble() = CType(temObj, PolyLineBlock).Ps
-                    ''第一个点
-                    If lineFirstFlag = False Then
-                        If ComponentMath.IsOnSect(pt1, ps(0), ps(1)) = True Then
-                            lineFirstFlag = True
-                            If lineFirstFlag = True AndAlso lineSecondFlag = True AndAlso lineThirdFlag = True Then
-                                Return True
+                    For j = 0 To ps.Length - 2
+                        ''第一个点
+                        If lineFirstFlag = False Then
+                            If ComponentMath.IsOnSect(pt1, ps(j), ps(j + 1)) = True Then
+                                lineFirstFlag = True
+                                If lineFirstFlag = True AndAlso lineSecondFlag = True AndAlso lineThirdFlag = True Then
+                                    Return True
+                                End If
                             End If
                         End If
-                    End If
-                    If lineSecondFlag = False Then
-                        If ComponentMath.IsOnSect(pt2, ps(0), ps(1)) = True Then
-                            lineSecondFlag = True
-                            If lineFirstFlag = True AndAlso lineSecondFlag = True AndAlso lineThirdFlag = True Then
-                                Return True
+                        If lineSecondFlag = False Then
+                            If ComponentMath.IsOnSect(pt2, ps(j), ps(j + 1)) = True Then
+                                lineSecondFlag = True
+                                If lineFirstFlag = True AndAlso lineSecondFlag = True AndAlso lineThirdFlag = True Then
+                                    Return True
+                                End If
                             End If
                         End If
-                    End If
-                    If lineThirdFlag = False Then
-                        If ComponentMath.IsOnSect(pt3, ps(0), ps(1)) = True Then
-                            lineThirdFlag = True
-                            If lineFirstFlag = True AndAlso lineSecondFlag = True AndAlso lineThirdFlag = True Then
-                                Return True
+                        If lineThirdFlag = False Then
+                            If ComponentMath.IsOnSect(pt3, ps(j), ps(j + 1)) = True Then
+                                lineThirdFlag = True
+                                If lineFirstFlag = True AndAlso lineSecondFlag = True AndAlso lineThirdFlag = True Then
+                                    Return True
+                                End If
                             End If
                         End If
-                    End If
+                    Next
 
 
                 Else
@@ -292,38 +293,40 @@ Partial Public Class OverlayClass
             Dim j As Integer = 0
             Dim temObj As GraphicsBlock = Nothing
             ' The flags carry across children, so each point only has to lie on some child.
-            ' Polyline children are still tested on their first segment only.
+            ' Polyline children are tested on each of their segments.
             For i As Integer = 1 To CType(obj, UnionBlock).data.Count
 
 
                 temObj = CType(CType(obj, UnionBlock).data(i), GraphicsBlock)
                 If TypeOf temObj Is PolyLineBlock Then
                     Dim ps As PointDouble() = CType(temObj, PolyLineBlock).Ps
-                    ''第一个点
-                    If pt1Flag = False Then
-                        If ComponentMath.IsOnSect(pt1, ps(0), ps(1)) = True Then
-                            pt1Flag = True
-                            If pt1Flag = True AndAlso pt2Flag = True AndAlso pt3Flag = True Then
-                                Return True
+                    For j = 0 To ps.Length - 2
+                        ''第一个点
+                        If pt1Flag = False Then
+                            If ComponentMath.IsOnSect(pt1, ps(j), ps(j + 1)) = True Then
+                                pt1Flag = True
+                                If pt1Flag = True AndAlso pt2Flag = True AndAlso pt3Flag = True Then
+                                    Return True
+                                End If
                             End If
                         End If
-                    End If
-                    If pt2Flag = False Then
-                        If ComponentMath.IsOnSect(pt2, ps(0), ps(1)) = True Then
-                            pt2Flag = True
-                            If pt1Flag = True AndAlso pt2Flag = True AndAlso pt3Flag = True Then
-                                Return True
+                        If pt2Flag = False Then
+                            If ComponentMath.IsOnSect(pt2, ps(j), ps(j + 1)) = True Then
+                                pt2Flag = True
+                                If pt1Flag = True AndAlso pt2Flag = True AndAlso pt3Flag = True Then
+                                    Return True
+                                End If
                             End If
                         End If
-                    End If
-                    If pt3Flag = False Then
-                        If ComponentMath.IsOnSect(pt3, ps(0), ps(1)) = True Then
-                            pt3Flag = True
-                            If pt1Flag = True AndAlso pt2Flag = True AndAlso pt3Flag = True Then
-                                Return True
+                        If pt3Flag = False Then
+                            If ComponentMath.IsOnSect(pt3, ps(j), ps(j + 1)) = True Then
+                                pt3Flag = True
+                                If pt1Flag = True AndAlso pt2Flag = True AndAlso pt3Flag = True Then
+                                    Return True
+                                End If
                             End If
                         End If
-                    End If
+                    Next
 
                 Else
                     Dim cent As PointDouble = ComponentMath.GetOriginPtByMbr(temObj.DblMbr)
@@ -407,16 +410,18 @@ Partial Public Class OverlayClass
         ElseIf TypeOf obj Is UnionBlock Then
             Dim j As Integer = 0
             Dim temObj As GraphicsBlock = Nothing
-            ' The same child rules apply here: children are indexed from 1, only the first segment
-            ' of a polyline child is used, and every other child must be an ArcBlock.
+            ' The same child rules apply here: children are indexed from 1, each segment of a
+            ' polyline child is used, and every other child must be an ArcBlock.
             For i As Integer = 1 To CType(obj, UnionBlock).data.Count
                 temObj = CType(obj, UnionBlock).data(i)
                 If TypeOf temObj Is PolyLineBlock Then
                     Dim ps As PointDouble() = CType(temObj, PolyLineBlock).Ps
-                    ''第一个点
-                    If ComponentMath.IsOnSect(pt, ps(0), ps(1)) = True Then
-                        Return True
-                    End If
+                    For j = 0 To ps.Length - 2
+                        ''第一个点
+                        If ComponentMath.IsOnSect(pt, ps(j), ps(j + 1)) = True Then
+                            Return True
+                        End If
+                    Next
                 Else
                     Dim cent As PointDouble = ComponentMath.GetOriginPtByMbr(temObj.DblMbr)
                     Dim r As Double = ComponentMath.GetRadiusByMbr(temObj.DblMbr)
@@ -505,16 +510,18 @@ Partial Public Class OverlayClass
                     temObj = CType(obj, UnionBlock).data(i)
                     If TypeOf temObj Is PolyLineBlock Then
                         Dim ps As PointDouble() = CType(temObj, PolyLineBlock).Ps
-                        ''第一个点
-                        If ComponentMath.IsOnSect(pt1, ps(0), ps(1)) = True Then
-                            ''第二个点
-                            If ComponentMath.IsOnSect(pt2, ps(0), ps(1)) = True Then
-                                IsOnObjPath = True
+                        For j = 0 To ps.Length - 2
+                            ''第一个点
+                            If ComponentMath.IsOnSect(pt1, ps(j), ps(j + 1)) = True Then
+                                ''第二个点
+                                If ComponentMath.IsOnSect(pt2, ps(j), ps(j + 1)) = True Then
+                                    IsOnObjPath = True
 
-                                Exit For
+                                    Exit For
+                                End If
+
                             End If
-
-                        End If
+                        Next
                     Else
                         Dim cent As PointDouble = ComponentMath.GetOriginPtByMbr(temObj.DblMbr)
                         Dim r As Double = ComponentMath.GetRadiusByMbr(temObj.DblMbr)
