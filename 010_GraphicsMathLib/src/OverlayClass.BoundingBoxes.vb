@@ -675,10 +675,10 @@ Partial Public Class OverlayClass
                         oSAng = 360.0# - (CType(objs(j), ArcBlock)).EndAng
                         Dim oEAng As Double
                         oEAng = 360.0# - (CType(objs(j), ArcBlock)).StartAng
-                        ' Both arcs are passed with the source's center and radius, so only the
-                        ' angular ranges decide coverage. The first covering obj ends the search.
+                        ' Each arc is passed with its own center and radius taken from its DblMbr.
+                        ' The first covering obj ends the search.
                         If ComponentMath.IsArcOnArc(curCenter, curR, curSAng, curEAng, _
-                                                    curCenter, curR, oSAng, oEAng) Then
+                                                    ComponentMath.GetOriginPtByMbr(objs(j).DblMbr), ComponentMath.GetRadiusByMbr(objs(j).DblMbr), oSAng, oEAng) Then
                             isCovert = True
                             Exit For
                         End If
