@@ -161,7 +161,10 @@ Partial Public Class OverlayClass
         If GraphP1 Is Nothing Then Exit Sub
         Dim GraphP2 As GraphicsPath = Nothing
         LayerObjectClass.GraphyTransPath(Obj2, GraphP2)
-        If GraphP2 Is Nothing Then Exit Sub
+        If GraphP2 Is Nothing Then
+            GraphP1.Dispose()
+            Exit Sub
+        End If
 
         Dim lineObjs() As PolyLineBlock = Nothing
         Dim lineObjs1() As PolyLineBlock = Nothing
@@ -238,7 +241,7 @@ Partial Public Class OverlayClass
                         ReDim UnionObjs(0)
                         UnionObjs(0) = obj
                     Else
-                        Dim polyObjs(CType(Obj2, PolyLineBlock).ps.Length - 1) As PolyLineBlock
+                        Dim polyObjs(CType(Obj2, PolyLineBlock).ps.Length - 2) As PolyLineBlock
                         Dim obj As UnionBlock
                         For i As Integer = 0 To CType(Obj2, PolyLineBlock).ps.Length - 2
                             polyObjs(i) = LayerObjectClass.ConstructGraphy(CType(Obj2, PolyLineBlock).ps(i), CType(Obj2, PolyLineBlock).ps(i + 1))
@@ -457,8 +460,8 @@ Partial Public Class OverlayClass
                             arcPt(arcPt.Length - 1) = int_Pts(m)
                         Next
                     End If
-                    OrderArc(arcPt, arcObjs(l))
                 Next
+                OrderArc(arcPt, arcObjs(l))
                 For j As Integer = 0 To arcPt.Length - 2
                     ' Each consecutive pair of ordered points becomes one arc piece with the same
                     ' centre and radius.
