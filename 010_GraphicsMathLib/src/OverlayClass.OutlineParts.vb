@@ -380,8 +380,8 @@ Partial Public Class OverlayClass
                     ReDim Preserve epttypes(epttypes.Length)
                 End If
                 Objs(Objs.Length - 1) = Arcs1(j)
-                bpttypes(bpttypes.Length - 1) = btypes(j)
-                epttypes(epttypes.Length - 1) = etypes(j)
+                bpttypes(bpttypes.Length - 1) = bptts(j)
+                epttypes(epttypes.Length - 1) = eptts(j)
             Next
         End If
     End Sub
