@@ -135,16 +135,17 @@ Partial Public Class OverlayClass
                 Else
                     Continue For
                 End If
-                If i > Objs.Length - 1 Then
-                    If objsTemp Is Nothing Then
-                        ReDim objsTemp(0)
-                    Else
-                        ReDim Preserve objsTemp(objsTemp.Length)
-                    End If
-                    objsTemp(objsTemp.Length - 1) = obj1
-                End If
             Next
+            If i > Objs.Length - 1 Then
+                If objsTemp Is Nothing Then
+                    ReDim objsTemp(0)
+                Else
+                    ReDim Preserve objsTemp(objsTemp.Length)
+                End If
+                objsTemp(objsTemp.Length - 1) = obj1
+            End If
         Next
+        Objs = objsTemp
         Return
     End Sub
 
