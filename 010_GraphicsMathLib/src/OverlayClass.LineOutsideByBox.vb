@@ -229,7 +229,7 @@ Partial Public Class OverlayClass
 
                     Dim tmppts() As PointDouble = Nothing
                     ComponentMath.GetArcLineIntersectPt(tmppls1(i), tmppls1(i + 1), Pto, Ro, startAng, endAng, tmppts)
-                    If tmppts Is Nothing OrElse tmppts.Length < 2 Then Continue For
+                    If tmppts IsNot Nothing AndAlso tmppts.Length >= 2 Then
 
                     For k As Integer = 0 To tmppts.Length - 1
                         ' A point is added only when it lies on both the arc span and the segment.
@@ -244,6 +244,7 @@ Partial Public Class OverlayClass
                             End If
                         End If
                     Next
+                    End If
                 End If
 
                 OrderLine(pt1, tmppls1(i), tmppls1(i + 1))
