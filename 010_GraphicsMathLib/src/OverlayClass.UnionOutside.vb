@@ -733,10 +733,10 @@ Partial Public Class OverlayClass
                     Dim obj1_SPt, obj1_EPt As New PointDouble
 
                     Dim obj_SAng, obj_EAng As Double
-                    obj_SAng = 360 - DirectCast(obj1, ArcBlock).EndAng
-                    obj_EAng = 360 - DirectCast(obj1, ArcBlock).StartAng
-                    obj1_SPt = ComponentMath.GetExtendPt(obj1_MidPt, obj_SAng, obj1_R)
-                    obj1_EPt = ComponentMath.GetExtendPt(obj1_MidPt, obj_EAng, obj1_R)
+                    obj_SAng = 360 - DirectCast(obj, ArcBlock).EndAng
+                    obj_EAng = 360 - DirectCast(obj, ArcBlock).StartAng
+                    obj1_SPt = ComponentMath.GetExtendPt(obj1_MidPt, obj1_SAng, obj1_R)
+                    obj1_EPt = ComponentMath.GetExtendPt(obj1_MidPt, obj1_EAng, obj1_R)
                     ReDim Ps(1)
                     ' Ps starts with obj1's two ends; the new arcs are pieces of obj1.
                     Ps(0) = obj1_SPt
@@ -746,12 +746,12 @@ Partial Public Class OverlayClass
                         Continue For
                     End If
 
-                    ' Same-centre arcs give no circle crossings, so obj1's end points are tested
+                    ' Same-centre arcs give no circle crossings, so obj's end points are tested
                     ' against both sweeps instead.
                     If ComponentMath.IsArcParallel(obj_MidPt, obj_R, obj_SAng, obj_EAng, obj1_MidPt, obj1_R, 2) = True Then
                         '处理的是同心弧
                         Dim arcPts(1) As PointDouble
-                        obj1.GetBegEndPoint(arcPts(0), arcPts(1))
+                        obj.GetBegEndPoint(arcPts(0), arcPts(1))
 
                         Dim j0 As Integer
                         For j0 = 0 To arcPts.Length - 1

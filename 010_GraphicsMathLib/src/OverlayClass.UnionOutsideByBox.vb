@@ -601,10 +601,10 @@ Partial Public Class OverlayClass
 
                         If IntersPts Is Nothing Then Continue For
                         ' As in the group branch, when IsArcParallel holds the break points are
-                        ' SelObj's own end points rather than computed crossings.
+                        ' obj's own end points rather than computed crossings.
                         If ComponentMath.IsArcParallel(CenterObj, tempRadiousObj, 360 - CType(obj, ArcBlock).EndAng, 360 - CType(obj, ArcBlock).StartAng, CenterSelObj, tempRadiousSelObj, 2) = True Then
                             Dim Pts() As PointDouble = New PointDouble(1) {}
-                            SelObj.GetBegEndPoint(Pts(0), Pts(1))
+                            obj.GetBegEndPoint(Pts(0), Pts(1))
                             For R = 0 To Pts.Length - 1
                                 If ComponentMath.IsBreakArc(CenterObj, tempRadiousObj, 360 - CType(obj, ArcBlock).EndAng, 360 - CType(obj, ArcBlock).StartAng, Pts(R)) = True Then
                                     If ComponentMath.IsBreakArc(CenterSelObj, tempRadiousSelObj, tempSA, tempEA, Pts(R)) Then
