@@ -377,7 +377,9 @@ Partial Public Class OverlayClass
             Else
                 Dim TempPts() As PointDouble = Nothing
                 ComponentMath.GetTowArcIntersectPt(OriginPt, r, ArcCenter, rr, TempPts)
-                If TempPts Is Nothing OrElse TempPts.Length < 2 Then Exit Sub
+                ' With fewer than two circle crossings, nothing splits the arc, and the visibility
+                ' test below decides between dropping it and returning it whole.
+                If TempPts Is Nothing OrElse TempPts.Length < 2 Then TempPts = New PointDouble() {}
                 For j = 0 To TempPts.Length - 1
                     If IsBreakArc(OriginPt, r, ArcStartAng, ArcEndAng, TempPts(j)) Then
                         If IsBreakArc(ArcCenter, rr, 360 - CType(obj, ArcBlock).EndAng, 360 - CType(obj, ArcBlock).StartAng, TempPts(j)) Then
