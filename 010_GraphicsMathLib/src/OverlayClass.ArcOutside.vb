@@ -332,9 +332,15 @@ Partial Public Class OverlayClass
                 '非平行两个圆的交点
                 Dim tmpArray() As PointDouble = Nothing
                 Call ComponentMath.GetTowArcIntersectPt(OriginPt, dblRadiu, RoundOriginPt, RoundRadiu, tmpArray)
-                ' With fewer than two circle intersections, the caller receives Nothing.
-                If tmpArray Is Nothing Then Exit Sub
-                If tmpArray.Length < 2 Then Exit Sub
+                ' With fewer than two circle intersections nothing splits the arc, so, as in the
+                ' union case, bpt decides between Nothing and the input arc itself.
+                If tmpArray Is Nothing OrElse tmpArray.Length < 2 Then
+                    If LayerObjectClass.IsVisible(obj, bpt) = False Then
+                        ReDim ArcObjs(0)
+                        ArcObjs(0) = ArcObj
+                    End If
+                    Exit Sub
+                End If
                 For i As Integer = 0 To tmpArray.Length - 1
                     If ComponentMath.IsBreakArc(OriginPt, dblRadiu, dblStartAng, dblEndAng, tmpArray(i)) Then
                         Dim dblstart As Double = 360 - CType(obj, ArcBlock).EndAng
