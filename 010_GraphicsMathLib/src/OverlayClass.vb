@@ -31,6 +31,7 @@ Partial Public Class OverlayClass
         Dim otherPt As PointDouble = Nothing
         Dim TempSource As New GraphicsBlockDataClass
         Dim tmpCol As New Collection, PsCol As Collection
+        Dim addedCol As New Collection
 
         Dim Parts() As PointDouble = Nothing
         Dim i As Integer, j As Integer, PartsUnion() As PointLong = Nothing
@@ -53,11 +54,16 @@ Partial Public Class OverlayClass
                     ' starts with both points.
                     If tmpCol.Contains(CInt(Parts(i).Y).ToString) Then
                         PsCol = tmpCol(CInt(Parts(i).Y).ToString)
-                        PsCol.Add(Parts(j))
+                        If Not addedCol.Contains(CInt(Parts(i).Y).ToString & "|" & j.ToString) Then
+                            PsCol.Add(Parts(j))
+                            addedCol.Add(j, CInt(Parts(i).Y).ToString & "|" & j.ToString)
+                        End If
                     Else
                         PsCol.Add(Parts(i))
                         PsCol.Add(Parts(j))
                         tmpCol.Add(PsCol, CInt(Parts(i).Y).ToString)
+                        addedCol.Add(i, CInt(Parts(i).Y).ToString & "|" & i.ToString)
+                        addedCol.Add(j, CInt(Parts(i).Y).ToString & "|" & j.ToString)
                     End If
                 End If
             Next j
@@ -215,6 +221,7 @@ Partial Public Class OverlayClass
                 End If
             Next j
         Else
+            If Areapath IsNot Nothing Then Areapath.Dispose()
             Exit Sub
         End If
         Dim clsPolygonClose As New CloseClassNew
@@ -236,6 +243,7 @@ Partial Public Class OverlayClass
         End If
         clsPolygonClose = Nothing
         TempSource = Nothing
+        If Areapath IsNot Nothing Then Areapath.Dispose()
     End Sub
     ''' <summary>
     ''' Same splitting as the overload above, with two differences. Each crossing piece is kept only
@@ -427,6 +435,7 @@ Partial Public Class OverlayClass
                 End If
             Next j
         Else
+            If Areapath IsNot Nothing Then Areapath.Dispose()
             Exit Sub
         End If
         Dim clsPolygonClose As New CloseClassNew
@@ -448,6 +457,7 @@ Partial Public Class OverlayClass
         End If
         clsPolygonClose = Nothing
         TempSource = Nothing
+        If Areapath IsNot Nothing Then Areapath.Dispose()
     End Sub
     ''' <summary>
     ''' Returns True when one shape fully contains the other, or when GetOverLineArc returns any
