@@ -207,7 +207,7 @@ Public Class SameGraphyClass
                 Dim rad As Double = 0
                 ptTmpcenter = ComponentMath.GetOriginPtByMbr(tmpObj.DblMbr)
                 rad = ComponentMath.GetRadiusByMbr(tmpObj.DblMbr)
-                If ComponentMath.IsPtDblNothing(ptTmpcenter) Then
+                If index = 1 Then
                     ptcenter = ptTmpcenter
                     radius = rad
                 Else
@@ -1835,9 +1835,9 @@ Public Class SameGraphyClass
         Dim tmpMirrorobj As GraphicsBlock = Nothing
         Dim pt2 = ComponentMath.GetExtendPt(NewPt, jxangle, 100)
         If TypeOf obj Is PolyLineBlock Then
-            ' ps is the polyline's own array, and arrays are reference types, so the input
-            ' polyline's points are overwritten with the mirrored ones.
-            Dim ps() = CType(obj, PolyLineBlock).ps
+            ' ps is a copy of the polyline's array, so the input polyline's points are left as
+            ' they were.
+            Dim ps() = CType(CType(obj, PolyLineBlock).ps.Clone(), PointDouble())
             For index = 0 To ps.Length - 1
                 ps(index) = ComponentMath.GetJXPt(NewPt, pt2, ps(index))
             Next
