@@ -177,11 +177,11 @@ Public Class DrawingOverlayFrm
         listDrawingOverlayData_7.AddRange(listDrawingOverlayData_7_P)
         ' Header rows carry the count of their category, e.g. 3 regions give "…3个图纸区域". They hold
         ' no region, which TreeList_NodeChanged relies on.
-        listDrawingOverlayData_7.Add(New DrawingOverlayData(-2, -1, "渲染" & listDrawingOverlayData_7_B.Count & "个图纸区域"))
-        listDrawingOverlayData_7.Add(New DrawingOverlayData(-3, -1, "梁" & listDrawingOverlayData_7_S.Count & "个图纸区域"))
-        listDrawingOverlayData_7.Add(New DrawingOverlayData(-4, -1, "柱" & listDrawingOverlayData_7_Z.Count & "个图纸区域"))
-        listDrawingOverlayData_7.Add(New DrawingOverlayData(-5, -1, "墙" & listDrawingOverlayData_7_L.Count & "个图纸区域"))
-        listDrawingOverlayData_7.Add(New DrawingOverlayData(-6, -1, "DWG" & listDrawingOverlayData_7_A.Count & "个图纸区域"))
+        listDrawingOverlayData_7.Add(New DrawingOverlayData(-2, -1, "梁" & listDrawingOverlayData_7_B.Count & "个图纸区域"))
+        listDrawingOverlayData_7.Add(New DrawingOverlayData(-3, -1, "柱" & listDrawingOverlayData_7_S.Count & "个图纸区域"))
+        listDrawingOverlayData_7.Add(New DrawingOverlayData(-4, -1, "墙" & listDrawingOverlayData_7_Z.Count & "个图纸区域"))
+        listDrawingOverlayData_7.Add(New DrawingOverlayData(-5, -1, "DWG" & listDrawingOverlayData_7_L.Count & "个图纸区域"))
+        listDrawingOverlayData_7.Add(New DrawingOverlayData(-6, -1, "渲染" & listDrawingOverlayData_7_A.Count & "个图纸区域"))
         listDrawingOverlayData_7.Add(New DrawingOverlayData(-7, -1, "截面" & listDrawingOverlayData_7_M.Count & "个图纸区域"))
         listDrawingOverlayData_7.Add(New DrawingOverlayData(-8, -1, "截图" & listDrawingOverlayData_7_D.Count & "个图纸区域"))
         listDrawingOverlayData_7.Add(New DrawingOverlayData(-9, -1, "図面" & listDrawingOverlayData_7_P.Count & "个图纸区域"))
@@ -213,8 +213,8 @@ Public Class DrawingOverlayFrm
                     Return -1
                 End If
 
-                Dim xResultString = System.Text.RegularExpressions.Regex.Match(xFloor.NumDisplay, "(%%)?(\d+)([\~\-＋\+～\',\/]\d+){0,1}[Y]\.)")
-                Dim yResultString = System.Text.RegularExpressions.Regex.Match(yFloor.NumDisplay, "(%%)?(\d+)([\~\-＋\+～\',\/]\d+){0,1}[Y]\.)")
+                Dim xResultString = System.Text.RegularExpressions.Regex.Match(xFloor.NumDisplay, "(%%)?(\d+)([\~\-＋\+～\',\/](\d+)){0,1}[Y]\.")
+                Dim yResultString = System.Text.RegularExpressions.Regex.Match(yFloor.NumDisplay, "(%%)?(\d+)([\~\-＋\+～\',\/](\d+)){0,1}[Y]\.")
                 If Not xResultString.Success AndAlso Not yResultString.Success Then
                     ' Both plain numbers are compared as integers, so "3" sorts before "12", the
                     ' reverse of a string compare.
@@ -228,12 +228,12 @@ Public Class DrawingOverlayFrm
                         End If
                     Else
                         If Not IsNumeric(xFloor.NumDisplay) AndAlso IsNumeric(yFloor.NumDisplay) Then
-                            Return 0
+                            Return -1
                         Else
                             If IsNumeric(xFloor.NumDisplay) Then
                                 Return 1
                             Else
-                                Return -1
+                                Return 0
                             End If
                         End If
                     End If
@@ -246,8 +246,8 @@ Public Class DrawingOverlayFrm
                     ElseIf xNum < yNum Then
                         Return -1
                     Else
-                        Dim xNum2 = CInt(xResultString.Groups("4").Value)
-                        Dim yNum2 = CInt(yResultString.Groups("4").Value)
+                        Dim xNum2 = CInt(Val(xResultString.Groups("4").Value))
+                        Dim yNum2 = CInt(Val(yResultString.Groups("4").Value))
                         If xNum2 > yNum2 Then
                             Return 1
                         ElseIf xNum2 < yNum2 Then
