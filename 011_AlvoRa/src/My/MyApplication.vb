@@ -51,6 +51,7 @@ Namespace My
                     Return
                 End If
             Catch ex As Exception
+                LoadingProgress.Close()
                 MsgBox("", MsgBoxStyle.OkOnly, "")
                 e.Cancel = True
                 Return
