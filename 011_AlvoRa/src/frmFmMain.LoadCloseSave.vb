@@ -249,9 +249,12 @@ Partial Public Class frmFmMain
         CxDrawingManageDb.GetCxDrawingManageDb.deleteLineCoor()
         If ProjectSave.Save Then
             If CxFmRevitLib.Init.IsNewWork Then
-                ' Cancelling the file dialog returns here, skipping the redraw and the history
-                ' backup below.
-                If Not SaveWork() Then Exit Sub
+                ' Cancelling the file dialog draws the line coordinates again and returns here,
+                ' skipping the history backup below.
+                If Not SaveWork() Then
+                    CxDrawingManageDb.GetCxDrawingManageDb.drawingLineCoor()
+                    Exit Sub
+                End If
             End If
 
             m_App.UiM.GuidanceTool.SetInfo(DicKey(""))
@@ -262,7 +265,10 @@ Partial Public Class frmFmMain
 
     Private Sub barBtnSaveAs_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles barBtnSaveAs.ItemClick
         CxDrawingManageDb.GetCxDrawingManageDb.deleteLineCoor()
-        If Not SaveWork() Then Exit Sub
+        If Not SaveWork() Then
+            CxDrawingManageDb.GetCxDrawingManageDb.drawingLineCoor()
+            Exit Sub
+        End If
         Me.Text = m_App.DbM.ProjectSrcPath
         CxDrawingManageDb.GetCxDrawingManageDb.drawingLineCoor()
 

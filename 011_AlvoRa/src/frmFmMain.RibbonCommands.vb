@@ -205,9 +205,12 @@ Partial Public Class frmFmMain
         CxDrawingManage.CxDrawingManageDb.GetCxDrawingManageDb.deleteLineCoor()
         If CxFmRevitLib.ProjectSave.Save = True Then
             If CxFmRevitLib.Init.IsNewWork = True Then
-                ' If SaveWork returns False, the method exits here, so drawingLineCoor and
-                ' BakHistoryProject below do not run.
-                If SaveWork() = False Then Exit Sub
+                ' If SaveWork returns False, the line coordinates are drawn again and the method
+                ' exits here, so BakHistoryProject below does not run.
+                If SaveWork() = False Then
+                    CxDrawingManage.CxDrawingManageDb.GetCxDrawingManageDb.drawingLineCoor()
+                    Exit Sub
+                End If
             End If
             m_App.UiM.GuidanceTool.SetInfo("数据库文件已成功保存")
         End If
@@ -219,9 +222,12 @@ Partial Public Class frmFmMain
     '打开项目文件
     Private Sub BarButtonItem10_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem10.ItemClick
         CxDrawingManage.CxDrawingManageDb.GetCxDrawingManageDb.deleteLineCoor()
-        ' If SaveWork returns False, the title is not updated and the line coordinates are not
+        ' If SaveWork returns False, the title is not updated; the line coordinates are still
         ' drawn again.
-        If Not SaveWork() Then Exit Sub
+        If Not SaveWork() Then
+            CxDrawingManage.CxDrawingManageDb.GetCxDrawingManageDb.drawingLineCoor()
+            Exit Sub
+        End If
         Me.Text = m_App.DbM.ProjectSrcPath
         CxDrawingManage.CxDrawingManageDb.GetCxDrawingManageDb.drawingLineCoor()
     End Sub
