@@ -204,7 +204,8 @@ Partial Public Class frmFmMain
 
         ''' <summary>
         ''' The project source folder is created only so the dialog can open there. It is deleted
-        ''' again if the user cancels or picks another folder. Returns Nothing on cancel.
+        ''' again, while still empty, if the user cancels or picks another folder. Returns Nothing on
+        ''' cancel.
         ''' </summary>
         Private Function GetShowDialogPath() As String
 
@@ -219,12 +220,12 @@ Partial Public Class frmFmMain
 
             If ShowDialog.ShowDialog() = DialogResult.OK Then
                 Dim path As String = ShowDialog.SelectedPath
-                If isCreate = True AndAlso path <> savepath Then
+                If isCreate = True AndAlso path <> savepath AndAlso Directory.GetFileSystemEntries(savepath).Length = 0 Then
                     Directory.Delete(savepath)
                 End If
                 Return path
             Else
-                If isCreate = True Then
+                If isCreate = True AndAlso Directory.GetFileSystemEntries(savepath).Length = 0 Then
                     Directory.Delete(savepath)
                 End If
                 Return Nothing
