@@ -170,7 +170,7 @@ Public Class MXCadDrawClass
                 tObj = tUnionObj.data.Item(i)
                 If TypeOf tObj Is CadLib.PolyLineBlock Then
                     Call DrawLine(CType(tObj, CadLib.PolyLineBlock).ps(0), CType(tObj, CadLib.PolyLineBlock).ps(1), type)
-                Else
+                ElseIf TypeOf tObj Is CadLib.ArcBlock Then
                     Dim tempt As CadLib.PointDouble
                     tempt = GetOriginPtByMbr(tObj.DblMbr)
                     Dim tempRadiu As Double
@@ -286,8 +286,8 @@ Public Class MXCadDrawClass
     End Sub
 
     ''' <summary>
-    ''' Each element is drawn with type 0. Any element that is not a PolyLineBlock is read as an
-    ''' ArcBlock.
+    ''' Each element is drawn with type 0. Only PolyLineBlock and ArcBlock elements are drawn;
+    ''' other elements are skipped.
     ''' </summary>
     Public Sub DrawObj(ByVal reCadObj As CadLib.CadCore, ByVal refno As Integer, ByVal Objs() As CadLib.GraphicsBlock)
         If Objs Is Nothing Then
@@ -298,7 +298,7 @@ Public Class MXCadDrawClass
             If TypeOf Objs(i) Is CadLib.PolyLineBlock Then
                 Dim tempLine As CadLib.PolyLineBlock = Objs(i)
                 Call DrawLine(tempLine.ps(0), tempLine.ps(1), 0)
-            Else
+            ElseIf TypeOf Objs(i) Is CadLib.ArcBlock Then
                 Dim tempArc As CadLib.ArcBlock = Objs(i)
                 Dim tempt, tempt1 As CadLib.PointDouble
                 tempt1 = GetOriginPtByMbr(tempArc.DblMbr)
@@ -581,7 +581,7 @@ Public Class MXCadDrawClass
             If pl.GetBulgeAt(i) <> 0 Then
                 Return False
             End If
-            If Not IsPtOnLine(startpt, endpt, pl.GetPointAt(i)) Then
+            If Not IsPtOnLine(pl.GetPointAt(i), startpt, endpt) Then
                 Return False
             End If
         Next
