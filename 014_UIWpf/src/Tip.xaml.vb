@@ -8,6 +8,7 @@ Public Class Tip
 
     Public Sub New()
         InitializeComponent()
+        WindowStartupLocation = WindowStartupLocation.CenterScreen
     End Sub
     Public Sub Init(ByVal pTipStr As String, ByVal isNeedVisible As Boolean)
         tbReason.Text = pTipStr
