@@ -223,7 +223,7 @@ Public NotInheritable Class ArcBlock
 		' centre second.
 		Dim Angle As Integer = MathClass.GetLineAngle(x, y, CInt((DblMbr.XMin + DblMbr.XMax) / 2), CInt((DblMbr.YMin + DblMbr.YMax) / 2))
 		If Me.StartAng < Me.EndAng Then
-			If Angle >= Me.StartAng AndAlso Angle <= Me.EndAng Then
+			If (Angle >= Me.StartAng AndAlso Angle <= Me.EndAng) OrElse (Angle - 360 >= Me.StartAng AndAlso Angle - 360 <= Me.EndAng) Then
 				Return True
 			End If
 		Else
