@@ -327,6 +327,11 @@ Public Class CadCore
         RemoveHandler PanelDraw.Validating, AddressOf Validating
 
         PanelDraw = panelObj
+        If Not (g Is Nothing) Then
+            g.g.Dispose()
+            g.g = Nothing
+            g.g = Graphics.FromHwnd(PanelDraw.Handle)
+        End If
         ' FormHandle is updated before Resize, the same order as in Map_Resize.
         CoreObj.FormHandle = PanelDraw.Handle
         GraphyWidth = PanelDraw.Width
@@ -743,7 +748,7 @@ Public Class CadCore
         ' In Sketch mode the first traced point is remembered. No left or right click event is
         ' raised in this branch.
         If CoreObj.Tool = ToolInfo.DefTool AndAlso CoreObj.MouseFunc = MouseAction.Sketch Then
-            If TraceSrc IsNot Nothing Then
+            If TraceSrc IsNot Nothing AndAlso TraceSrc.Length > 0 Then
                 firstSrcPos = TraceSrc(0)
                 firstOriPos = TraceOri(0)
                 firstRealPos = TraceReal(0)
@@ -763,7 +768,7 @@ Public Class CadCore
                 ' After the trace is refreshed, the last point is dropped for ObjectBreak. For
                 ' ObjectSplit it is dropped only when one trace point existed before the
                 ' click. For example, 5 points become 4.
-                If (CoreObj.Tool = ToolInfo.ObjectSplit AndAlso Step1Num = 1) OrElse CoreObj.Tool = ToolInfo.ObjectBreak Then
+                If ((CoreObj.Tool = ToolInfo.ObjectSplit AndAlso Step1Num = 1) OrElse CoreObj.Tool = ToolInfo.ObjectBreak) AndAlso TraceSrc.Length > 0 Then
                     ReDim Preserve TraceSrc(TraceSrc.Length - 2)
                     ReDim Preserve TraceOri(TraceOri.Length - 2)
                     ReDim Preserve TraceReal(TraceReal.Length - 2)
@@ -1351,6 +1356,7 @@ Public Class CadCore
             End If
             CoreObj.AddObj(obj.ObjCode, fno, rec.fid, rec.caption, rec.type, rec.status, obj.PenCode, obj.PatternCode, vals)
             RaiseEvent ComponentGJChange(fno, rec.fid)
+            Return True
         Finally
             System.Threading.Monitor.Exit(lockObj)
         End Try
@@ -1411,6 +1417,7 @@ Public Class CadCore
             CoreObj.EditObj(obj.ObjCode, fno, rec.fid, EditType.PenCode, rec.caption, rec.type, rec.status, vals, -1, -1)
             RaiseEvent ComponentGJDelete(fno, fid)
             RaiseEvent ComponentGJChange(fno, fid)
+            Return True
 
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -1432,6 +1439,7 @@ Public Class CadCore
             CoreObj.EditObj(obj.ObjCode, fno, rec.fid, EditType.PenCode, rec.caption, rec.type, rec.status, vals, obj.PenCode, obj.PatternCode)
             RaiseEvent ComponentGJDelete(fno, fid)
             RaiseEvent ComponentGJChange(fno, fid)
+            Return True
 
         Finally
             System.Threading.Monitor.Exit(lockObj)
