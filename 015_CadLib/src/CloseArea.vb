@@ -254,13 +254,21 @@ Public Class CloseArea
 
                 ResultPT.Clear()
                 ResultPT.Add(BeginLine.key, BeginLine.key.X & "," & BeginLine.key.Y)
-                ResultPT.Add(BeginPoint.ToPoint, BeginPoint.ToPoint.X & "," & BeginPoint.ToPoint.Y)
+                If ResultPT.Contains(BeginPoint.ToPoint.X & "," & BeginPoint.ToPoint.Y) Then
+                    ResultPT.Add(BeginPoint.ToPoint)
+                Else
+                    ResultPT.Add(BeginPoint.ToPoint, BeginPoint.ToPoint.X & "," & BeginPoint.ToPoint.Y)
+                End If
                 GetOneArea(AllPS, AllCloseArea, ResultPT, BeginPoint, True)
 
                 BeginPoint = cpt
                 ResultPT.Clear()
                 ResultPT.Add(BeginLine.key, BeginLine.key.X & "," & BeginLine.key.Y)
-                ResultPT.Add(BeginPoint.ToPoint, BeginPoint.ToPoint.X & "," & BeginPoint.ToPoint.Y)
+                If ResultPT.Contains(BeginPoint.ToPoint.X & "," & BeginPoint.ToPoint.Y) Then
+                    ResultPT.Add(BeginPoint.ToPoint)
+                Else
+                    ResultPT.Add(BeginPoint.ToPoint, BeginPoint.ToPoint.X & "," & BeginPoint.ToPoint.Y)
+                End If
                 GetOneArea(AllPS, AllCloseArea, ResultPT, BeginPoint, False)
             Next
         Next
@@ -338,6 +346,7 @@ Public Class CloseArea
                 If gp.IsVisible(pt) Then
                     ReDim CloseGraphy(0)
                     CloseGraphy(0) = pl
+                    gp.Dispose()
                     Exit Sub
                 End If
             End If
@@ -349,6 +358,7 @@ Public Class CloseArea
                 If gp.IsVisible(pt) Then
                     ReDim CloseGraphy(0)
                     CloseGraphy(0) = pl
+                    gp.Dispose()
                     Exit Sub
                 End If
             End If
@@ -378,7 +388,11 @@ Public Class CloseArea
 
         Dim ResultPT As New Collection
         ResultPT.Add(BeginLine.key, BeginLine.key.X & "," & BeginLine.key.Y)
-        ResultPT.Add(EndPoint.ToPoint, EndPoint.ToPoint.X & "," & EndPoint.ToPoint.Y)
+        If ResultPT.Contains(EndPoint.ToPoint.X & "," & EndPoint.ToPoint.Y) Then
+            ResultPT.Add(EndPoint.ToPoint)
+        Else
+            ResultPT.Add(EndPoint.ToPoint, EndPoint.ToPoint.X & "," & EndPoint.ToPoint.Y)
+        End If
         GetOneArea(AllPs, ResultArea, ResultPT, EndPoint, LeftHand)
     End Sub
 
