@@ -53,6 +53,7 @@ Public Class InitClass
         ' Encoding.Default is the system ANSI code page.
         sr = New StreamReader(path, System.Text.Encoding.Default)
         col = New Collection
+        Try
         Do
             TmpStr = ReadLine()
             ' Reading stops at the first empty line, so later lines are ignored.
@@ -67,6 +68,9 @@ Public Class InitClass
                 End If
             End If
         Loop While Not sr Is Nothing
+        Finally
+            sr.Close()
+        End Try
     End Sub
 
     ''' <summary>
