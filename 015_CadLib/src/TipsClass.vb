@@ -118,7 +118,7 @@ Public Class TipsClass
             CadObj.TraceReal(Index).Y = CInt(Value2)
             CadObj.TraceOri(Index) = CadObj.RealToFile(CadObj.TraceReal(Index))
             CadObj.TraceSrc(Index) = CadObj.RealToSrcInt(CadObj.TraceReal(Index))
-            CadObj.EnterTextValue(Value1, Value1)
+            CadObj.EnterTextValue(Value1, Value2)
         ElseIf CurType = TipType.InputTip Then
             CadObj.EnterTextValue(Value1, "")
         End If
@@ -238,7 +238,7 @@ Public Class TipsClass
                 CadObj.TraceReal(Index).Y = CInt(Value2)
                 CadObj.TraceOri(Index) = CadObj.RealToFile(CadObj.TraceReal(Index))
                 CadObj.TraceSrc(Index) = CadObj.RealToSrcInt(CadObj.TraceReal(Index))
-                CadObj.EnterTextValue(Value1, Value1)
+                CadObj.EnterTextValue(Value1, Value2)
             ElseIf e.KeyChar = "." Then
                 ' '.' is allowed only at the start and only once.
                 If TextValue.SelectionStart > 0 OrElse TextValue.Text.IndexOf(".") >= 0 Then e.KeyChar = Chr(0)
