@@ -261,12 +261,10 @@ Public NotInheritable Class UnionBlock
                 Param(k + 2) = p.DblMbr.YMin
                 Param(k + 3) = p.DblMbr.XMax
                 Param(k + 4) = p.DblMbr.YMax
-                ' Undoes Read's shift back into 0..360 and writes it into the arc itself, so
+                ' Undoes Read's shift back into 0..360 in the output only, so
                 ' -10 becomes 350.
-                If p.StartAng < 0 Then p.StartAng += 360
-                If p.EndAng < 0 Then p.EndAng += 360
-                Param(k + 5) = p.StartAng
-                Param(k + 6) = p.EndAng
+                Param(k + 5) = If(p.StartAng < 0, p.StartAng + 360, p.StartAng)
+                Param(k + 6) = If(p.EndAng < 0, p.EndAng + 360, p.EndAng)
                 k += 7
             Else
                 Dim p1 As PolyLineBlock = DirectCast(data.Item(i), PolyLineBlock)
@@ -298,7 +296,7 @@ Public NotInheritable Class UnionBlock
         If Not DblMbr.IsVisible(x, y) Then
             Return False
         End If
-        Dim p As GraphicsPath = New GraphicsPath
+        Using p As GraphicsPath = New GraphicsPath
 
         ' Any other four-segment arrangement falls through to the general test below.
         If data.Count = 4 Then
@@ -351,7 +349,7 @@ Public NotInheritable Class UnionBlock
         Dim pathData As New Collection
         Dim repInt As Integer
         DirectCast(data(1), GraphicsBlock).GetBegEndPoint(p1, p3)
-        DirectCast(data(2), GraphicsBlock).GetBegEndPoint(p2, p4)
+        DirectCast(data(Math.Min(2, data.Count)), GraphicsBlock).GetBegEndPoint(p2, p4)
         subIndex0 = Math.Min(Math.Abs(p1.X - p2.X) + Math.Abs(p1.Y - p2.Y), Math.Abs(p1.X - p4.X) + Math.Abs(p1.Y - p4.Y))
         subIndex1 = Math.Min(Math.Abs(p3.X - p2.X) + Math.Abs(p3.Y - p2.Y), Math.Abs(p3.X - p4.X) + Math.Abs(p3.Y - p4.Y))
         ' Start the cursor at the end of segment 1 that is farther from segment 2, so the walk
@@ -414,7 +412,7 @@ Public NotInheritable Class UnionBlock
             For repInt = 0 To pathData.Count - 1
                 GirPointArray(repInt) = pathData.Item(repInt + 1)
             Next
-            Dim polygonPath As GraphicsPath = New GraphicsPath
+            Using polygonPath As GraphicsPath = New GraphicsPath
             polygonPath.AddPolygon(GirPointArray)
             For Each t As GraphicsBlock In data
                 If TypeOf t Is ArcBlock Then
@@ -441,7 +439,9 @@ Public NotInheritable Class UnionBlock
             Next
 
             Return polygonPath.IsVisible(CSng(x), CSng(y))
+            End Using
         End If
+        End Using
 
     End Function
 
@@ -559,32 +559,39 @@ Public NotInheritable Class UnionBlock
             GirPath.AddPolygon(GirPointArray)
 
             '检测线的方向并加入arc的面积，根据逆时针则加，反之则减，但是由于退化的arc无方向，可能会累计减去一个较大值，考虑是否存在弓形
+            Dim vIndex As Integer = 0
             If IsAntiClockwise(GirPointArray) Then
-                For iLoop = 0 To GirPointArray.Length - 1
-                    t = DirectCast(data.Item(iLoop + 1), GraphicsBlock)
+                For iLoop = 1 To data.Count
+                    t = DirectCast(data.Item(iLoop), GraphicsBlock)
                     If TypeOf t Is ArcBlock Then
                         With DirectCast(t, ArcBlock)
                             .GetBegEndPoint(begPointF, endPointF)
-                            If IsSamePoint(GirPointArray(iLoop), begPointF) Then
+                            If IsSamePoint(GirPointArray(vIndex), begPointF) Then
                                 d += .CalcArea
                             Else
                                 d -= .CalcArea
                             End If
                         End With
+                        vIndex += 1
+                    Else
+                        vIndex += DirectCast(t, PolyLineBlock).ps.Length - 1
                     End If
                 Next
             Else
-                For iLoop = 0 To GirPointArray.Length - 1
-                    t = DirectCast(data.Item(iLoop + 1), GraphicsBlock)
+                For iLoop = 1 To data.Count
+                    t = DirectCast(data.Item(iLoop), GraphicsBlock)
                     If TypeOf t Is ArcBlock Then
                         With DirectCast(t, ArcBlock)
                             .GetBegEndPoint(begPointF, endPointF)
-                            If IsSamePoint(GirPointArray(iLoop), begPointF) Then
+                            If IsSamePoint(GirPointArray(vIndex), begPointF) Then
                                 d -= .CalcArea
                             Else
                                 d += .CalcArea
                             End If
                         End With
+                        vIndex += 1
+                    Else
+                        vIndex += DirectCast(t, PolyLineBlock).ps.Length - 1
                     End If
                 Next
             End If
@@ -871,7 +878,7 @@ Public NotInheritable Class UnionBlock
         '获取延伸点
         Try
             pt.X += CSng(Length * Math.Cos(Angle * Math.PI / 180))
-            pt.Y += CInt(Length * Math.Sin(Angle * Math.PI / 180))
+            pt.Y += CSng(Length * Math.Sin(Angle * Math.PI / 180))
             Return pt
         Catch ex As Exception
             MsgBox(ex.Message)
