@@ -50,7 +50,7 @@ Public Class AiFmExplodeBlock
         ' The layer of the first part in the definition is used as the reference layer.
         ' Exploded parts on layer "0" are moved to this layer, not to the layer of the block
         ' reference.
-        Dim orgLayer As String = kBlockIterator.GetEntity().Layer
+        Dim orgLayer As String = If(kBlockIterator.Done, blockObj.Layer, kBlockIterator.GetEntity().Layer)
         Dim Count = 0
         While kBlockIterator.Done = False
             Dim kEntity As MxDrawEntity = kBlockIterator.GetEntity()
@@ -269,7 +269,7 @@ Public Class AZFmExplodeBlock
         Dim kBlockIterator As MxDrawBlockTableRecordIterator = blockObj.BlockTableRecord.NewIterator()
         kBlockIterator.Start(True, True)
         Dim tmpLayers As HashSet(Of String) = New HashSet(Of String)
-        Dim orgLayer As String = kBlockIterator.GetEntity().Layer
+        Dim orgLayer As String = If(kBlockIterator.Done, blockObj.Layer, kBlockIterator.GetEntity().Layer)
         Dim Count = 0
         ' Only counts the parts. Layers and nested blocks do not change the outcome here.
         While kBlockIterator.Done = False
