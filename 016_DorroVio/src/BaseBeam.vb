@@ -667,7 +667,7 @@ Public Class BaseBeam
             Else
                 ' Several candidates are resolved only on the second pass, by taking the nearest
                 ' beam line.
-                If IsSecondTime Then
+                If IsSecondTime AndAlso beamIndexs.Count > 1 Then
                     Dim dis As Double = Double.MaxValue
                     Dim index As Integer() = New Integer(1) {}
                     For Each aimIndex As Integer() In beamIndexs
@@ -774,6 +774,8 @@ Public Class BaseBeam
                     ' beam. Afterwards its end point is the one inside the beam, and later calls
                     ' see the new direction.
                     pDim.EntiyPolyline = RaldaZa.MxBase.MxMath.PolylineUtil.Reverse(pDim.EntiyPolyline)
+                    startPt = pDim.EntiyPolyline.GetStartPoint
+                    endPt = pDim.EntiyPolyline.GetEndPoint
                     retList.Add(bG)
                     Exit For
                 End If
