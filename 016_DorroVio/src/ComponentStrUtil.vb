@@ -12,7 +12,7 @@ Public Class ComponentStrUtil
         ' Removes a bracketed token built from these letters so that the first bracket left is
         ' the span bracket. This runs before full-width brackets are converted, so only
         ' ASCII-bracketed tokens are removed.
-        Dim pWord As String = System.Text.RegularExpressions.Regex.Match(value, "[ＥｅEXLxL]{1,2}\d{0,}|[ＥｅEX]{1,2}").Value
+        Dim pWord As String = System.Text.RegularExpressions.Regex.Match(value, "(?<=\()(?:[ＥｅEXLxL]{1,2}\d{0,}|[ＥｅEX]{1,2})(?=\))").Value
 
         If pWord <> "" Then
             value = value.Replace("(" & pWord & ")", "")
