@@ -10,10 +10,14 @@ Public Class PlodUseMain
     Public mIdSet As New BelneVia.CxObjIdSet
     Protected mFilterClass As New RenraRio.FilterClass
     Protected Property mSameTextEntityCalss As New SameTextEntityCalss
+    Private mUserlessList As New List(Of String)
+    Private mUserFilterList As New List(Of KeyValuePair(Of String, String))
     Public Sub AddUserless(inv As String)
+        mUserlessList.Add(inv)
         mFilterClass.AddUserless(inv)
     End Sub
     Public Sub AddFilter(pType As String, filter As String)
+        mUserFilterList.Add(New KeyValuePair(Of String, String)(pType, filter))
         mFilterClass.Add(pType, filter)
     End Sub
     Public Function GetBeamInfo(ByRef CxtextList As List(Of CxText), ByRef LineList As List(Of CxLine), ByRef ArcList As List(Of CxArc), BeamList As List(Of GroupBeam), mMinPt As MxDrawPoint, mMaxPt As MxDrawPoint) As List(Of GroupBeam)
@@ -44,9 +48,15 @@ Public Class PlodUseMain
     Private Sub GetFilter()
         Dim defaultdb = ProjectDefaultDb.DeSerialize(1052)
         ' This replaces the filter object outright, so anything passed to AddFilter or
-        ' AddUserless before GetBeamInfo is discarded.
+        ' AddUserless before GetBeamInfo is applied again to the new object.
         mFilterClass = RenraRio.FilterClassUtil.GetTypeFilterBySpecifiedDb(defaultdb, 1144, False)
         mFilterClass.AddUserless(1150)
+        For Each inv In mUserlessList
+            mFilterClass.AddUserless(inv)
+        Next
+        For Each f In mUserFilterList
+            mFilterClass.Add(f.Key, f.Value)
+        Next
     End Sub
     Private Sub GetDim(TextList As Dictionary(Of Long, MxDrawText))
         Dim TextSelcom As New List(Of MxDrawText)
