@@ -267,6 +267,10 @@ Public MustInherit Class RecoAxis
         Dim line As MxDrawLine
         Dim i As Integer = 0
         While i < lineList.Count
+            If Not TypeOf lineList(i) Is MxDrawLine Then
+                lineList.RemoveAt(i)
+                Continue While
+            End If
             line = lineList(i)
             ' Perpendicular and collinear pieces are not a bend of the leader and are dropped.
             If GeometryMath.IsTwoLineVerticle(line.StartPoint, line.EndPoint, pDim.GetDimLineStartPt, pDim.GetDimLineEndPt) Then
@@ -498,6 +502,10 @@ Public MustInherit Class RecoAxis
         Dim newLineCol As List(Of MxDrawLine) = New List(Of MxDrawLine)
         Dim IssError As Boolean = False
         While i < lineList.Count
+            If Not TypeOf lineList(i) Is MxDrawLine Then
+                lineList.RemoveAt(i)
+                Continue While
+            End If
             Dim line As MxDrawLine = lineList(i)
             If mIdSet.Contains(line.ObjectID) Then
                 lineList.RemoveAt(i)
@@ -756,6 +764,7 @@ Public MustInherit Class RecoAxis
         Dim listObj As List(Of MxDrawEntity) = New List(Of MxDrawEntity)
         While Not btr.Done
             pEntit = btr.GetEntity
+            listObj.Add(pEntit)
             btr.Step(True, True)
             i += 1
             ' A block definition with more than five entities is never treated as an axis label.
@@ -766,6 +775,7 @@ Public MustInherit Class RecoAxis
         If IsBlockAxisDim(listObj) Then
             Return True
         End If
+        listObj.Clear()
         If blockObj.AttributeCount = 0 Then
             Return False
         End If
@@ -777,6 +787,9 @@ Public MustInherit Class RecoAxis
             ' Each visible attribute triggers a fresh explode and clears the list, so only the
             ' last result is tested.
             Dim re As MxDrawResbuf = blockObj.Explode
+            For Each oldObj As MxDrawEntity In listObj
+                oldObj.Erase()
+            Next
             listObj.Clear()
             For j As Integer = 0 To re.Count - 1
                 listObj.Add(re.AtObject(j))
@@ -874,6 +887,9 @@ Public MustInherit Class RecoAxis
             Next
             ' The row text is joined in collection order into the first text of the row.
             pList(0).TextString = text
+            For k As Integer = 1 To pList.Count - 1
+                pList(k).Erase()
+            Next
         Next
         ' The source MText is erased once its pieces are in place.
         pMtext.Erase()
