@@ -13,6 +13,7 @@ Namespace Command
 
         Implements IExcuteCommand, ICommandRunning, IDynWorldDrawing, IExecuting
         Private _CadCommondBounding As New CadCommandBounding()
+        Private _closePending As Boolean
 
         Public Sub New()
         End Sub
@@ -32,12 +33,14 @@ Namespace Command
             ' window again once the command has ended, so closing takes two passes.
             If Me.MxDrawEx.ExcuteCmdMgr.ActivityExcuteCommand.IsRunningMxCmd Then
                 e.Cancel = True
+                _closePending = True
                 Me.MxDrawEx.ExcuteCmdMgr.ActivityExcuteCommand.CloseMxCmd(AddressOf CallBackMxClosed, Nothing)
             End If
         End Sub
 
 
         Private Sub CallBackMxClosed()
+            _closePending = False
             Me.Close()
         End Sub
 
@@ -102,9 +105,11 @@ Namespace Command
 
         Private Sub IExcuteCommand_Dispose() Implements IExcuteCommand.Dispose
             ' Close runs OnClosing and OnClosed while the binding is still set. The binding is
-            ' disposed afterwards.
+            ' disposed afterwards, unless the close was deferred; OnClosed then disposes it.
             Me.Close()
-            _CadCommondBounding.Dispose()
+            If Not _closePending Then
+                _CadCommondBounding.Dispose()
+            End If
         End Sub
         Friend Sub DoCommand(param As CommandParam)
             _CadCommondBounding.ExcuteCommandInfo.IsRunningCommand = True
