@@ -69,18 +69,24 @@ Public Class FormCadHookManager
                 End If
 
                 ' The hooked space is cancelled and typed again with SendKeys.SendWait. IsSendKey
-                ' is set before sending.
+                ' is set before sending, and the sent space is let through once.
                 If e.KeyCode = Keys.Space Then
-                    e.IsCancle = True
-                    IsSendKey = True
-                    SendKeys.SendWait(ChrW(Keys.Space))
+                    If IsSendKey = True Then
+                        IsSendKey = False
+                    Else
+                        e.IsCancle = True
+                        IsSendKey = True
+                        SendKeys.SendWait(ChrW(Keys.Space))
+                    End If
                 End If
             End If
             MyBase.PreKeyMessage(e)
         End Sub
 
         Private Function GetFocusHandle(ByVal handle As IntPtr) As Boolean
-            Dim CF As IntPtr = WinAPIClass.GetCursor()
+            Dim Info As New WinAPIClass.GUITHREADINFO
+            WinAPIClass.IsEditCursor(Info)
+            Dim CF As IntPtr = Info.hwndFocus
 
             Do
                 If handle = CF Then
