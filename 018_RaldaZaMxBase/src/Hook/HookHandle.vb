@@ -46,7 +46,7 @@ Public Class HookHandle
     Private Function KeyBoardHOOKProcReturn(ByVal nCode As Integer, ByVal wParam As IntPtr, ByVal lParam As IntPtr) As Integer
         Dim msg As Integer = CInt(wParam)
         If Not (msg = 256) Then
-            WinAPIClass.CallNextHookEx(keyBoardHook, nCode, wParam, lParam)
+            Return WinAPIClass.CallNextHookEx(keyBoardHook, nCode, wParam, lParam)
         End If
 
         Dim foreground As IntPtr = WinAPIClass.GetForegroundWindow()
@@ -80,7 +80,7 @@ Public Class HookHandle
 
     ''' <summary>
     ''' Only the listed messages are forwarded, and each message number is cast straight to
-    ''' HookMouseButton. Every path returns 0, so mouse input is never blocked.
+    ''' HookMouseButton. Every path passes the message on to the next hook, so mouse input is never blocked.
     ''' </summary>
     Private Function MouseHookProc(ByVal nCode As Integer, ByVal wParam As IntPtr, ByVal lParam As IntPtr) As Integer
         Dim msg As Integer = CInt(wParam)
@@ -88,7 +88,7 @@ Public Class HookHandle
             Case 513, 514, 516, 517, 519, 520
                 Dim hookBase As HookIntPtrBase = Nothing
                 If Not GetFocusHandle(hookBase) Then
-                    Return 0
+                    Return WinAPIClass.CallNextHookEx(mouseHook, nCode, wParam, lParam)
                 End If
 
                 Dim args As New HookMouseEventArgs
@@ -96,7 +96,7 @@ Public Class HookHandle
                 hookBase.MouseEvent(args)
         End Select
 
-        Return 0
+        Return WinAPIClass.CallNextHookEx(mouseHook, nCode, wParam, lParam)
     End Function
 
     ''' <summary>
