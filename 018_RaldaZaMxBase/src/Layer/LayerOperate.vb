@@ -285,7 +285,7 @@ Public Class LayerOperate
 
 
         Do While layerIterato.Done = False
-            layerIterato.GetRecord.IsLocked = Not isLocked
+            layerIterato.GetRecord.IsLocked = isLocked
             layerIterato.Step(True, True)
         Loop
 
@@ -633,7 +633,7 @@ Public Class LayerOperate
         If ltr Is Nothing Then
             Return
         End If
-        ltr.IsLocked = Not isLocked
+        ltr.IsLocked = isLocked
     End Sub
 
 End Class
