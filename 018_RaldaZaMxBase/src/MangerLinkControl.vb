@@ -30,16 +30,18 @@ Public Class MangerLinkComponet
     End Sub
 
     ''' <summary>
-    ''' A second Shield saves values that are already off. Example: grid on, Shield saves True,
-    ''' Shield again saves False, and ReShield then sets False.
+    ''' A second Shield keeps the values saved by the first. Example: grid on, Shield saves True,
+    ''' Shield again keeps True, and ReShield then sets True.
     ''' </summary>
     Public Sub Shield()
         For Each c As CxLinkComponent In PickObjControls.Values
             Dim pro As System.Reflection.PropertyInfo
             pro = Me.GetType.GetProperty(c.PropertyName)
             Dim val = pro.GetValue(Me, Nothing)
-            c.IsDefault = True
-            c.DefaultValue = val
+            If c.IsDefault = False Then
+                c.IsDefault = True
+                c.DefaultValue = val
+            End If
             ' Setting through the property also pushes the value into the drawing.
             pro.SetValue(Me, False, Nothing)
             c.Enable = False
