@@ -236,17 +236,16 @@ Public Class MxDrawMbr
     End Sub
 
     ''' <summary>
-    ''' CInt rounds each coordinate half to even, so 2.5 gives 2 and 3.5 gives 4. It throws
-    ''' OverflowException outside the Integer range. An empty array leaves the inverted initial
-    ''' values.
+    ''' Each coordinate is kept as given, without rounding. An empty array leaves the inverted
+    ''' initial values.
     ''' </summary>
     Public Sub New(mxPts As MxDrawPoint())
         For Each ptItem In mxPts
 
-            xMin = CInt(Math.Min(xMin, ptItem.x))
-            xMax = CInt(Math.Max(xMax, ptItem.x))
-            yMin = CInt(Math.Min(yMin, ptItem.y))
-            yMax = CInt(Math.Max(yMax, ptItem.y))
+            xMin = Math.Min(xMin, ptItem.x)
+            xMax = Math.Max(xMax, ptItem.x)
+            yMin = Math.Min(yMin, ptItem.y)
+            yMax = Math.Max(yMax, ptItem.y)
         Next
     End Sub
 
