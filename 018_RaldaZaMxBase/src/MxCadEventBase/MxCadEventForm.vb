@@ -118,10 +118,12 @@ Namespace MxCadEventBase
         ''' </summary>
         Public Sub New()
             MyBase.New()
+            InitializeComponent()
         End Sub
 
         Public Sub New(ByVal eventManager As MxEventManager)
             MyBase.New()
+            InitializeComponent()
 
             If eventManager Is Nothing Then
                 Throw New Exception("构造函数参数""eventManager""不能为Nothing(C#为null)！")
