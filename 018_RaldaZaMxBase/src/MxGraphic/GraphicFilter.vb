@@ -1125,8 +1125,8 @@ Namespace MxGraphic
 
          rbfFilter.AddAppName(xDataType)
          rbfFilter.AddLongEx(xDataValue, 1071)
-         If layerName IsNot Nothing OrElse layerName <> "" Then rbfFilter.AddStringEx(layerName, 8)
-         If entityType IsNot Nothing OrElse entityType <> "" Then rbfFilter.AddStringEx(entityType, 5020)
+         If layerName IsNot Nothing AndAlso layerName <> "" Then rbfFilter.AddStringEx(layerName, 8)
+         If entityType IsNot Nothing AndAlso entityType <> "" Then rbfFilter.AddStringEx(entityType, 5020)
 
          selSet.Select(MCAD_McSelect.mcSelectionSetAll, Nothing, Nothing, rbfFilter)
          If rbfFilter IsNot Nothing Then Marshal.ReleaseComObject(rbfFilter)
@@ -1148,7 +1148,7 @@ Namespace MxGraphic
 
          rbfFilter.AddAppName(xDataType)
 
-         If xDataValue IsNot Nothing OrElse xDataValue <> "" Then rbfFilter.AddStringEx(xDataValue, 1000)
+         If xDataValue IsNot Nothing AndAlso xDataValue <> "" Then rbfFilter.AddStringEx(xDataValue, 1000)
 
          selSet.Select(MCAD_McSelect.mcSelectionSetAll, Nothing, Nothing, rbfFilter)
          If rbfFilter IsNot Nothing Then Marshal.ReleaseComObject(rbfFilter)
@@ -1166,10 +1166,10 @@ Namespace MxGraphic
          Dim rbfFilter As MxDrawResbuf = New MxDrawResbuf()
 
          If xDataType IsNot Nothing AndAlso xDataType <> "" Then rbfFilter.AddAppName(xDataType)
-         If xDataValue IsNot Nothing OrElse xDataValue <> "" Then rbfFilter.AddLongEx(CInt(xDataValue), 1000)
+         If xDataValue IsNot Nothing AndAlso xDataValue <> "" Then rbfFilter.AddLongEx(CInt(xDataValue), 1000)
 
-         If layerName IsNot Nothing OrElse layerName <> "" Then rbfFilter.AddStringEx(layerName, 8)
-         If entityType IsNot Nothing OrElse entityType <> "" Then rbfFilter.AddStringEx(entityType, 5020)
+         If layerName IsNot Nothing AndAlso layerName <> "" Then rbfFilter.AddStringEx(layerName, 8)
+         If entityType IsNot Nothing AndAlso entityType <> "" Then rbfFilter.AddStringEx(entityType, 5020)
          ' MxFilterStyle is cast directly to MCAD_McSelect, so its numeric values must equal the
          ' selection modes they are meant to choose.
          selSet.Select(CType(mxFilterStyle, MCAD_McSelect), minPoint, maxPoint, rbfFilter)
@@ -1193,8 +1193,8 @@ Namespace MxGraphic
          ' matches.
          If xDataValue <> 0 Then rbfFilter.AddLongEx(xDataValue, 1071)
 
-         If layerName IsNot Nothing OrElse layerName <> "" Then rbfFilter.AddStringEx(layerName, 8)
-         If entityType IsNot Nothing OrElse entityType <> "" Then rbfFilter.AddStringEx(entityType, 5020)
+         If layerName IsNot Nothing AndAlso layerName <> "" Then rbfFilter.AddStringEx(layerName, 8)
+         If entityType IsNot Nothing AndAlso entityType <> "" Then rbfFilter.AddStringEx(entityType, 5020)
          selSet.Select(CType(mxFilterStyle, MCAD_McSelect), minPoint, maxPoint, rbfFilter)
          If rbfFilter IsNot Nothing Then Marshal.ReleaseComObject(rbfFilter)
          Dim result = New List(Of MxDrawEntity)()
