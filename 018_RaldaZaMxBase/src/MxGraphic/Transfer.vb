@@ -83,9 +83,9 @@ Public Class Transfer
                     Dim circlObj As MxDrawXLib.MxDrawCircle = CType(ent, MxDrawXLib.MxDrawCircle)
 
                     If scaleFactor.sx > scaleFactor.sy Then
-                        tableBlock.AddEllipse(circlObj.Center.x, circlObj.Center.y, circlObj.Radius / 2 * scaleFactor.sx, circlObj.Radius / 2 * scaleFactor.sy, scaleFactor.sy / scaleFactor.sx)
+                        tableBlock.AddEllipse(circlObj.Center.x, circlObj.Center.y, circlObj.Radius, 0, 1)
                     Else
-                        tableBlock.AddEllipse(circlObj.Center.x, circlObj.Center.y, circlObj.Radius / 2 * scaleFactor.sx, circlObj.Radius / 2 * scaleFactor.sy, scaleFactor.sx / scaleFactor.sy)
+                        tableBlock.AddEllipse(circlObj.Center.x, circlObj.Center.y, circlObj.Radius, 0, 1)
                     End If
 
                 Else
@@ -93,9 +93,6 @@ Public Class Transfer
                 End If
 
 
-                ' The original is erased as soon as it has been added. The catch block erases only
-                ' the temporary block.
-                ent.Erase()
             Next
 
             ' The block origin maps onto the insertion point, so the geometry stays in place and
@@ -108,6 +105,11 @@ Public Class Transfer
             ' Explode runs before either temporary object is erased. The pieces it leaves in the
             ' current space are the scaled result.
             blockRefer.Explode()
+            ' The originals are erased only once the scaled pieces exist. The catch block erases
+            ' only the temporary block.
+            For Each ent In entityObjs
+                ent.Erase()
+            Next
             tableBlock.Erase()
             blockRefer.Erase()
 
