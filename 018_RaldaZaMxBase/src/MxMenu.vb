@@ -386,7 +386,7 @@ Public Class MxMenu
         If _type = MxMenuType.ContextMenu Then
             Return strMenu & vbCrLf & """POPMENUS"" ""对象(&O)""" & vbCrLf & strItem & vbCrLf & """POPMENUE"""
         End If
-        Return strMenu & strItem
+        Return strMenu & If(String.IsNullOrEmpty(strItem), "", vbCrLf & strItem)
     End Function
 
 End Class
