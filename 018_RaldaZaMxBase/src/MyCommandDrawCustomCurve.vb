@@ -32,6 +32,7 @@ Public Class MyCommandDrawCustomCurve
             End If
 
         Loop
+        MxDrawEx.MxDraw.DrawEntity(mxPl)
 
     End Sub
 
