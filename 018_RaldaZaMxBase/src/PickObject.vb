@@ -150,6 +150,7 @@ Public Class PickObject
                 _mxPt = pt
                 Return status
             Else
+                framePt = Nothing
                 Return status
             End If
 
