@@ -108,7 +108,7 @@ Public Class SordClass
     Public Shared Function TransOrderPs(ByVal ps As MxDrawXLib.MxDrawPoints) As MxDrawXLib.MxDrawPoints
         ' A closed ring, whose last point equals the first within 2, loses its closing point so it
         ' is not counted twice. This changes the caller's ps. ps must hold at least one point.
-        If ps.Item(0).IsEqualTo(ps.Item(ps.Count - 1), 2) Then
+        If ps.Count > 1 AndAlso ps.Item(0).IsEqualTo(ps.Item(ps.Count - 1), 2) Then
             ps.Remove(ps.Count - 1)
         End If
         Dim TopPit As Integer = 0 '最上面的点的下标
@@ -183,7 +183,7 @@ Public Class SordClass
             For i As Integer = 1 To listObjpm.Count - 1
                 Dim dblX As Double = listObjpm.Item(i).Pt.X
                 If Math.Abs(dblTempx - dblX) < 0.01 Then
-                    Dim x As Double = item.Pt.Y
+                    Dim x As Double = listObjpm.Item(intTemp).Pt.Y
                     Dim y As Double = listObjpm.Item(i).Pt.Y
                     If x > y Then
                         intTemp = i

@@ -103,7 +103,7 @@ Public Class OrderClass
     Public Shared Function TransOrderPs(ps As MxDrawPoints) As MxDrawPoints
         ' Expects at least one point. Removes the closing duplicate from the caller's collection
         ' itself, not from a copy.
-        If ps.Item(0).IsEqualTo(ps.Item(ps.Count - 1), 2) Then
+        If ps.Count > 1 AndAlso ps.Item(0).IsEqualTo(ps.Item(ps.Count - 1), 2) Then
             ps.Remove(ps.Count - 1)
         End If
         Dim startIndex As Integer = 0
