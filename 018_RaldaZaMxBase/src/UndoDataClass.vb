@@ -3,8 +3,8 @@ Imports AxMxDrawXLib
 Public Class UndoDataClass
     Private mCadObj As MxCadDraw
     ''' <summary>
-    ''' Shared by Undo and Redo and never cleared here, so returned lists include items from earlier
-    ''' calls.
+    ''' Shared by Undo and Redo; each call starts a new list, so returned lists hold only that
+    ''' call's items.
     ''' </summary>
     Private mArrUndoData As List(Of UndoItem) = New List(Of UndoItem)
     Sub New(ByVal db As MxCadDraw)
@@ -33,6 +33,7 @@ Public Class UndoDataClass
     Public Function Redo() As List(Of UndoItem)
         ' The handler is attached only around the command; events raised after it is removed are
         ' not collected.
+        mArrUndoData = New List(Of UndoItem)
         AddHandler mCadObj.MxDraw.CustomEvent, AddressOf CustomEvent
         mCadObj.MxDraw.SendStringToExecute("redo")
         RemoveHandler mCadObj.MxDraw.CustomEvent, AddressOf CustomEvent
@@ -43,6 +44,7 @@ Public Class UndoDataClass
     ''' 撤消
     ''' </summary>
     Public Function Undo() As List(Of UndoItem)
+        mArrUndoData = New List(Of UndoItem)
         AddHandler mCadObj.MxDraw.CustomEvent, AddressOf CustomEvent
         mCadObj.MxDraw.SendStringToExecute("u")
         RemoveHandler mCadObj.MxDraw.CustomEvent, AddressOf CustomEvent

@@ -35,6 +35,7 @@ Public Class UndoDataClass
     Function Redo() As List(Of UndoData)
         ' The handler is attached only around the command, so custom events outside Undo and Redo
         ' are ignored.
+        mArrUndoData = New List(Of UndoData)
         AddHandler m_DbM.ActivityCadObj.CustomEvent, AddressOf CustomEvent
         m_DbM.ActivityCadObj.SendStringToExecute(dbclassxxxx(172))
         RemoveHandler m_DbM.ActivityCadObj.CustomEvent, AddressOf CustomEvent
@@ -44,6 +45,7 @@ Public Class UndoDataClass
 
 
     Function Undo() As List(Of UndoData)
+        mArrUndoData = New List(Of UndoData)
         AddHandler m_DbM.ActivityCadObj.CustomEvent, AddressOf CustomEvent
         m_DbM.ActivityCadObj.SendStringToExecute(dbclassxxxx(1))
         RemoveHandler m_DbM.ActivityCadObj.CustomEvent, AddressOf CustomEvent
