@@ -598,9 +598,8 @@ Partial Public Class LayerObjectClass
         Dim tempPt As PointDouble = ComponentMath.GetExtendPt(orgPt, jxAngle, 10000)
 
         If TypeOf obj Is PolyLineBlock Then
-            ' kx refers to the same array as the source polyline's ps, so mirroring here also
-            ' overwrites the source polyline's own points.
-            Dim kx() As PointDouble = CType(obj, PolyLineBlock).ps
+            ' kx is a copy of the source polyline's ps, so the source keeps its own points.
+            Dim kx() As PointDouble = CType(CType(obj, PolyLineBlock).ps.Clone(), PointDouble())
             For i As Integer = 0 To kx.Length - 1 Step 1
                 kx(i) = ComponentMath.GetJXPt(orgPt, tempPt, kx(i))
             Next

@@ -1207,6 +1207,7 @@ Public Class CADCommGraphyClass
         Else
             Dim cenpt As PointDouble = ComponentMath.GetOriginPtByMbr(GraphyObj.DblMbr)
             Dim r As Double = ComponentMath.GetRadiusByMbr(GraphyObj.DblMbr)
+            Dim lastBpt As New PointDouble
             For i As Integer = 0 To ptsParam.Length - 2
                 Dim graphy1 As GraphicsBlock = Nothing
                 Dim graphy2 As GraphicsBlock = Nothing
@@ -1225,7 +1226,7 @@ Public Class CADCommGraphyClass
                     If (i = 1) Then
                         '判断第一个元素关系点bpt和pts(i)是否是一点，如果是一点判断bpt是否在第一根线上，如果在第一根线上，就不添加第一根线
                         If ComponentMath.IsSamePoint(ptsParam(i - 1), bptcp) Then
-                            If reObjParam Is Nothing Then
+                            If reObjParam Is Nothing OrElse reObjParam.Count = 0 Then
                                 ptsParam(i) = ptsParam(i - 1)
                             End If
                         End If
@@ -1235,14 +1236,15 @@ Public Class CADCommGraphyClass
                     Dim eAng As Double = 0
                     LayerObjectClass.GetBegEndPtAngle(ptsParam(i), ptsParam(i + 1), GraphyObj, bAng, eAng)
                     reObjParam.Add(LayerObjectClass.ConstructGraphy(cenpt, r, bAng, eAng))
+                    lastBpt = ptsParam(i)
                 Else
                     If i = ptsParam.Length - 2 AndAlso ComponentMath.IsSamePoint(ptsParam(i + 1), eptcp) Then
                         If reObjParam IsNot Nothing AndAlso reObjParam.Count > 0 Then
                             Dim lssing As GraphicsBlock = reObjParam(reObjParam.Count - 1)
-                            If TypeOf lssing Is PolyLineBlock Then
+                            If TypeOf lssing Is ArcBlock Then
                                 Dim bAng As Double = 0
                                 Dim eAng As Double = 0
-                                LayerObjectClass.GetBegEndPtAngle(CType(lssing, PolyLineBlock).ps(0), ptsParam(i + 1), GraphyObj, bAng, eAng)
+                                LayerObjectClass.GetBegEndPtAngle(lastBpt, ptsParam(i + 1), GraphyObj, bAng, eAng)
                                 reObjParam(reObjParam.Count - 1) = LayerObjectClass.ConstructGraphy(cenpt, r, bAng, eAng)
                             End If
                         End If
@@ -1514,7 +1516,7 @@ Public Class CADCommGraphyClass
     '''Determine if two MBR have coincidence.
     ''' </summary>
     Public Shared Function IsMbrOver(mbr1 As MBRDoubleVar, mbr2 As MBRDoubleVar) As Boolean
-        If ((mbr1.XMin < mbr2.XMax + 1) AndAlso (mbr1.XMax < mbr2.XMin - 1)) Then Return True
+        If Not ((mbr1.XMin < mbr2.XMax + 1) AndAlso (mbr1.XMax > mbr2.XMin - 1)) Then Return False
         If (mbr1.YMin < mbr2.YMax + 1) AndAlso (mbr1.YMax > mbr2.YMin - 1) Then Return True
         Return False
     End Function
@@ -1780,7 +1782,7 @@ Public Class CADCommGraphyClass
             Return sPt
         End If
         Dim ppt As New PointDouble
-        Dim ldist As Double = 0
+        Dim ldist As Double = -1
 
 
         ' A line through pt and the centre, extended by 100000, crosses the circle on both sides,
@@ -1791,7 +1793,7 @@ Public Class CADCommGraphyClass
         If pts IsNot Nothing Then
             For Each ptcp As PointDouble In pts
                 If ComponentMath.IsOnArc(ptcp, ac) Then
-                    If ldist = 0 Then
+                    If ldist < 0 Then
                         ppt = ptcp
                         ldist = ComponentMath.CalcDistance(ppt, pt)
                     Else
@@ -2776,7 +2778,7 @@ Public Class CADCommGraphyClass
         Dim Jxobj As GraphicsBlock = Nothing
         Dim EBcp As PointDouble = ComponentMath.GetExtendPt(origPt, jxangle, 100)
         If TypeOf obj Is PolyLineBlock Then
-            Dim ps() As PointDouble = CType(obj, PolyLineBlock).ps
+            Dim ps() As PointDouble = CType(CType(obj, PolyLineBlock).ps.Clone(), PointDouble())
             For ii As Integer = 0 To ps.Length - 1
 
                 ps(ii) = ComponentMath.GetJXPt(origPt, EBcp, ps(ii))
