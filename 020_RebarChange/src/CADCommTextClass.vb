@@ -10,7 +10,7 @@ Public Class PointComparer
     End Function
 
     Public Overloads Function GetHashCode(obj As PointDouble) As Integer Implements IEqualityComparer(Of PointDouble).GetHashCode
-        Return obj.GetHashCode
+        Return 0
     End Function
 End Class
 
@@ -395,7 +395,7 @@ Public Class CADCommTextClass
         ComponentMath.MinPointToY(ptArr, indexArr)
 
         Dim retList = New List(Of TextObjectBlock)
-        For Each index As Integer In indexList
+        For Each index As Integer In indexArr
             retList.Add(textList.Item(index))
         Next
         Return retList
