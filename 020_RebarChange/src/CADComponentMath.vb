@@ -61,10 +61,10 @@ Public Class CADComponentMath
                     Dim BegAndPtAngle As Double = ComponentMath.GetTowLinesAngle(Beg, pt1, Origin)
                     Dim rlen As Double = 0
                     ' A point whose angle from Beg about the centre is below that of End is
-                    ' measured radially, as its distance to the centre minus the radius. Otherwise
-                    ' the nearer arc end is used.
+                    ' measured radially, as the absolute gap between its distance to the centre
+                    ' and the radius. Otherwise the nearer arc end is used.
                     If BegAndPtAngle < BegAndEndAngle Then
-                        rlen = ComponentMath.CalcDistance(Origin, pt1) - Radius
+                        rlen = Math.Abs(ComponentMath.CalcDistance(Origin, pt1) - Radius)
                     Else
                         Dim rlen1 As Double = ComponentMath.CalcDistance(pt1, Beg)
                         Dim rlen2 As Double = ComponentMath.CalcDistance(pt1, [End])
@@ -113,7 +113,7 @@ Public Class CADComponentMath
             Dim BegAndPtAngle As Double = ComponentMath.GetTowLinesAngle(Beg, pt1, Origin)
             Dim rlen As Double = 0
             If BegAndPtAngle < BegAndEndAngle Then
-                rlen = ComponentMath.CalcDistance(Origin, pt1) - Radius
+                rlen = Math.Abs(ComponentMath.CalcDistance(Origin, pt1) - Radius)
             Else
                 Dim rlen1 As Double = ComponentMath.CalcDistance(pt1, Beg)
                 Dim rlen2 As Double = ComponentMath.CalcDistance(pt1, [End])
