@@ -121,9 +121,9 @@ Partial Public Class ComGirderChangeClass
                                 arc2.arcCenterObj = confirmGirder.CenterLine
                                 arc2.arcObj1 = arc
                                 arc2.arcObj2 = arc1
-                                arc2.bn = confirmGirder.bn
+                                arc2.bn = girder.bn
 
-                                arc2.lbz = confirmGirder.lbz
+                                arc2.lbz = girder.lbz
                                 arc2.mainGirder = confirmGirder.mainGirder
                                 ' Angles are mirrored as 360 minus the opposite end, so start 30
                                 ' and end 90 become startang 270 and endAng 330, and the start
@@ -208,9 +208,9 @@ Partial Public Class ComGirderChangeClass
                                 arc2.arcCenterObj = confirmGirder.CenterLine
                                 arc2.arcObj1 = arc
                                 arc2.arcObj2 = arc1
-                                arc2.bn = confirmGirder.bn
+                                arc2.bn = girder.bn
 
-                                arc2.lbz = confirmGirder.lbz
+                                arc2.lbz = girder.lbz
                                 arc2.mainGirder = confirmGirder.mainGirder
                                 arc2.endAng = 360 - confirmGirder.startang
                                 arc2.startang = 360 - confirmGirder.endAng
