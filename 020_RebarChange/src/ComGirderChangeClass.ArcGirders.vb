@@ -41,8 +41,8 @@ Partial Public Class ComGirderChangeClass
     ''' <param name="templist"></param>
     ''' <remarks></remarks>
     Private Sub ConnectJoinGirderLine(ByRef list As ArrayList, ByRef templist As ArrayList)
-        ' If either list is empty, neither list is merged.
-        If list.Count = 0 OrElse templist.Count = 0 Then Return
+        ' If both lists are empty, neither list is merged.
+        If list.Count = 0 AndAlso templist.Count = 0 Then Return
         OrderClass.GirderLineSort(list)
         OrderClass.GirderLineSort(templist)
         Dim i = 0

@@ -315,11 +315,11 @@ GOTO20:
     End Sub
 
     ''' <summary>
-    ''' Joins adjacent segments end to end after sorting each list. If either list is empty, neither
+    ''' Joins adjacent segments end to end after sorting each list. If both lists are empty, neither
     ''' list is changed.
     ''' </summary>
     Private Sub ConnectJoinGirderLine(ByRef list As List(Of GraphicsBlock), ByRef templist As List(Of GraphicsBlock))
-        If list.Count = 0 OrElse templist.Count = 0 Then
+        If list.Count = 0 AndAlso templist.Count = 0 Then
             Exit Sub
         End If
         OrderClass.LineSort(list)
