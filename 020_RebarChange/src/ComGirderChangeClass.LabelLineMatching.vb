@@ -130,7 +130,7 @@ Partial Public Class ComGirderChangeClass
             Dim b As Boolean = False
             For Each ls In lineShapeList
                 If Not CADComponentMath.IsSameAngle(GirderLineTp.Angle, ls(0).Angle, 2) Then
-                    Exit For
+                    Continue For
                 End If
                 ls.Add(GirderLineTp)
                 b = True
