@@ -119,7 +119,7 @@ Partial Public Class ComGirderChangeClass
                                 End If
                             Else
                                 Dim pt0 As PointDouble = PtList(0)
-                                Dim leng As Double = Math.Min(ComponentMath.CalcDistance(freePt1, pt0), ComponentMath.CalcDistance(freePt2, pt0))
+                                Dim leng As Double = Math.Min(ComponentMath.CalcDistance(pt1, pt0), ComponentMath.CalcDistance(pt2, pt0))
                                 If leng < saveLen AndAlso leng < 500 Then
                                     saveId = lineId
                                     saveLen = leng
@@ -263,7 +263,7 @@ Partial Public Class ComGirderChangeClass
                             minlen = len
                         End If
                     Else
-                        len = Math.Min(ComponentMath.CalcDistance(freePt1, pt0), ComponentMath.CalcDistance(freePt2, pt0))
+                        len = Math.Min(ComponentMath.CalcDistance(pt1, pt0), ComponentMath.CalcDistance(pt2, pt0))
                         If len < minlen AndAlso len < saveLen Then
                             saveId = tempId
                             minlen = len
@@ -364,10 +364,10 @@ Partial Public Class ComGirderChangeClass
     '判断相应位置上存不存在对应的梁
     Private Function IsHaveTheOtherGirder(lbz As Lbz, line1 As GraphicsBlock, quadTree As QuadTreeClass, wuchalen As Integer) As Boolean
 
-        ' The search uses line1's own box, not a widened one. A candidate counts when its
+        ' The search uses line1's box grown by maxWidth + 50. A candidate counts when its
         ' projection overlaps line1 and its start point lies a listed width from line1, within
         ' wuchalen.
-        Dim tempList As List(Of Integer) = quadTree.GetIdListByMBR(line1.DblMbr)
+        Dim tempList As List(Of Integer) = quadTree.GetIdListByMBR(CADCommGraphyClass.ExtenMBR(line1.DblMbr, maxWidth + 50))
         If tempList Is Nothing OrElse tempList.Count = 0 Then Return False
         tempList = tempList.Distinct().ToList()
 
@@ -473,7 +473,7 @@ Partial Public Class ComGirderChangeClass
                 tempid = saveId
                 Return True
             End If
-            If lbz.widths IsNot Nothing Then
+            If lbz.widths IsNot Nothing AndAlso lbz.widths.Length > 0 Then
                 ' This picks the listed width nearest the measured gap. With widths {200, 250,
                 ' 300} and a gap of 240 the index is 1, so width becomes 250. widths needs at
                 ' least one entry here, and higths must be at least as long as widths because the
