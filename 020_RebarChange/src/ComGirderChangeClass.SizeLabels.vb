@@ -56,6 +56,7 @@ Partial Public Class ComGirderChangeClass
 
         ' Labels in LbzNameList stay in place. Only name-and-num matches are recorded in
         ' findSizeGirderNames.
+        Dim exactFound As New HashSet(Of Integer)
         For I = 0 To LbzNameList.Count - 1
             Dim tmplb As Lbz = LbzNameList.Item(I)
 
@@ -68,6 +69,7 @@ Partial Public Class ComGirderChangeClass
                     ' Writing the copy back keeps the list correct whether Lbz is a class or a
                     ' structure.
                     LbzNameList.Item(I) = tmplb
+                    exactFound.Add(I)
                     Exit For
                 End If
             Next
@@ -75,6 +77,7 @@ Partial Public Class ComGirderChangeClass
 
         For I = 0 To LbzNameList.Count - 1
             Dim tmplb As Lbz = LbzNameList.Item(I)
+            If exactFound.Contains(I) Then Continue For
             For Each tmpbz As Lbz In pbCol
                 If tmplb.name = tmpbz.name Then
                     tmplb.width = tmpbz.width
