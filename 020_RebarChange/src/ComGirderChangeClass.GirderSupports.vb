@@ -710,6 +710,8 @@ Partial Public Class ComGirderChangeClass
             If otherGroup.Count > 0 Then
                 AddNonUserGirderLine(lineShapeList, girderLists, arcGirderList, otherGroup)
             End If
+
+            k = 0
         End While
 
         ' Walks backward so that RemoveAt does not skip the list after a removed one.
