@@ -130,9 +130,9 @@ Partial Public Class ComGirderChangeClass
                     Dim centerLine2 As PolyLineBlock = CADCommGraphyClass.GetCenterLine(joinGirderLine1.Pt1, joinGirderLine1.pt2, joinGirderLine2.Pt1, joinGirderLine2.pt2)
                     '判断两个线段中心的距离是否满足，不在梁间距留头范围类，不做处理
                     Dim twoObjDist As Double = ComponentMath.GetTwoObjDist(joinGirderLine1.lineObj, joinGirderLine2.lineObj)
-                    ' Spacing must lie between minWidth + 2 and maxWidth + 2. With minWidth 200
-                    ' and maxWidth 600, 202 to 602 passes and 201 is skipped.
-                    If twoObjDist > maxWidth + 2 OrElse twoObjDist < minWidth + 2 Then
+                    ' Spacing must lie between minWidth - 2 and maxWidth + 2. With minWidth 200
+                    ' and maxWidth 600, 198 to 602 passes and 197 is skipped.
+                    If twoObjDist > maxWidth + 2 OrElse twoObjDist < minWidth - 2 Then
                         Continue For
                     End If
 
@@ -708,12 +708,13 @@ Partial Public Class ComGirderChangeClass
                 ElseIf girder2.lbz.SpansStr IsNot Nothing AndAlso girder2.lbz.SpansStr.ToUpper.Contains("B") Then
                     num2 = num2 - 2
                 End If
-                ' num1 is read once for each i and is not refreshed after a swap. Each later key
-                ' is compared with the key of the girder that started at position i.
+                ' num1 holds the key of the girder now at position i and is refreshed after a
+                ' swap. Each later key is compared with that key.
                 If num2 > num1 Then
                     Dim temp As Girder = girderlist(i)
                     girderlist(i) = girderlist(j)
                     girderlist(j) = temp
+                    num1 = num2
                 End If
             Next
         Next
