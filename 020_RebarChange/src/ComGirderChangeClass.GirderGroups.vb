@@ -141,12 +141,12 @@ Partial Public Class ComGirderChangeClass
                         OrElse ComponentMath.CalcDistance(girderline00pt0, GirderArcShape13pt) <= Me.size + 5 _
                         OrElse ComponentMath.CalcDistance(girderline00pt1, GirderArcShape13pt) <= Me.size + 5 Then
                             '加入一组中
-                            If GirderObj1.mainGirder = True Then
-                                GirderData.GirderList.Add(GirderObj1)
-                            End If
-                            GirderData.GirderGroupList.Add(GirderObj1)
                             If ComponentMath.IsArcParallel(girderline00, GirderArcShape12.arcobj) = True _
                             AndAlso ComponentMath.IsArcParallel(girderline01, GirderArcShape13.arcobj) Then
+                                If GirderObj1.mainGirder = True Then
+                                    GirderData.GirderList.Add(GirderObj1)
+                                End If
+                                GirderData.GirderGroupList.Add(GirderObj1)
                                 For Each GirderShapeObj In GirderObj1.llist0
                                     GirderLineList0.Add(CType(GirderShapeObj, PublicClass.GirderArcShape).arcobj)
                                 Next
@@ -164,6 +164,10 @@ Partial Public Class ComGirderChangeClass
                                 GoTo GOTO20
                             ElseIf ComponentMath.IsArcParallel(girderline01, GirderArcShape12.arcobj) = True _
                             AndAlso ComponentMath.IsArcParallel(girderline00, GirderArcShape13.arcobj) = True Then
+                                If GirderObj1.mainGirder = True Then
+                                    GirderData.GirderList.Add(GirderObj1)
+                                End If
+                                GirderData.GirderGroupList.Add(GirderObj1)
                                 For Each GirderShapeObj In GirderObj1.llist0
                                     GirderLineList1.Add(CType(GirderShapeObj, PublicClass.GirderArcShape).arcobj)
                                 Next
@@ -481,9 +485,9 @@ GOTO20:
     End Sub
 
     ''' <summary>
-    ''' Sorts by position first. A type pass then moves supports of type 1 or 2 ahead of those above
-    ''' 2. Among types above 2, a later support moves ahead when it is taller than the one first
-    ''' read at position i.
+    ''' Sorts by position first. A type pass then moves supports of type 0 ahead of all others and
+    ''' supports of type 1 or 2 ahead of those above 2. Among types above 2, a later support moves
+    ''' ahead when it is taller than the one now at position i.
     ''' </summary>
     Private Sub OrderSupport(ByRef supportList As List(Of SupportClass))
         For i As Integer = 0 To supportList.Count - 2
@@ -499,10 +503,10 @@ GOTO20:
             Next
         Next
         For i As Integer = 0 To supportList.Count - 1
-            Dim firstsupport As SupportClass = supportList(i)
             For i1 As Integer = i + 1 To supportList.Count - 1
+                Dim firstsupport As SupportClass = supportList(i)
                 Dim nextsupport As SupportClass = supportList(i1)
-                If nextsupport.TypeID = 0 AndAlso nextsupport.TypeID > 0 Then
+                If nextsupport.TypeID = 0 AndAlso firstsupport.TypeID > 0 Then
                     Dim SuppporData As SupportClass = supportList(i)
                     supportList(i) = supportList(i1)
                     supportList(i1) = SuppporData
