@@ -168,22 +168,26 @@ ByVal bzLineList As List(Of GraphicsBlock), ByVal bzTextList As List(Of TextObje
                 ' corners.
                 pointList0.RemoveAt(pointList0.Count - 1)
                 Dim minPoint As New PointDouble
+                Dim slabMinDistance As Double = Double.MaxValue
                 For Each pointTmp In pointList0
                     Dim distance As Double = ComponentMath.CalcDistance(pointTmp, tmpTextPoint)
-                    ' minDistance is not reset per slab, so each entry records the running minimum
-                    ' over all slabs seen so far. The check further down then keeps only entries
+                    ' Each entry records this slab's own nearest corner, and minDistance keeps the
+                    ' minimum over all slabs seen so far. The check further down then keeps only entries
                     ' within 2 of the final minimum.
-                    If distance > minDistance Then
+                    If distance > slabMinDistance Then
                         Continue For
                     End If
-                    minDistance = distance
+                    slabMinDistance = distance
                     minPoint = pointTmp
                 Next
-                If minDistance = Double.MaxValue Then
+                If slabMinDistance = Double.MaxValue Then
                     Continue For
                 End If
+                If slabMinDistance < minDistance Then
+                    minDistance = slabMinDistance
+                End If
                 Dim pointDisDic As New Dictionary(Of PointDouble, Double)
-                pointDisDic.Add(minPoint, minDistance)
+                pointDisDic.Add(minPoint, slabMinDistance)
                 minDistanceDic.Add(idTmp, pointDisDic)
             Next
             ' A label farther than 1000 from every corner is not attached to any slab.
