@@ -19,6 +19,8 @@ Public Class ExpansionJointIdentify
     Public Sub InitData(layerDatas As List(Of LayerDataClass), floorSlabShapeDatas As List(Of FloorSlabShapeDataClass), useLineIds As List(Of Integer), EJGraphyDataDic As Dictionary(Of Integer, ExpansionJointGraphyDataClass))
         Me.layerDatas = layerDatas
         Me.floorSlabShapeDatas = floorSlabShapeDatas
+        Me.useLineIds = useLineIds
+        Me.EJGraphyDataDic = EJGraphyDataDic
     End Sub
 
 
