@@ -457,7 +457,7 @@ Public Class FZGraphyClass
                 ' directions share a bucket. For example, 270 becomes 90.
                 p_angle = CInt(ComponentMath.GetLineAngle(ApArcPt1, ApArcPt2))
                 If p_angle >= 180 Then
-                    p_angle = p_angle - 180
+                    p_angle = p_angle Mod 180
                 End If
             ElseIf TypeOf pobj Is ArcBlock Then   ''aArc
                 ' Arcs are keyed 400 plus (360 - EndAng), so they sort after all lines. An arc
