@@ -110,6 +110,7 @@ Partial Public Class GJBoardChange
                         Dim len As Double = GetPtToObjMinLen(pt, beamItem.Profle)
                         If len > tmpMinLen Then Continue For
                         Dim ptCol1 As List(Of PointDouble) = CADCommGraphyClass.GetTowObjsIntersectPts(GetExtendLineArc(info.boardLine, beamItem.width / 2), beamItem.Profle)
+                        If ptCol1 Is Nothing OrElse ptCol1.Count = 0 Then Continue For
                         boundPt = ptCol1.First
                         tmpMinLen = len
                     Next
@@ -117,6 +118,7 @@ Partial Public Class GJBoardChange
                         Dim len As Double = GetPtToObjMinLen(pt, coreWallItem.Profle)
                         If len > tmpMinLen Then Continue For
                         Dim ptCol1 As List(Of PointDouble) = CADCommGraphyClass.GetTowObjsIntersectPts(GetExtendLineArc(info.boardLine, coreWallItem.width / 2), coreWallItem.Profle)
+                        If ptCol1 Is Nothing OrElse ptCol1.Count = 0 Then Continue For
                         boundPt = ptCol1.First
                         tmpMinLen = len
                     Next
