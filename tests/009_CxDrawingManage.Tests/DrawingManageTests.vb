@@ -130,6 +130,17 @@ Public Class DrawingManageTests
         app.DbM.CloseAll()
     End Sub
 
+    ' A wall table row takes the name read from its cell; giving it one returns.
+    <Fact>
+    Public Sub WallTable_RowGivenAWallName_KeepsIt()
+        Dim wallType = GetType(WallTableChangeForm).GetNestedType("WallData", Reflection.BindingFlags.NonPublic)
+        Dim wall = Activator.CreateInstance(wallType, True)
+        Dim wallName = wallType.GetProperty("WallName")
+        Dim naming = Threading.Tasks.Task.Run(Sub() wallName.SetValue(wall, "Q1"))
+        Assert.True(naming.Wait(5000), "Giving the row a wall name did not return.")
+        Assert.Equal("Q1", wallName.GetValue(wall))
+    End Sub
+
     <Fact>
     Public Sub AutomaticSplit_OfADrawingWithTwoFrames_GivesTwoDrawings()
         Dim dir As String = Nothing
@@ -202,5 +213,57 @@ Public Class DrawingManageTests
         Assert.Equal("图框数量：1", frm.lbDrawingNum.Text)
         frm.Close()
         app.DbM.CloseAll()
+    End Sub
+
+    ' A frame of sheet size A3 takes every outline lying inside it out of the lists that the later
+    ' frame searches look at, the last one of each list too.
+    <Fact>
+    Public Sub FrameOfASheetSize_TakesAllOutlinesInsideIt_TheLastToo()
+        Dim dir As String = Nothing
+        Dim app = NewApp(dir)
+        Dim cad = app.DrawingCadObj
+        cad.MakeCurrentOcx()
+        BelneVia.Command.ExcuteCmdManager.Excute(cad, GetType(DrawingFrameSplitFrm))
+        Dim frm = Application.OpenForms.OfType(Of DrawingFrameSplitFrm)().Single()
+        Dim frame As New MxDrawXLib.MxDrawPolylineClass()
+        For Each corner In {New Double() {0, 0}, New Double() {420, 0}, New Double() {420, 297}, New Double() {0, 297}}
+            frame.AddVertexAt(RaldaZa.MxBase.MxGraphic.GraphicConstruct.ConstructPoint(corner(0), corner(1), 0))
+        Next
+        Dim line = Function(x1 As Double, y1 As Double, x2 As Double, y2 As Double) CType(cad.ObjectIdToObject(cad.DrawLine(x1, y1, x2, y2)), MxDrawXLib.MxDrawEntity)
+        Dim outlines As New List(Of MxDrawXLib.MxDrawEntity) From {line(10, 10, 100, 10), line(20, 200, 300, 200)}
+        Dim lines As New List(Of MxDrawXLib.MxDrawEntity) From {line(50, 50, 50, 250), line(400, 20, 400, 280)}
+
+        Dim search As New GetDrawingFrameBorder(cad, New TreeView(), "图幅边界")
+        search.ReadXml()
+        Dim frames = search.GetRightDrawing(New List(Of MxDrawXLib.MxDrawEntity) From {frame}, outlines, lines)
+
+        Assert.Single(frames)
+        Assert.Empty(outlines)
+        Assert.Empty(lines)
+        frm.Close()
+        app.DbM.CloseAll()
+    End Sub
+
+    ' Replace all after the find text was cleared changes no cell: the cells found by the earlier
+    ' search keep their text.
+    <Fact>
+    Public Sub TableFind_ReplaceAllAfterTheFindTextWasCleared_ChangesNoCell()
+        Dim grid As New DataGridView()
+        grid.Columns.Add("num", "*")
+        grid.Columns.Add("del", "删除")
+        grid.Columns.Add("name", "名称")
+        grid.Rows.Add("1", "", "KL1")
+        grid.Rows.Add("2", "", "KL2")
+        Dim find As New TableFindFrm With {.mDataGridView = grid}
+        find.Show()
+
+        find.txtFindText.Text = "KL1"
+        find.btnFindNext.PerformClick()
+        find.txtFindText.Text = ""
+        find.txtReplaceText.Text = "KL9"
+        find.btnReplaceAll.PerformClick()
+
+        Assert.Equal({"KL1", "KL2"}, {CStr(grid.Rows(0).Cells(2).Value), CStr(grid.Rows(1).Cells(2).Value)})
+        find.Close()
     End Sub
 End Class

@@ -16,6 +16,10 @@ Public Class GeometryJobTests
         Return {New Double() {x1, y1, x2, y1}, New Double() {x2, y1, x2, y2}, New Double() {x2, y2, x1, y2}, New Double() {x1, y2, x1, y1}}
     End Function
 
+    Private Shared Function Seg(x1 As Double, y1 As Double, x2 As Double, y2 As Double) As PolyLineBlock
+        Return LayerObjectClass.ConstructGraphy(P(x1, y1), P(x2, y2))
+    End Function
+
     Private Shared Function Square(x As Double, y As Double, size As Double) As GraphicsBlock
         Return LayerObjectClass.ConstructGraphy({P(x, y), P(x + size, y), P(x + size, y + size), P(x, y + size), P(x, y)})
     End Function
@@ -63,9 +67,101 @@ Public Class GeometryJobTests
         Assert.Equal(2500.0, Math.Abs(over(0).CalcArea()), 3)
     End Sub
 
+    <Fact> Public Sub AShortLineBesideALongerParallelLineIsTheirGapAway()
+        Dim longLine = LayerObjectClass.ConstructGraphy(P(0, 0), P(100, 0))
+        Dim shortLine = LayerObjectClass.ConstructGraphy(P(10, 5), P(20, 5))
+        Assert.Equal(5.0, ComponentMath.CalcTwoCurveNearestDistance(shortLine, longLine), 6)
+    End Sub
+
+    <Fact> Public Sub CirclesTouchingFromOutsideMeetAtTheTouchPoint()
+        Dim ps() As PointDouble = Nothing
+        ComponentMath.GetTowArcIntersectPt(P(0, 0), 1.5, P(3, 0), 1.5, ps)
+        Assert.Single(ps)
+        Assert.Equal(1.5, ps(0).X, 6)
+        Assert.Equal(0.0, ps(0).Y, 6)
+    End Sub
+
+    ''' <summary>The arcs in the breaker's drawing, each as "start-end" in whole degrees, sorted.</summary>
+    Private Shared Function ArcSpans(b As MXGirderBreakClass) As String()
+        Return b.MxCadObj.GetAllEntity().Cast(Of MxDrawXLib.MxDrawArc)().Select(Function(a) CInt(a.StartAngle * 180 / Math.PI) & "-" & CInt(a.EndAngle * 180 / Math.PI)).OrderBy(Function(t) t).ToArray()
+    End Function
+
+    <Fact> Public Sub AnArcDrawnTwiceOnTheSameCircleIsKeptOnce()
+        Dim b As New MXGirderBreakClass
+        b.MxCadObj.SetZoomWindow(-200, -200, 200, 200)
+        b.DrawArc(P(0, 0), 100, 0, 90, 0)
+        b.DrawArc(P(0, 0), 100, 0, 90, 0)
+        Assert.Equal({"0-90"}, ArcSpans(b))
+    End Sub
+
+    <Fact> Public Sub AnArcOverlappingAnotherAtOneEndCutsItBackToTheJoin()
+        Dim b As New MXGirderBreakClass
+        b.MxCadObj.SetZoomWindow(-200, -200, 200, 200)
+        b.DrawArc(P(0, 0), 100, 0, 90, 0)
+        b.DrawArc(P(0, 0), 100, 45, 135, 0)
+        Assert.Equal({"0-45", "45-135"}, ArcSpans(b))
+    End Sub
+
     <Fact> Public Sub ShapesApartGiveNoOverlay()
         Dim over() As UnionBlock = Nothing
         OverlayClass.GetOverGraphy(Nothing, Square(0, 0, 100), Square(300, 0, 100), over)
         Assert.Null(over)
+    End Sub
+
+    <Fact> Public Sub SquareWithASpurGivesOneClosedLoop()
+        Dim lines() As PolyLineBlock = {Seg(10, 10, 100, 10), Seg(100, 10, 100, 100), Seg(100, 100, 10, 100), Seg(10, 100, 10, 10), Seg(100, 100, 150, 150), Seg(150, 150, 200, 150)}
+        Dim loops() As UnionBlock = Nothing
+        LayerObjectClass.ConstructAreaGraphy(lines, Nothing, loops)
+        Assert.Single(loops)
+        Assert.Equal(4, loops(0).data.Count)
+    End Sub
+
+    <Fact> Public Sub LineCrossingAnArcMeetsItOnTheArc()
+        Dim arc As GraphicsBlock = LayerObjectClass.ConstructGraphy(P(1000, 1000), 100, 0, 90)
+        Dim pt As PointDouble = LayerObjectClass.GetTowGraphyPt(Seg(1050, 1000, 1050, 1200), arc)
+        Assert.Equal(1050.0, pt.X, 3)
+        Assert.Equal(1000 + Math.Sqrt(7500), pt.Y, 3)
+    End Sub
+
+    <Fact> Public Sub ArcsOverlappingPastZeroDegreesShareOnlyTheirCommonPart()
+        Dim a1 As GraphicsBlock = LayerObjectClass.ConstructGraphy(P(1000, 1000), 100, 330, 30)
+        Dim a2 As GraphicsBlock = LayerObjectClass.ConstructGraphy(P(1000, 1000), 100, 0, 60)
+        Assert.Equal(52, LayerObjectClass.GetCrossPartLen(a1, a2))
+        Assert.Equal(100 * Math.PI / 6, LayerObjectClass.GetCrossPartObj(a1, a2).CalcLen(), 2)
+    End Sub
+
+    <Fact> Public Sub MirrorLeavesTheInputPolylineAsItWas()
+        Dim poly As PolyLineBlock = CType(Square(0, 0, 100), PolyLineBlock)
+        Dim before() As PointDouble = CType(poly.ps.Clone(), PointDouble())
+        Dim mirrored As GraphicsBlock = SameGraphyClass.GetMirrorObj(poly, 90)
+        Assert.NotNull(mirrored)
+        Assert.Equal(before, poly.ps)
+    End Sub
+
+    ''' <summary>Parts of arc left uncovered by a covering circle (500,500) r 100, from both arc routines.</summary>
+    Private Shared Function Uncovered(arc As ArcBlock, byBox As Boolean) As ArcBlock()
+        Dim cover As GraphicsBlock = LayerObjectClass.ConstructGraphy(P(500, 500), 100, 0, 360)
+        Dim path As Drawing.Drawing2D.GraphicsPath = Nothing
+        LayerObjectClass.GraphyTransPath(cover, path)
+        Dim left() As ArcBlock = Nothing
+        If byBox Then
+            Dim col1 As Collection = Nothing, col2 As Collection = Nothing
+            OverlayClass.ArcNotOverLayGraphy(arc, OverlayClass.GetMbrByAreaObj(arc, col1), col1, cover, OverlayClass.GetMbrByAreaObj(cover, col2), col2, path, False, left)
+        Else
+            OverlayClass.ArcNotOverLayGraphy(arc, cover, path, False, left)
+        End If
+        path.Dispose()
+        Return left
+    End Function
+
+    <Fact> Public Sub ArcApartFromACoveringCircleIsKeptAndAnArcInsideIsNot()
+        For Each byBox In {False, True}
+            Dim apart As ArcBlock = LayerObjectClass.ConstructGraphy(P(590, 590), 5, 0, 90)
+            Dim left() As ArcBlock = Uncovered(apart, byBox)
+            Assert.NotNull(left)
+            Assert.Single(left)
+            Assert.Equal(apart.CalcLen(), left(0).CalcLen(), 3)
+            Assert.Null(Uncovered(LayerObjectClass.ConstructGraphy(P(510, 510), 5, 0, 90), byBox))
+        Next
     End Sub
 End Class

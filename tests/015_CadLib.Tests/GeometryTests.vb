@@ -70,6 +70,35 @@ Public Class GeometryTests
         Assert.All(inner, Sub(g) Assert.Equal(50.0, g.CalcArea()))
     End Sub
 
+    <Fact> Public Sub ClosedPolylineOnTheLayerLeavesTheOtherAreasTraced()
+        Dim cad As New CadCore
+        Dim c = Pts(0, 0, 10, 0, 10, 10, 0, 10)
+        For i = 0 To 3
+            cad.AppendObject(7, New PolyLineBlock With {.ps = {c(i), c((i + 1) Mod 4)}}, New GraphyRec)
+        Next
+        cad.AppendObject(7, New PolyLineBlock With {.ps = {c(0), c(2)}}, New GraphyRec)
+        cad.AppendObject(7, New PolyLineBlock With {.ps = Pts(10, 10, 20, 20)}, New GraphyRec) ' dangling edge
+        cad.AppendObject(7, New PolyLineBlock With {.ps = Pts(30, 0, 40, 0, 40, 10, 30, 0)}, New GraphyRec) ' closed triangle
+        Dim inner() As GraphicsBlock = Nothing
+        cad.GetInnerArea({7}, inner)
+        Assert.Equal(2, inner.Length)
+        Assert.All(inner, Sub(g) Assert.Equal(50.0, g.CalcArea()))
+    End Sub
+
+    <Fact> Public Sub UnionOfAPolylineAndAnArcHasTheAreaOfTheSameOutlineInLines()
+        Dim top As New ArcBlock With {.StartAng = 0, .EndAng = 180}
+        top.DblMbr = New MBRDoubleVar With {.XMin = -10, .YMin = -10, .XMax = 10, .YMax = 10}
+        Dim byPolyline As New UnionBlock
+        byPolyline.data.Add(New PolyLineBlock With {.ps = Pts(10, 0, 10, -10, -10, -10, -10, 0)})
+        byPolyline.data.Add(top)
+        Dim byLines As New UnionBlock
+        byLines.data.Add(New PolyLineBlock With {.ps = Pts(10, 0, 10, -10)})
+        byLines.data.Add(New PolyLineBlock With {.ps = Pts(10, -10, -10, -10)})
+        byLines.data.Add(New PolyLineBlock With {.ps = Pts(-10, -10, -10, 0)})
+        byLines.data.Add(top)
+        Assert.Equal(byLines.CalcArea(), byPolyline.CalcArea())
+    End Sub
+
     <Fact> Public Sub DeleteLayerRemovesTheLayer()
         Dim cad As New CadCore
         cad.AppendObject(3, New LineBlock, New GraphyRec)

@@ -9,11 +9,19 @@ Public Class AxisRecognitionTests
     ' Axes 1-3 run up at x = 0, 6000, 12000 and A-C across at y = 0, 6000, 12000, each from -1000 to
     ' 13000. A bubble sits at the top or left end: a 1000 leader on from the axis end, then a circle
     ' of radius 400 with the name in it.
-    Private Shared Function DrawGrid(cad As AxMxDrawX, skipBubble As String) As AxisParam
+    Private Shared Function DrawGrid(cad As AxMxDrawX, skipBubble As String, Optional polylineAxis As String = "") As AxisParam
         Dim names() As String = {"1", "2", "3", "A", "B", "C"}
         For i As Integer = 0 To 2
             Dim c As Double = i * 6000
-            cad.DrawLine(c, -1000, c, 13000)
+            If names(i) = polylineAxis Then
+                ' The axis drawn as a two-point polyline instead of a line.
+                Dim pl As New MxDrawPolyline
+                pl.AddVertexAt(GraphicConstruct.ConstructPoint(c, -1000))
+                pl.AddVertexAt(GraphicConstruct.ConstructPoint(c, 13000))
+                cad.DrawEntity(pl)
+            Else
+                cad.DrawLine(c, -1000, c, 13000)
+            End If
             cad.DrawLine(-1000, c, 13000, c)
             If names(i) <> skipBubble Then DrawBubble(cad, c, 13000, 0, 1, names(i))
             If names(i + 3) <> skipBubble Then DrawBubble(cad, -1000, c, -1, 0, names(i + 3))
@@ -45,6 +53,14 @@ Public Class AxisRecognitionTests
             ' first, so the bubbles of 1-3 are at the end and those of A-C at the start.
             Assert.Equal({"1:0,-1000-0,14000:End", "2:6000,-1000-6000,14000:End", "3:12000,-1000-12000,14000:End",
                           "A:-2000,0-13000,0:Start", "B:-2000,6000-13000,6000:Start", "C:-2000,12000-13000,12000:Start"}, found)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GetAxisData_AxisDrawnAsAPolylineDoesNotStopTheRecognition()
+        Using cad As New AxMxDrawX()
+            Dim found = New AiRecoAxis(DrawGrid(cad, "", "2")).GetAxisData().GetListAxisInstance()
+            Assert.Equal({"1", "2", "3", "A", "B", "C"}, found.Select(Function(a) a.DisPlayName).OrderBy(Function(n) n))
         End Using
     End Sub
 

@@ -17,4 +17,21 @@ Public Class BeamLabelTests
         Assert.False(ComponentStrUtil.RecoSpanAndSize("   ", New BeamInfo.BeamDim))
     End Sub
 
+    <Fact>
+    Public Sub SameTextEntity_KeepsLabelsWhoseRoundedCoordinatesOnlyReadAlike()
+        ' (1, 23) and (12, 3) are different places; (1.2, 22.8) rounds to the first of them.
+        Dim texts As New SameTextEntityCalss
+        Assert.True(texts.AddText(TextAt(1, 23)))
+        Assert.True(texts.AddText(TextAt(12, 3)))
+        Assert.False(texts.AddText(TextAt(1.2, 22.8)))
+    End Sub
+
+    Private Shared Function TextAt(x As Double, y As Double) As MxDrawXLib.MxDrawText
+        Dim pt As New MxDrawXLib.MxDrawPoint
+        pt.x = x : pt.y = y
+        Dim t As New MxDrawXLib.MxDrawText
+        t.Position = pt
+        Return t
+    End Function
+
 End Class

@@ -38,4 +38,18 @@ Public Class DrawingTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub GetEntityOfXData_WithoutLayerOrTypeFindsTheTaggedEntity()
+        Using cad As New AxMxDrawX()
+            Dim tagged = TryCast(cad.ObjectIdToObject(cad.DrawLine(0, 0, 10, 0)), MxDrawEntity)
+            tagged.SetxDataLong("TAG", 0, 5)
+            cad.DrawLine(0, 5, 10, 5)
+            cad.MakeCurrentOcx()
+            ' Layer and type are left at their defaults, so neither narrows the search.
+            Dim found As List(Of MxDrawEntity) = GraphicFilter.GetEntityOfXData("TAG", 5)
+            Assert.Equal(1, found.Count)
+            Assert.Equal(tagged.ObjectID, found(0).ObjectID)
+        End Using
+    End Sub
+
 End Class

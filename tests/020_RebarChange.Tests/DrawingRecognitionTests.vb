@@ -79,6 +79,26 @@ Public Class DrawingRecognitionTests
         Assert.Equal({0.0, 150.0, 6000.0, 150.0}, centre.SelectMany(Function(p) {Math.Round(p.X, 6), Math.Round(p.Y, 6)}))
     End Sub
 
+    <Fact> Public Sub CoverOfABarInsideARoundColumnIsItsGapToTheEdge()
+        ' A round column edge: an arc of radius 500 about (1000, 1000), and a bar 450 from the centre
+        ' within its sweep.
+        Dim edge = GraphicsMathLib.LayerObjectClass.ConstructGraphy(New PointDouble(1000, 1000), 500, 0, 180)
+        Assert.Equal(50.0, Math.Round(RebarCommClass.GetPtToObjbhcPLy(New PointDouble(1000, 550), edge), 6))
+    End Sub
+
+    <Fact> Public Sub LevelTextGoesToTheNearCornerOfEachSlabItStandsBetween()
+        ' Two 4000 square slabs 3 apart; a level text above the gap is about 500 from a corner
+        ' of each, nearer the left one by less than 2.
+        Dim slabs As New List(Of GraphicsBlock) From {
+            Cad(Outline(0, 0, 4000, 0, 4000, 4000, 0, 4000)), Cad(Outline(4003, 0, 8003, 0, 8003, 4000, 4003, 4000))}
+        Dim level = CType(Cad(Text("3.500", 4001, 4500, 100)), TextObjectBlock)
+        Dim pav As New ComPavementIdentify
+        pav.InitData("1F", "", Nothing, New List(Of GraphicsBlock), New List(Of TextObjectBlock) From {level}, slabs)
+        Dim res = pav.PavementChangeMain()
+        Dim got = res.Select(Function(p) String.Join(";", p.PointHeightDic.Where(Function(kv) kv.Value IsNot Nothing).Select(Function(kv) kv.Key.X & "," & kv.Key.Y & "=" & kv.Value.TextObj.TextStr))).OrderBy(Function(t) t)
+        Assert.Equal({"4000,4000=3.500", "4003,4000=3.500"}, got)
+    End Sub
+
     <Fact> Public Sub SlabRebarLineGetsItsLabelAndTheSlabItLiesIn()
         ' A 6000 x 4000 slab between two 300 wide beams, and one bottom bar across it with its label.
         Dim boards As New List(Of BoardData) From {New BoardData With {.MxId = "B1", .Profle = Outline(0, 0, 6000, 0, 6000, 4000, 0, 4000)}}
