@@ -239,7 +239,6 @@ Partial Public Class ComponentMath
     Public Shared Function GetArcArcPt(ByVal OriginPt1 As PointDouble, ByVal Radius1 As Double, ByVal StarAngle1 As Double, _
                                        ByVal EndAngle1 As Double, ByVal OriginPt2 As PointDouble, _
                                        ByVal Radius2 As Double, ByVal StarAngle2 As Double, ByVal EndAngle2 As Double) As PointDouble
-        Dim tmp As New PointDouble
         Dim rPT As New PointDouble
         If IsSamePoint(OriginPt1, OriginPt2) And Abs(Radius1 - Radius2) < 1 Then
             If Abs(StarAngle1 - EndAngle2) < 0.1 Then
