@@ -2,6 +2,9 @@
 # Builds the solution and runs every test project under tests/ with the xunit console runner under Mono and Xvfb.
 # Prints a closing line "N passed, N failed"; exits non-zero on a failed build or a failed test.
 set -uo pipefail
+# The progress windows' worker threads (005) call Application.DoEvents, which under Mono reads the X connection beside
+# the UI thread; Xlib's input-method code is not safe for that and crashed the run at random: input methods are off.
+export MONO_WINFORMS_XIM_STYLE=disabled
 cd "$(dirname "$0")"
 dotnet build AlvoRa.sln -c Debug -nologo -v q || { echo "build failed"; exit 1; }
 runner="$(ls "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)"
