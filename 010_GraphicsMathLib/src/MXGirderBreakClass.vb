@@ -2209,27 +2209,11 @@ Public Class MXGirderBreakClass
     End Function
 
     Private Sub SortByDistanceDesc(ByVal Pt As PointDouble, ByVal Ps() As PointDouble)
-        For i As Integer = 0 To Ps.Length - 2
-            For j As Integer = i + 1 To Ps.Length - 1
-                If CalcDistance(Pt, Ps(j)) > CalcDistance(Pt, Ps(i)) Then
-                    Dim tp As PointDouble = Ps(i)
-                    Ps(i) = Ps(j)
-                    Ps(j) = tp
-                End If
-            Next
-        Next
+        Array.Sort(Ps, Function(a, b) CalcDistance(Pt, b).CompareTo(CalcDistance(Pt, a)))
     End Sub
 
     Private Sub SortBySweepDesc(ByVal Orig As PointDouble, ByVal StartAngle As Double, ByVal Ps() As PointDouble)
-        For i As Integer = 0 To Ps.Length - 2
-            For j As Integer = i + 1 To Ps.Length - 1
-                If GetSweepAngle(Ps(j), Orig, StartAngle) > GetSweepAngle(Ps(i), Orig, StartAngle) Then
-                    Dim tp As PointDouble = Ps(i)
-                    Ps(i) = Ps(j)
-                    Ps(j) = tp
-                End If
-            Next
-        Next
+        Array.Sort(Ps, Function(a, b) GetSweepAngle(b, Orig, StartAngle).CompareTo(GetSweepAngle(a, Orig, StartAngle)))
     End Sub
 
 End Class

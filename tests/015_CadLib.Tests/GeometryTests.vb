@@ -56,7 +56,8 @@ Public Class GeometryTests
         Assert.Equal(0, rs.Count)
     End Sub
 
-    <Fact> Public Sub SquareWithADiagonalGivesTwoClosedTriangles()
+    ''' <summary>Layer 7 holding a 10 square of lines, its diagonal and a dangling edge.</summary>
+    Private Shared Function SquareWithADiagonal() As CadCore
         Dim cad As New CadCore
         Dim c = Pts(0, 0, 10, 0, 10, 10, 0, 10)
         For i = 0 To 3
@@ -64,6 +65,11 @@ Public Class GeometryTests
         Next
         cad.AppendObject(7, New PolyLineBlock With {.ps = {c(0), c(2)}}, New GraphyRec)
         cad.AppendObject(7, New PolyLineBlock With {.ps = Pts(10, 10, 20, 20)}, New GraphyRec) ' dangling edge
+        Return cad
+    End Function
+
+    <Fact> Public Sub SquareWithADiagonalGivesTwoClosedTriangles()
+        Dim cad = SquareWithADiagonal()
         Dim inner() As GraphicsBlock = Nothing
         cad.GetInnerArea({7}, inner)
         Assert.Equal(2, inner.Length)
@@ -71,13 +77,7 @@ Public Class GeometryTests
     End Sub
 
     <Fact> Public Sub ClosedPolylineOnTheLayerLeavesTheOtherAreasTraced()
-        Dim cad As New CadCore
-        Dim c = Pts(0, 0, 10, 0, 10, 10, 0, 10)
-        For i = 0 To 3
-            cad.AppendObject(7, New PolyLineBlock With {.ps = {c(i), c((i + 1) Mod 4)}}, New GraphyRec)
-        Next
-        cad.AppendObject(7, New PolyLineBlock With {.ps = {c(0), c(2)}}, New GraphyRec)
-        cad.AppendObject(7, New PolyLineBlock With {.ps = Pts(10, 10, 20, 20)}, New GraphyRec) ' dangling edge
+        Dim cad = SquareWithADiagonal()
         cad.AppendObject(7, New PolyLineBlock With {.ps = Pts(30, 0, 40, 0, 40, 10, 30, 0)}, New GraphyRec) ' closed triangle
         Dim inner() As GraphicsBlock = Nothing
         cad.GetInnerArea({7}, inner)
