@@ -74,9 +74,9 @@ Partial Public Class GJBoardChange
                             End If
                         Next
                         '如果分割后为2段的话，需要计算尺寸。
-                        If graghBlocks2.Length > 1 Then
-                            Dim block1 As GraphicsBlock = graghBlocks2(0)
-                            Dim block2 As GraphicsBlock = graghBlocks2(1)
+                        If dis.Count > 1 Then
+                            Dim block1 As GraphicsBlock = dis(0)
+                            Dim block2 As GraphicsBlock = dis(1)
                             ' Two board fragments of nearly equal length (within 50) mean the mark
                             ' is centred, so both sides take the annotated size.
                             If Math.Abs(block1.CalcLen - block2.CalcLen) < 50 Then
@@ -350,8 +350,8 @@ Partial Public Class GJBoardChange
                     GetArcLineIntersectPt(ptA, ptB, basicPt, r, sTTANG, eTTANG, pts)
                     If pts IsNot Nothing AndAlso pts.Length > 0 Then
                         For i = 0 To pts.Length - 1
-                            Ptp = pts(i)
-                            If (IsINArc(Ptp, basicPt, r, sTTANG, eTTANG)) Then
+                            If (IsINArc(pts(i), basicPt, r, sTTANG, eTTANG)) Then
+                                Ptp = pts(i)
                                 Exit For
                             End If
                         Next
@@ -394,8 +394,8 @@ Partial Public Class GJBoardChange
                     GetArcLineIntersectPt(ptA, ptB, basicPt, r, sTTANG, eTTANG, pts)
                     If pts IsNot Nothing AndAlso pts.Length > 0 Then
                         For i = 0 To pts.Length - 1
-                            Ptp = pts(i)
-                            If (IsINArc(Ptp, basicPt, r, sTTANG, eTTANG)) Then
+                            If (IsINArc(pts(i), basicPt, r, sTTANG, eTTANG)) Then
+                                Ptp = pts(i)
                                 Exit For
                             End If
                         Next
