@@ -197,8 +197,8 @@ Partial Public Class GJBoardChange
                 If IsSamePoint(leftPt, stPt) = True OrElse IsSamePoint(rightPt, stPt) = True Then
                     ' The matched hook is taken out of the caller's list, so no later bar can
                     ' claim it.
-                    hookLines.RemoveAt(j)
                     Dim curDirection = GetDirection(leftPt, rightPt, edPt)
+                    If curDirection = -1 OrElse curDirection = 1 Then hookLines.RemoveAt(j)
                     If curDirection = -1 Then
                         info.bjType = GJBoardProperty.BJ_DJ
                         info.bjName = GJBoardProperty.BJ_DJMBLP
@@ -209,8 +209,8 @@ Partial Public Class GJBoardChange
                         Exit For
                     End If
                 ElseIf IsSamePoint(leftPt, edPt) = True OrElse IsSamePoint(rightPt, edPt) = True Then
-                    hookLines.RemoveAt(j)
                     Dim curDirection = GetDirection(leftPt, rightPt, stPt)
+                    If curDirection = -1 OrElse curDirection = 1 Then hookLines.RemoveAt(j)
                     If curDirection = -1 Then
                         info.bjType = GJBoardProperty.BJ_DJ
                         info.bjName = GJBoardProperty.BJ_DJMBLP
