@@ -263,10 +263,11 @@ Partial Public Class GJBoardChange
             Dim isPt1In As Boolean = False
             Dim isPt2In As Boolean = False
             For Each independentProfile As IndependentProfle In info.IndependentList
-                ' Because of ElseIf, a member that contains pt1 is not tested for pt2.
+                ' Each member is tested for both ends of the span.
                 If OverlayClass.IsPointInGraphy(independentProfile.Profle, pt1) Then
                     isPt1In = True
-                ElseIf OverlayClass.IsPointInGraphy(independentProfile.Profle, pt2) Then
+                End If
+                If OverlayClass.IsPointInGraphy(independentProfile.Profle, pt2) Then
                     isPt2In = True
                 End If
             Next
