@@ -384,18 +384,22 @@ Partial Public Class GJBoardChange
         If info.BeamList.Count + info.CoreWallList.Count >= 1 Then
             Dim tmps1 As GraphicsBlock() = Nothing
             ' The first board whose overlap with the board line is at least a third of that
-            ' board's MBR XMax or YMax sets the measuring point. XMax and YMax are taken as
-            ' absolute values and cut to Integer.
+            ' board's MBR width or height sets the measuring point. The width and height are cut
+            ' to Integer.
+            Dim boardFound As Boolean = False
             For Each b In info.BoardList
                 GraphicsMathLib.OverlayClass.GetOverObj1Graphy(PubModule.CadObj, info.boardLine, b.Profle, tmps1)
                 If tmps1 IsNot Nothing Then
                     Dim len1 As Double = tmps1(0).CalcLen()
-                    Dim x As Integer = Math.Abs(b.Profle.MBR.XMax)
-                    Dim y As Integer = Math.Abs(b.Profle.MBR.YMax)
-                    If len1 >= x / 3 OrElse len1 >= y / 3 Then Exit For
+                    Dim x As Integer = Math.Abs(b.Profle.MBR.XMax - b.Profle.MBR.XMin)
+                    Dim y As Integer = Math.Abs(b.Profle.MBR.YMax - b.Profle.MBR.YMin)
+                    If len1 >= x / 3 OrElse len1 >= y / 3 Then
+                        boardFound = True
+                        Exit For
+                    End If
                 End If
             Next
-            If tmps1 IsNot Nothing Then pm = GraphicsMathLib.ComponentMath.GetLineArcMiddlePoint(tmps1(0))
+            If boardFound AndAlso tmps1 IsNot Nothing Then pm = GraphicsMathLib.ComponentMath.GetLineArcMiddlePoint(tmps1(0))
             ' The perpendicular through pm reaches the board line length plus 500 to each side. A
             ' 3000 line gives 3500 per side, 7000 in all.
             extenPt11 = GraphicsMathLib.ComponentMath.GetExtendPt(pm, angleReverStore90, info.boardLine.CalcLen + 500)
@@ -436,7 +440,7 @@ Partial Public Class GJBoardChange
                     Next
                     If tag = False Then Continue For
 
-                Else
+                ElseIf TypeOf zzGraphy Is PolyLineBlock Then
                     Dim leftPt As New PointDouble
                     Dim rightPt As New PointDouble
                     GetLocationLeftAndRight(CType(zzGraphy, PolyLineBlock).ps(0), CType(zzGraphy, PolyLineBlock).ps(1), leftPt, rightPt)
@@ -446,7 +450,8 @@ Partial Public Class GJBoardChange
                     rightPt = GraphicsMathLib.ComponentMath.GetExtendPt(leftPt, rightPt, 200)
                     retPT = GraphicsMathLib.ComponentMath.GetTowLineIntersecPt(leftPt, rightPt, extenPt11, extenPt12)
                     If GraphicsMathLib.ComponentMath.IsOnSect(retPT, leftPt, rightPt) = False Then Continue For
-
+                Else
+                    Continue For
                 End If
                 Dim dir As Integer = GetDirection(pt1, pt2, retPT)
                 ' GetDirection picks the side: 1 feeds bzfwLen1 and -1 feeds bzfwLen2. Each value
