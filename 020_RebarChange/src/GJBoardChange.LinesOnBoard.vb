@@ -259,9 +259,9 @@ Partial Public Class GJBoardChange
                     maxMbr = GetMaxMbr(maxMbr, ConstructGraphy(rightPt1, leftPt1).DblMbr)
                 End If
                 Dim sweepIndexList As List(Of Integer) = BoardQuadData.quadTreeZz.GetIdListByMBR(maxMbr)
-                ' No candidates ends the whole procedure, not just this edge, so later entries in
-                ' infoList are left unmeasured.
-                If sweepIndexList Is Nothing OrElse sweepIndexList.Count = 0 Then Exit Sub
+                ' No candidates skips only this board; later boards and entries in infoList are
+                ' still measured.
+                If sweepIndexList Is Nothing OrElse sweepIndexList.Count = 0 Then Continue For
                 ' Duplicate ids are removed so no candidate is measured twice.
                 sweepIndexList = sweepIndexList.Distinct.ToList
                 For Each cId In sweepIndexList
