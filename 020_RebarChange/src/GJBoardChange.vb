@@ -51,10 +51,13 @@ Partial Public Class GJBoardChange
         '取数字的外接矩形
         Dim numsize As New SizeF
         Dim gp2 As New Drawing2D.GraphicsPath()
+        Dim ff As New FontFamily("Consolas")
         ' Measures the string at a fixed em size of 200 in Consolas, so the box length depends
         ' only on the characters, not on the drawn text height.
-        gp2.AddString(textobj.TextStr, New FontFamily("Consolas"), 2, 200.0F, New PointF(0.0F, 0.0F), StringFormat.GenericDefault)
+        gp2.AddString(textobj.TextStr, ff, 2, 200.0F, New PointF(0.0F, 0.0F), StringFormat.GenericDefault)
         Dim numRec = gp2.GetBounds()
+        gp2.Dispose()
+        ff.Dispose()
 
         '单行文字最后的处理
         Dim pt1 = New PointDouble(textobj.X, textobj.Y)
@@ -495,9 +498,9 @@ Partial Public Class GJBoardChange
                 If ComponentMath.IsSamePoint(pt1, hookPoint1) OrElse ComponentMath.IsSamePoint(pt2, hookPoint1) Then
                     ' A matched hook is taken out of the shared list, so a later edge cannot use
                     ' it again.
-                    hookLines.RemoveAt(i)
                     '判断几号点在右边
                     Dim rightBegin = GetDirection(pt1, pt2, hookPoint2)
+                    If rightBegin = -1 OrElse rightBegin = 1 Then hookLines.RemoveAt(i)
                     If rightBegin = -1 Then
                         info.Loction = "左边"
                         Exit For
@@ -508,8 +511,8 @@ Partial Public Class GJBoardChange
                 ElseIf ComponentMath.IsSamePoint(pt1, hookPoint2) OrElse ComponentMath.IsSamePoint(pt2, hookPoint2) Then
                     '钩子线的终点在板边线的端点
                     '判断几号点在右边
-                    hookLines.RemoveAt(i)
                     Dim rightBegin = GetDirection(pt1, pt2, hookPoint1)
+                    If rightBegin = -1 OrElse rightBegin = 1 Then hookLines.RemoveAt(i)
                     If rightBegin = -1 Then
                         info.Loction = "左边"
                         Exit For
