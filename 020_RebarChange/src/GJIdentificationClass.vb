@@ -1229,8 +1229,8 @@ Public Class GJIdentificationClass
                 If (count1 Mod 2) = 0 Then   '如果是2的倍数
                     Dim bNum As Double = count1 / 2
                     ' The order of calls matters. Info1 must be placed at both ends before
-                    ' AddZXSteelInfo3 fills everything still unset with Info2. Each group must
-                    ' hold at least the larger of the two counts, or the indexer throws.
+                    ' AddZXSteelInfo3 fills everything still unset with Info2. A group with
+                    ' fewer bars than a count gives all its bars Info1.
                     AddZXSteelInfo1(zxSteelTextDic, ZXSteelLi2, Info1, bNum)
                     AddZXSteelInfo2(zxSteelTextDic, ZXSteelLi2, Info1, bNum)
                     AddZXSteelInfo3(zxSteelTextDic, ZXSteelLi2, Info2)
@@ -1330,7 +1330,7 @@ Public Class GJIdentificationClass
     ''' 6 and 5.
     ''' </summary>
     Private Shared Sub AddZXSteelInfo2(zxSteelTextDic As Dictionary(Of Integer, String), bZXSteelGraphys1 As List(Of GraphyTableClass), bInfo1 As String, count As Double)
-        For i As Double = 0 To count - 1
+        For i As Double = 0 To Math.Min(count, bZXSteelGraphys1.Count) - 1
             Dim Graphy As GraphyTableClass = bZXSteelGraphys1(bZXSteelGraphys1.Count - 1 - i)
 
 
@@ -1345,7 +1345,7 @@ Public Class GJIdentificationClass
     ''' This takes count bars from the start of the list, at indexes 0 through count-1.
     ''' </summary>
     Private Shared Sub AddZXSteelInfo1(zxSteelTextDic As Dictionary(Of Integer, String), bZXSteelGraphys1 As List(Of GraphyTableClass), bInfo1 As String, count As Double)
-        For i As Double = 0 To count - 1
+        For i As Double = 0 To Math.Min(count, bZXSteelGraphys1.Count) - 1
             Dim Graphy As GraphyTableClass = bZXSteelGraphys1(CInt(i))
             If zxSteelTextDic.ContainsKey(Graphy.orderId) Then
                 Continue For
@@ -1361,7 +1361,7 @@ Public Class GJIdentificationClass
     ''' </summary>
     Public Shared Sub GraphicsSort(ByRef Graphicslist As List(Of GraphyTableClass))
         '方法一：冒泡排序
-        If Graphicslist Is Nothing OrElse Graphicslist.Count = 1 Then
+        If Graphicslist Is Nothing OrElse Graphicslist.Count <= 1 Then
             Return
         End If
         If TypeOf Graphicslist(0).obj Is CadLib.PolyLineBlock Then
