@@ -39,7 +39,7 @@ Partial Public Class GJPoleChange
             ' One pass per entry of the split name texts. Each pass takes out the texts it
             ' picked, so the next pass picks from what is left.
             For k = 0 To bookCaseTextList.Count - 1
-                LayerObjectClass.GetExtenGraphy(newPolyLine, 350, newPolyLine, False)
+                LayerObjectClass.GetExtenGraphy(poleDataGroup.PoleObj, 350, newPolyLine, False)
                 Dim crossDisRebarDic As New Dictionary(Of Double, Double)
                 Dim crossDisRebarDic2 As New Dictionary(Of Double, Double)
 
@@ -290,7 +290,7 @@ Partial Public Class GJPoleChange
                         End If
                     End If
 
-                    If isInPoint = False AndAlso groupText.ColumnDetailsText.HoopingTexts.Count > 0 Then
+                    If isInPoint = False AndAlso groupText.ColumnDetailsText.HoopingTexts.Count > 0 AndAlso minRadiu < Double.MaxValue Then
                         '第四步，筛选有无箍筋交点在集中筋联合图元上面
                         For Each hoopingGraphy In poleDataGroup.ColumnDetailsData.ColumnDetailsRebarGraphy.HoopingGraphys
                             Dim extenLineArc As GraphicsBlock = Nothing
