@@ -368,13 +368,13 @@ Partial Public Class GJPoleChange
                     For i As Integer = 0 To tabledetailGraphys.Count - 1
                         Dim tabledeatilobj As GraphyTableClass = tabledetailGraphys(i)
                         isSameBj = False
-                        If CType(tabledeatilobj.obj, UnionBlock).data.Count >= 4 Then
+                        If TypeOf tabledeatilobj.obj Is UnionBlock AndAlso CType(tabledeatilobj.obj, UnionBlock).data.Count >= 4 Then
                             Dim dif As Double = Double.MaxValue
                             Dim targetIndex As Integer = -1
                             For j As Integer = 0 To hoopingGraphys.Count - 1
                                 Dim tablegraghyobj As GraphyTableClass = hoopingGraphys(j)
                                 If difDicts.ContainsKey(j) Then Continue For
-                                If CType(tablegraghyobj.obj, UnionBlock).data.Count < 4 Then
+                                If Not TypeOf tablegraghyobj.obj Is UnionBlock OrElse CType(tablegraghyobj.obj, UnionBlock).data.Count < 4 Then
                                     Continue For
                                 End If
 
@@ -406,7 +406,7 @@ Partial Public Class GJPoleChange
                             For j As Integer = 0 To hoopingGraphys.Count - 1
                                 Dim tablegraghyobj As GraphyTableClass = hoopingGraphys(j)
                                 If difDicts.ContainsKey(j) Then Continue For
-                                If CType(tablegraghyobj.obj, UnionBlock).data.Count >= 4 Then
+                                If TypeOf tablegraghyobj.obj Is UnionBlock AndAlso CType(tablegraghyobj.obj, UnionBlock).data.Count >= 4 Then
                                     Continue For
                                 End If
                                 Dim lineobj2pt1 As PointDouble = Nothing, lineobj2pt2 As PointDouble = Nothing
