@@ -308,6 +308,8 @@ Partial Public Class GJPoleChange
         ElseIf TypeOf extenObj Is EllipseBlock Then
             LayerObjectClass.ElliTransPath(extenObj, exrefter2)
         End If
+        If exrefter IsNot Nothing Then exrefter.Dispose()
+        If exrefter2 IsNot Nothing Then exrefter2.Dispose()
         OrderClass.LineSort(rebarObjist)
         CADCommGraphyClass.ConnectJoinLineIsSamePoint(rebarObjist, 1)  '连通所有可能连通的所有线。这样可以提高后续的效率,连通又相交的线。
 
@@ -427,7 +429,7 @@ Partial Public Class GJPoleChange
         If rebarGraphyList.Count = 0 Then
             Return resultGraphyList
         End If
-        While rebarGraphyList.Count - 1 > 0
+        While rebarGraphyList.Count > 0
             Dim curGraphy = rebarGraphyList(0)
             rebarGraphyList.RemoveAt(0)
             Dim curLineObj = TryCast(curGraphy, PolyLineBlock)
