@@ -78,8 +78,8 @@ Partial Public Class GJPoleChange
                     Dim conditon As Boolean = ((GraphicsMathLib.LayerObjectClass.IsVirticalObj(SectionFromObj, toSectionObj) AndAlso Math.Abs(shortestLen - toSectionObj.CalcLen) <= 80))
                     If conditon OrElse CADComponentMath.LineProjetAndParallHalf(gybegpt, tmpgyPt, toSectionBegtPt, toSectionEndPt, 2) Then
                         ' Skips a candidate that repeats the current segment in either direction,
-                        ' within 1 unit. This add runs before the intersection checks below, so a
-                        ' candidate rejected there stays in addList.
+                        ' within 1 unit. This add runs before the intersection checks below, and a
+                        ' candidate rejected there is taken out of addList again.
                         If Not (CADComponentMath.IsSamePoint(gybegpt, toSectionBegtPt, 1) AndAlso CADComponentMath.IsSamePoint(gyendpt, toSectionEndPt, 1)) AndAlso (Not (CADComponentMath.IsSamePoint(gyendpt, toSectionBegtPt, 1) AndAlso CADComponentMath.IsSamePoint(gybegpt, toSectionEndPt, 1))) Then
                             addList.Add(j)
                         End If
@@ -94,6 +94,7 @@ Partial Public Class GJPoleChange
                    (Not CADComponentMath.IsSamePoint(gybegpt, tmpToPt, 1) AndAlso Not CADComponentMath.IsSamePoint(gyendpt, tmpToPt, 1))) OrElse
                   (GraphicsMathLib.ComponentMath.IsBreakLine(toSectionBegtPt, toSectionEndPt, tmpToPt) AndAlso
                    Not CADComponentMath.IsSamePoint(toSectionBegtPt, tmpToPt, 1) AndAlso Not CADComponentMath.IsSamePoint(toSectionEndPt, tmpToPt, 1)) Then
+                            addList.Remove(j)
                             Continue For
                         End If
 
@@ -103,15 +104,16 @@ Partial Public Class GJPoleChange
                    (Not CADComponentMath.IsSamePoint(fromSectionBegtPt, tmpFromPt, 1) AndAlso Not CADComponentMath.IsSamePoint(fromSectionEndPt, tmpFromPt, 1))) OrElse
                   (GraphicsMathLib.ComponentMath.IsBreakLine(toSectionBegtPt, toSectionEndPt, tmpFromPt) AndAlso
                    Not CADComponentMath.IsSamePoint(toSectionBegtPt, tmpFromPt, 1) AndAlso Not CADComponentMath.IsSamePoint(toSectionEndPt, tmpFromPt, 1)) Then
+                            addList.Remove(j)
                             Continue For
                         End If
 
                         'gy 与截面交点最短距离小于50 直接添加
                         Dim tmpSectionDist As Double = Double.MaxValue
                         tmpSectionDist = GraphicsMathLib.ComponentMath.GetSectToSectMinLen(gybegpt, gyendpt, toSectionBegtPt, toSectionEndPt)
-                        ' A link that passed the test above and lies within 50 is added a second
-                        ' time, so it alone can bring the count to 2.
-                        If tmpSectionDist < 50 Then addList.Add(j)
+                        ' A link within 50 is added only if the test above has not added it
+                        ' already, so each link counts once.
+                        If tmpSectionDist < 50 AndAlso Not addList.Contains(j) Then addList.Add(j)
 
                         '添加两个符合条件的图元 追加分组 
                         If addList.Count = 2 Then
