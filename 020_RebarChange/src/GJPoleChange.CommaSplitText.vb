@@ -291,6 +291,7 @@ Partial Public Class GJPoleChange
                 ' Kernel stirrups are appended to the stirrups already set for this group. They
                 ' use the same positional rule when the counts match, and otherwise every name
                 ' gets all of them.
+                newPoleDataGroup.ColumnDetailsData.ColumnDetailsPosText.HoopingTexts = New List(Of GraphyTableClass)(newPoleDataGroup.ColumnDetailsData.ColumnDetailsPosText.HoopingTexts)
                 If kernelHoopingObjDic.Count > 1 AndAlso kernelHoopingObjDic.Count = obj1.Count Then
                     If i = 0 Then
                         Dim ss1 As List(Of GraphyTableClass) = Nothing
@@ -316,6 +317,7 @@ Partial Public Class GJPoleChange
 
                 ' Central tendons of the first angle bucket are appended to the longitudinal bars.
                 ' Without a positional match, every split is added to every name.
+                newPoleDataGroup.ColumnDetailsData.ColumnDetailsPosText.ZXSteelTexts = New List(Of GraphyTableClass)(newPoleDataGroup.ColumnDetailsData.ColumnDetailsPosText.ZXSteelTexts)
                 If CentraltendonTextObjDic.Count > 1 AndAlso CentraltendonTextObjDic.Count = obj1.Count Then
                     If i = 0 Then
                         Dim ss1 As List(Of GraphyTableClass) = Nothing
@@ -358,11 +360,11 @@ Partial Public Class GJPoleChange
 
                 ' Level texts are paired with names only when both dictionaries have the same
                 ' number of splits and a comma split exists. The i-th comma level is used when the
-                ' level dictionary's entry count equals the name count, and the first one
+                ' number of comma level texts equals the name count, and the first one
                 ' otherwise.
                 If textNameObjDic.Count = textLevelObjDic.Count Then
                     If textLevelObjDic.ContainsKey(SplitTypeEnum.CommaSplit) Then
-                        If textLevelObjDic.Values.Count = obj1.Count Then
+                        If textLevelObjDic(SplitTypeEnum.CommaSplit).Count = obj1.Count Then
                             Dim levelObj = textLevelObjDic(SplitTypeEnum.CommaSplit).ElementAt(i)
                             newPoleDataGroup.ColumnDetailsData.ColumnDetailsPosText.LevelTexts.Add(levelObj)
                         Else
