@@ -86,7 +86,9 @@ Partial Public Class GJPoleChange
                     End If
                 End If
 
-                GetBracketSplitTextData(oneDirectionSteelCentralTendonTextDic.ElementAt(0).Value, 2, oneDirectionSteelCentralTendon_splitTextDic)
+                If oneDirectionSteelCentralTendonTextDic.Count > 0 Then
+                    GetBracketSplitTextData(oneDirectionSteelCentralTendonTextDic.ElementAt(0).Value, 2, oneDirectionSteelCentralTendon_splitTextDic)
+                End If
                 If oneDirectionSteelCentralTendon_splitTextDic.Count = 0 Then
                     If oneDirectionSteelCentralTendonTextDic.Count > 0 Then
                         For Each text1 In oneDirectionSteelCentralTendonTextDic.ElementAt(0).Value
@@ -109,7 +111,7 @@ Partial Public Class GJPoleChange
                             twoDirectionSteelCentralTendon_splitTextDic.Add(t, twoDirectionSteelCentralTendon_splitTextDic.ElementAt(0).Value)
                         End If
                     Next
-                ElseIf twoDirectionSteelCentralTendon_splitTextDic.Count > oneDirectionSteelCentralTendon_splitTextDic.Count Then
+                ElseIf twoDirectionSteelCentralTendon_splitTextDic.Count > oneDirectionSteelCentralTendon_splitTextDic.Count AndAlso oneDirectionSteelCentralTendon_splitTextDic.Count > 0 Then
                     For Each t In twoDirectionSteelCentralTendon_splitTextDic.Keys
                         If oneDirectionSteelCentralTendon_splitTextDic.ContainsKey(t) Then
                             Continue For
@@ -213,16 +215,6 @@ Partial Public Class GJPoleChange
                 Next
             End If
 
-            ' Every split record of this annotation shares the annotation's size list and graphy
-            ' list.
-            For Each t As SplitTypeEnum In GJ_splitTextDic1.Keys
-                If ConcentText.ColumnDetailsText.SizeTexts.Count > 0 Then
-                    GJ_splitTextDic1(t).ColumnDetailsText.SizeTexts = ConcentText.ColumnDetailsText.SizeTexts
-                End If
-                GJ_splitTextDic1(t).type = ConcentText.type
-                GJ_splitTextDic1(t).GraphyList = ConcentText.GraphyList
-            Next
-
             If GuJin_splitTextDic2.Count > 0 Then
                 For Each t As SplitTypeEnum In GuJin_splitTextDic2.Keys
                     If Not GJ_splitTextDic1.ContainsKey(t) Then
@@ -234,6 +226,16 @@ Partial Public Class GJPoleChange
                     End If
                 Next
             End If
+
+            ' Every split record of this annotation shares the annotation's size list and graphy
+            ' list.
+            For Each t As SplitTypeEnum In GJ_splitTextDic1.Keys
+                If ConcentText.ColumnDetailsText.SizeTexts.Count > 0 Then
+                    GJ_splitTextDic1(t).ColumnDetailsText.SizeTexts = ConcentText.ColumnDetailsText.SizeTexts
+                End If
+                GJ_splitTextDic1(t).type = ConcentText.type
+                GJ_splitTextDic1(t).GraphyList = ConcentText.GraphyList
+            Next
             ' One dictionary per annotation, in the same order as PosList.
             BracketSplitConcentTextList.Add(GJ_splitTextDic1)
         Next

@@ -181,13 +181,6 @@ Partial Public Class GJPoleChange
                     End If
                 Next
             End If
-            For Each key In curConcentTextObjDic.Keys
-                If Not Conobj.ColumnDetailsText.SizeTexts.Count = 0 Then
-                    curConcentTextObjDic(key).ColumnDetailsText.SizeTexts = Conobj.ColumnDetailsText.SizeTexts
-                End If
-                curConcentTextObjDic(key).type = Conobj.type
-                curConcentTextObjDic(key).GraphyList = Conobj.GraphyList
-            Next
             If curTmpHoopingObjDic.Count > 0 Then
                 For Each key In curTmpHoopingObjDic.Keys
                     If Not curConcentTextObjDic.ContainsKey(key) Then
@@ -199,6 +192,13 @@ Partial Public Class GJPoleChange
                     End If
                 Next
             End If
+            For Each key In curConcentTextObjDic.Keys
+                If Not Conobj.ColumnDetailsText.SizeTexts.Count = 0 Then
+                    curConcentTextObjDic(key).ColumnDetailsText.SizeTexts = Conobj.ColumnDetailsText.SizeTexts
+                End If
+                curConcentTextObjDic(key).type = Conobj.type
+                curConcentTextObjDic(key).GraphyList = Conobj.GraphyList
+            Next
             ' One dictionary per concentrated text, in the order of PoleConcentTextList.
             ColumnConcentTextObjDic.Add(curConcentTextObjDic)
         Next
