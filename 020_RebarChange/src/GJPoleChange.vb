@@ -43,6 +43,7 @@ Partial Public Class GJPoleChange
             ElseIf regexBzstr3.IsMatch(textobj.TextStr) = True Then
                 Dim bzstr As String = textobj.TextStr
                 Dim bzStrList23 = bzstr.Replace(ra2wc6crpds(41), ChrW(9507)).Split({"~"c})
+                If bzStrList23.Length < 2 OrElse Not bzStrList23(1).Contains("@") Then Continue For
                 Dim bzStr1 = bzStrList23(0)
                 Dim bzStr2 = bzStrList23(1)
                 '取第一个 ⊙号后面的数字
