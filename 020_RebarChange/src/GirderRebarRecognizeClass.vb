@@ -207,8 +207,8 @@ Public Class GirderRebarRecognizeClass
         PosBzLineFindGirder(nonNameBzInfoList, quadTreeGirder, girderKsDataDic, girderIdList, False, False, False, 300)
 
         ' For girders with the same name and the same number of entries, a segment index whose
-        ' down, mid, left and right strings are all empty takes the other girder's whole entry at
-        ' that index. Hoop and waist strings are not checked.
+        ' down, mid, left and right strings are all empty takes a copy of the other girder's strings
+        ' at that index. Hoop and waist strings are not checked.
         If RecognizeInSitu Then
             For i = 0 To girderIdList.Count - 1
                 Dim girderKsDataClassI As GirderKsDataClass = Nothing
@@ -234,11 +234,11 @@ Public Class GirderRebarRecognizeClass
                         Dim keJ = YwdictionaryRebarJ(ii)
                         If (string.IsNullOrEmpty(keI.downstr) = False OrElse string.IsNullOrEmpty(keI.midstr) = False OrElse string.IsNullOrEmpty(keI.leftstr) = False OrElse string.IsNullOrEmpty(keI.rightstr) = False) _
                                 AndAlso (string.IsNullOrEmpty(keJ.downstr) AndAlso string.IsNullOrEmpty(keJ.midstr) AndAlso string.IsNullOrEmpty(keJ.leftstr) AndAlso string.IsNullOrEmpty(keJ.rightstr)) Then
-                            YwdictionaryRebarJ(ii) = keI
+                            CopyInsituStrings(keI, keJ)
                         ElseIf (string.IsNullOrEmpty(keI.downstr) AndAlso string.IsNullOrEmpty(keI.midstr) AndAlso string.IsNullOrEmpty(keI.leftstr) AndAlso string.IsNullOrEmpty(keI.rightstr)) _
                         AndAlso ((string.IsNullOrEmpty(keJ.downstr) = False OrElse string.IsNullOrEmpty(keJ.midstr) = False OrElse string.IsNullOrEmpty(keJ.leftstr) = False) _
                                 OrElse string.IsNullOrEmpty(keJ.rightstr) = False) Then
-                            YwdictionaryRebarI(ii) = keJ
+                            CopyInsituStrings(keJ, keI)
                         End If
                     Next
 
@@ -272,6 +272,18 @@ Public Class GirderRebarRecognizeClass
         Return resultList
 
     End Function
+
+    Private Sub CopyInsituStrings(ByVal source As InsituAnnotationInfo, ByVal target As InsituAnnotationInfo)
+        target.downstr = source.downstr
+        target.upzjstr = source.upzjstr
+        target.downzjstr = source.downzjstr
+        target.midstr = source.midstr
+        target.yjstr = source.yjstr
+        target.gjstr = source.gjstr
+        target.gjzs = source.gjzs
+        target.leftstr = source.leftstr
+        target.rightstr = source.rightstr
+    End Sub
 
 
     ''' <summary>
@@ -394,7 +406,7 @@ Public Class GirderRebarRecognizeClass
                     Dim gjstr As String = ""
                     If bzInfo.hoopingList.Count > 0 Then
                         gjstr = bzInfo.hoopingList(0).TextStr.Trim
-                        If gjstr.Contains("⌀") Then
+                        If gjstr.Contains("⌀") AndAlso gjstr.Contains("(") Then
                             ' Example: for "(4⌀10)", gjzs becomes "4⌀10", and gjstr keeps only
                             ' what precedes the "(", which here is nothing.
                             gjzs = Regex.Replace(gjstr, "[\(\)]", "")
@@ -667,7 +679,7 @@ Public Class GirderRebarRecognizeClass
 
                     InsituRebarInfo.gjstr = InsituRebarInfo.gjstr.Replace("余", "⌀")
                     InsituRebarInfo.gjstr = InsituRebarInfo.gjstr.Replace("都", "道")
-                    If InsituRebarInfo.gjstr.Contains("⌀") Then
+                    If InsituRebarInfo.gjstr.Contains("⌀") AndAlso InsituRebarInfo.gjstr.Contains("(") Then
                         InsituRebarInfo.gjzs = Regex.Replace(InsituRebarInfo.gjstr, "[\(\)]", "")
                         InsituRebarInfo.gjstr = InsituRebarInfo.gjstr.Substring(0, InsituRebarInfo.gjstr.IndexOf("("c))
                     End If
@@ -1004,8 +1016,8 @@ Public Class GirderRebarRecognizeClass
         ' Dimension text such as "300*600" is removed before comparing.
         If regexSize.IsMatch(pName) Then pName = regexSize.Replace(pName, "").Trim
         If regexSize.IsMatch(mName) Then mName = regexSize.Replace(mName, "").Trim
-        If (regex1.IsMatch(pName) OrElse regex2.IsMatch(pName)) OrElse regex3.IsMatch(pName) Then pName = Trim(pName.Substring(0, pName.IndexOf("⌀")))
-        If (regex1.IsMatch(mName) OrElse regex2.IsMatch(mName)) OrElse regex3.IsMatch(mName) Then mName = Trim(mName.Substring(0, mName.IndexOf("⌀")))
+        If ((regex1.IsMatch(pName) OrElse regex2.IsMatch(pName)) OrElse regex3.IsMatch(pName)) AndAlso pName.Contains("⌀") Then pName = Trim(pName.Substring(0, pName.IndexOf("⌀")))
+        If ((regex1.IsMatch(mName) OrElse regex2.IsMatch(mName)) OrElse regex3.IsMatch(mName)) AndAlso mName.Contains("⌀") Then mName = Trim(mName.Substring(0, mName.IndexOf("⌀")))
         If Not (String.IsNullOrEmpty(pName) OrElse pName.Contains(mName)) OrElse (String.IsNullOrEmpty(mName) = False AndAlso String.IsNullOrEmpty(pName)) Then
             Return False
         ElseIf pName <> mName Then
@@ -1124,7 +1136,7 @@ Public Class GirderRebarRecognizeClass
                     If bzInfo.hoopingList.Count > 0 Then
                         gjstr = bzInfo.hoopingList(0).TextStr.Trim
 
-                        If gjstr.Contains("⌀") Then
+                        If gjstr.Contains("⌀") AndAlso gjstr.Contains("(") Then
                             gjzs = Regex.Replace(gjstr, "[\(\)]", "")
                             gjstr = gjstr.Substring(0, gjstr.IndexOf("("c))
                         End If
@@ -1630,14 +1642,14 @@ Public Class GirderRebarRecognizeClass
     End Sub
 
     ''' <summary>
-    ''' Normalises every text, then keeps only those matching the longitudinal, hoop or
+    ''' Normalises every text, then keeps only those matching the longitudinal, hoop, waist or
     ''' GirderNameRegex pattern. All other texts are removed from bzTextList before grouping.
     ''' </summary>
     Private Sub MatchText()
         For i = bzTextList.Count - 1 To 0 Step -1
             Dim curITextObj As TextObjectBlock = bzTextList(i)
             Replaced_Rebar(curITextObj)
-            If regularVGJ.IsMatch(curITextObj.TextStr) = False AndAlso regularHGJ.IsMatch(curITextObj.TextStr) = False AndAlso GirderNameRegex.IsMatch(curITextObj.TextStr) = False Then
+            If regularVGJ.IsMatch(curITextObj.TextStr) = False AndAlso regularHGJ.IsMatch(curITextObj.TextStr) = False AndAlso regularYaoJin.IsMatch(curITextObj.TextStr) = False AndAlso GirderNameRegex.IsMatch(curITextObj.TextStr) = False Then
                 bzTextList.RemoveAt(i)
             Else
                 bzTextList(i) = curITextObj
