@@ -14,7 +14,7 @@ Public Class InputTextDecideClass
     ''' Returns False after showing a message box, so callers only need to stop on False.
     ''' </summary>
     Public Shared Function FloatNumberMatch(text As String, Optional MaxLen As Integer = 999, Optional minus As Boolean = True, Optional zero As Boolean = False) As Boolean
-        If Not (Not String.IsNullOrEmpty(text) AndAlso IsNumeric(text)) OrElse text.Contains(".") Then
+        If Not (Not String.IsNullOrEmpty(text) AndAlso IsNumeric(text)) Then
             MsgBox("请输入有效数字(小数)", vbInformation, "提示")
             Return False
         ElseIf Not zero AndAlso text = "0" OrElse (text.Length > 1 AndAlso text.First() = "0") Then
@@ -23,7 +23,7 @@ Public Class InputTextDecideClass
         ElseIf Not minus AndAlso text.Contains("-") Then
             MsgBox("请输入有效数字(小数)", vbInformation, "提示")
             Return False
-        ElseIf text.Contains("-") AndAlso (text.First() = "-" OrElse text.Last() = "-") Then
+        ElseIf text.Contains("-") AndAlso (text.First() <> "-" OrElse text.Last() = "-") Then
             MsgBox("请输入有效数字(小数)", vbInformation, "提示")
             Return False
         ElseIf MaxLen <> 999 Then
@@ -56,7 +56,7 @@ Public Class InputTextDecideClass
         If String.IsNullOrEmpty(text) Then
             MsgBox("请输入有效数字", vbInformation, "提示")
             Return False
-        ElseIf Not IsNumeric(text) OrElse text.Contains(".") OrElse text.Contains("-") Then
+        ElseIf Not IsNumeric(text) OrElse text.Contains(".") OrElse (text.Contains("-") AndAlso text.First() <> "-") Then
             MsgBox("请输入有效数字", vbInformation, "提示")
             Return False
         ElseIf Not minus AndAlso text.Contains("-") Then
