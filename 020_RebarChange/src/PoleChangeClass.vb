@@ -482,7 +482,7 @@ Public Class PoleChangeClass
                     Else
                         If Math.Abs(sideObj.CalcLen() - sizeTotal) < Math.Abs(polesDataList(poleIndex).widh - sideObj.CalcLen()) Then
                             polesDataList(poleIndex).widh = sizeTotal
-                        Else
+                        ElseIf Math.Abs(sideObj.CalcLen() - sizeTotal) < Math.Abs(polesDataList(poleIndex).height - sideObj.CalcLen()) Then
                             polesDataList(poleIndex).height = sizeTotal
                         End If
                     End If
