@@ -122,9 +122,9 @@ Partial Public Class PolegjzsClass
 							' the start this gives 0.25. Values under 0.01 snap to 0.
 							xbfb = sdis / alldis
 							If xbfb < 0.01 Then xbfb = 0
-							' Without a foot point the whole routine ends here, the stirrup pass
-							' included. Records already added to zjinfoCol stay.
-							If GraphicsMathLib.ComponentMath.IsPtDblNothing(cpt) Then Exit Sub
+							' Without a foot point this bar is skipped and gets no record or
+							' sequence number.
+							If GraphicsMathLib.ComponentMath.IsPtDblNothing(cpt) Then Continue For
 							If jjinfo Is Nothing Then
 								jjinfo = xzjfid & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(104) & xbfb
 							ElseIf CADComponentMath.IsSameAngle(xang, 90, 2) Then
@@ -146,7 +146,7 @@ Partial Public Class PolegjzsClass
 							Dim alldis As Double = OrderClass.CalcDistance(sp, ep)
 							ybfb = sdis / alldis
 							If ybfb < 0.01 Then ybfb = 0
-							If GraphicsMathLib.ComponentMath.IsPtDblNothing(cpt) Then Exit Sub
+							If GraphicsMathLib.ComponentMath.IsPtDblNothing(cpt) Then Continue For
 							If jjinfo Is Nothing Then
 								jjinfo = yzjfid & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(104) & ybfb
 							ElseIf CADComponentMath.IsSameAngle(yang, 90, 2) Then
@@ -157,7 +157,9 @@ Partial Public Class PolegjzsClass
 						End If
 						' Four fields are read (id, fraction, id, fraction), so both the
 						' horizontal and the vertical ray must have produced a hit.
+						If jjinfo Is Nothing Then Continue For
 						cjstr = jjinfo.Split("-")
+						If cjstr.Length < 4 Then Continue For
 						tfid = orderfidsCol(cjstr(0))
 						dis = CDbl(cjstr(1))
 						zjclfid = orderfidsCol(cjstr(2))
@@ -243,6 +245,7 @@ Partial Public Class PolegjzsClass
 				Next
 			End If
 			'按顺时针排序
+			If allzjidstr Is Nothing Then allzjidstr = New Integer() {}
 			If allzjidstr.Length >= 4 Then
 				Dim typeCol As New Collection
 				Dim leftDownPt As New CadLib.PointDouble(Integer.MaxValue, Integer.MaxValue) '获取左下角的那根筋作为起始筋
@@ -260,7 +263,7 @@ Partial Public Class PolegjzsClass
 				For Each id As Integer In allzjidstr
 					alljjfidstr = alljjfidstr & id & btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(504)
 				Next
-				For i As Integer = 0 To zjcjCenterPt.Length - 2
+				For i As Integer = 0 To zjcjCenterPt.Length - 1
 					Dim [type] As New CadLib.GraphyRec
 					' The start bar is the leftmost centre, using a 1-unit margin. Centres within
 					' 10 in x are decided by the lower y.
