@@ -180,6 +180,7 @@ Partial Public Class PolegjzsClass
                     End If
                 End If
 
+                If gujingh Is Nothing Then Return False
                 ids = Nothing
                 CadObj.GetAllObjs(Me.fno, ids)
                 If Not Me.dfbList.Contains(gujingh) Then
@@ -416,9 +417,12 @@ Partial Public Class PolegjzsClass
     Public Sub CalcLabPos(ByRef obj As TextObjectBlock, ByVal pt1 As PointDouble, ByVal pt2 As PointDouble, ByVal Hight As Integer)
         Dim sizd As New SizeF
         Dim path As New Drawing2D.GraphicsPath
+        Dim family As New FontFamily("宋体")
         ' Style 2 is FontStyle.Italic. Size comes from the path bounds at em size TextSize.
-        path.AddString(obj.TextStr, New FontFamily("宋体"), 2, obj.TextSize, New Point(0, 0), StringFormat.GenericDefault)
+        path.AddString(obj.TextStr, family, 2, obj.TextSize, New Point(0, 0), StringFormat.GenericDefault)
         Dim rect As RectangleF = path.GetBounds()
+        family.Dispose()
+        path.Dispose()
         sizd.Width = rect.Width
         sizd.Height = rect.Height
         '----计算文字在给定直线的位置（文字在直线中间 方向与直线一样）2008.6.18----
