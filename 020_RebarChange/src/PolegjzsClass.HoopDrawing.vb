@@ -63,6 +63,7 @@ Partial Public Class PolegjzsClass
             strpds(strpds.Length - 1) = startpt
 
             ps = strpds
+            maxptindex = 0
         Else
             For i As Integer = 0 To ps.Length - 1
                 Dim dtl As New GraphyRec
@@ -199,6 +200,7 @@ Partial Public Class PolegjzsClass
             For i As Integer = 0 To ps.Length - 2
                 pt1 = ps(i)
                 pt2 = ps(i + 1)
+                normalpt = pt1
                 Dim ptInterSect As PointDouble = GraphicsMathLib.ComponentMath.NormalLineInterSect(originpt, pt1, pt2)
                 Dim ang As Double = GraphicsMathLib.ComponentMath.GetLineAngle(ptInterSect, originpt)
                 ' When the centre lies on the segment's own line the offset direction is
