@@ -56,6 +56,7 @@ Partial Public Class PolegjzsClass
             ReDim Preserve pstemp1(pstemp1.Length)
             pstemp1(pstemp1.Length - 1) = ptTemp
             ps = pstemp1
+            ps_Max_pt2 = 0
         Else
 
 
@@ -180,6 +181,7 @@ Partial Public Class PolegjzsClass
             For i = 0 To ps.Length - 2
                 p1 = ps(i)
                 p2 = ps(i + 1)
+                endDb = p1
                 Dim cint2 As CadLib.PointDouble = GraphicsMathLib.ComponentMath.NormalLineInterSect(po, p1, p2)
                 Dim ang2 As Double = GraphicsMathLib.ComponentMath.GetLineAngle(cint2, po)
                 ' When po lies on the edge line the direction to it is undefined, so the offset
