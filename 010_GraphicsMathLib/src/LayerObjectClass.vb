@@ -651,6 +651,7 @@ Partial Public Class LayerObjectClass
                     Dim tmp1 As PointDouble = ComponentMath.GetExtendPt(arcOrgPt, StartAng, r)
                     Dim tt As PointDouble = ComponentMath.GetJXPt(orgPt, tempPt, tmp)
                     Dim tt1 As PointDouble = ComponentMath.GetJXPt(orgPt, tempPt, tmp1)
+                    arcOrgPt = ComponentMath.GetJXPt(orgPt, tempPt, arcOrgPt)
 
                     Dim Ang1 As Double = ComponentMath.GetLineAngle(tt, arcOrgPt)
                     Dim Ang2 As Double = ComponentMath.GetLineAngle(tt1, arcOrgPt)

@@ -180,10 +180,11 @@ Partial Public Class PolegjzsClass
             endPT = ComponentMath.GetExtendPt(mCenterPT, startAng, mRadius)
             startPT = ComponentMath.GetJXPt(linept1, linept2, startPT)
             endPT = ComponentMath.GetJXPt(linept1, linept2, endPT)
+            mCenterPT = ComponentMath.GetJXPt(linept1, linept2, mCenterPT)
             Dim newstartAng, newendAng As Double
             newstartAng = ComponentMath.GetLineAngle(startPT, mCenterPT)
             newendAng = ComponentMath.GetLineAngle(endPT, mCenterPT)
-            jxObj = LayerObjectClass.ConstructGraphy(mCenterPT, mRadius, newstartAng, newendAng)
+            jxObj = LayerObjectClass.ConstructGraphy(mCenterPT, mRadius, newendAng, newstartAng)
         ElseIf TypeOf obj Is UnionBlock Then
             ' Union members are 1-based, so the array gets one extra slot and objs(0) stays
             ' Nothing.
@@ -211,10 +212,11 @@ Partial Public Class PolegjzsClass
                     endPT = ComponentMath.GetExtendPt(mCenterPT, startAng, mRadius)
                     startPT = ComponentMath.GetJXPt(linept1, linept2, startPT)
                     endPT = ComponentMath.GetJXPt(linept1, linept2, endPT)
+                    mCenterPT = ComponentMath.GetJXPt(linept1, linept2, mCenterPT)
                     Dim newstartAng, newendAng As Double
                     newstartAng = ComponentMath.GetLineAngle(startPT, mCenterPT)
                     newendAng = ComponentMath.GetLineAngle(endPT, mCenterPT)
-                    objs(i) = LayerObjectClass.ConstructGraphy(mCenterPT, mRadius, newstartAng, newendAng)
+                    objs(i) = LayerObjectClass.ConstructGraphy(mCenterPT, mRadius, newendAng, newstartAng)
                 End If
             Next
             jxObj = LayerObjectClass.ConstructGraphy(objs)
