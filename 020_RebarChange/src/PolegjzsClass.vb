@@ -125,8 +125,8 @@ Partial Public Class PolegjzsClass
 
     '对传入的角筋进行排序
     Private Function SetFidsSequence(fids As Integer()) As Integer()
-        ' Arrays of two or fewer come back untouched, so a pair of bars is never reordered.
-        If fids Is Nothing OrElse fids.Length <= 2 Then
+        ' Arrays of fewer than two come back untouched.
+        If fids Is Nothing OrElse fids.Length < 2 Then
             Return fids
         End If
         Dim fid1, orderIndex1, orderIndex2 As Integer
@@ -485,9 +485,9 @@ Partial Public Class PolegjzsClass
             Dim info As String = fid.ToString & "," & zjid & "," & cjdfb & "," & idText & "," & tmpPenCode & "," & jjid & "," & jq1 & "," & jq2
             If dic.ContainsKey(zjid) Then
                 Dim tmDic As Dictionary(Of Double, String) = dic(zjid)
-                ' Dictionary.Add throws when two markers on one bar land at exactly the same
-                ' fraction.
-                tmDic.Add(cjdfb, info)
+                ' When two markers on one bar land at exactly the same fraction, only the first
+                ' is kept.
+                If Not tmDic.ContainsKey(cjdfb) Then tmDic.Add(cjdfb, info)
                 dic(zjid) = tmDic
             Else
                 Dim tmpDic As New Dictionary(Of Double, String)
