@@ -59,6 +59,7 @@ Public Class OrderClass
                     temp = linelist(i)
                     linelist(i) = linelist(j)
                     linelist(j) = temp
+                    line = CType(linelist(i), LineType)
                 End If
             Next
             ' Once position i is settled, its endpoints are ordered along the line. The line is
@@ -170,6 +171,7 @@ Public Class OrderClass
                     temp = Arclist(i)
                     Arclist(i) = Arclist(j)
                     Arclist(j) = temp
+                    line = CType(Arclist(i), ArcType)
                 End If
             Next
 
@@ -402,7 +404,7 @@ Public Class OrderClass
 
         ' Lines within 1 degree of horizontal are stacked by height. For example, Pt1.Y of 5
         ' against 2 gives True.
-        If angle < 1 OrElse Math.Abs(angle - 180) < 1 Then
+        If angle < 1 OrElse angle > 359 OrElse Math.Abs(angle - 180) < 1 Then
             Return linept1.Y > lePt1.Y
         Else
             ' Other lines are compared where they cross the X axis, taken as the line through
@@ -603,8 +605,10 @@ End Class
 Public Class ComparerPoint
     Implements System.Collections.Generic.IComparer(Of PointDouble)
     Function Compare(ByVal x As PointDouble, ByVal y As PointDouble) As Integer Implements System.Collections.Generic.IComparer(Of PointDouble).Compare
-        ' This never returns 0. A False from ComparePt gives -1, including for equal points.
-        Return CInt(IIf(OrderClass.ComparePt(x, y), 1, -1))
+        ' Equal points, where neither belongs after the other, give 0.
+        If OrderClass.ComparePt(x, y) Then Return 1
+        If OrderClass.ComparePt(y, x) Then Return -1
+        Return 0
     End Function
 End Class
 
