@@ -100,9 +100,9 @@ Public Class RegexFM
     ''' 判断是否含有括号
     ''' </summary>
     Public Shared Function IsContainsBracket(ByVal value As String, Optional ByRef list As List(Of String) = Nothing) As Boolean
-        ' The opening bracket may be full-width or ASCII, the closing one only ASCII, e.g. "（12)"
+        ' Either bracket may be full-width or ASCII, e.g. "（12)" or "（12）"
         ' adds "12" and "()" adds "".
-        Dim rev As Regex = New Regex("(\(|（)[0-9]*(\))")
+        Dim rev As Regex = New Regex("(\(|（)[0-9]*(\)|）)")
         If rev.IsMatch(value) = False Then Return False
         Dim matches = rev.Matches(value)
         If list IsNot Nothing Then
