@@ -108,6 +108,8 @@ Public Class RowColumnOrderClass
         If rcInfoCol.Contains(curRowIndex.ToString + "," + curColumnIndex.ToString) Then
             Dim colobj As Collection = rcInfoCol.Item(curRowIndex.ToString + "," + curColumnIndex.ToString)
             Dim obj As RowColumInfo = colobj(1)
+            maxYmbr = currcInfoObj.Obj.DblMbr.YMax
+            minYmbr = currcInfoObj.Obj.DblMbr.YMin
             If IsRowOver(currcInfoObj.Obj.DblMbr, obj.Obj.DblMbr) = True Then
                 mbrbeforerowobj = colobj(1)
             Else
@@ -196,6 +198,7 @@ Public Class RowColumnOrderClass
         ' The order is required. SetRowColumnIndex reads RowIndex and ColumnIndex, which the two
         ' passes before it set.
         InitRowColumnInfo(ObjCol, RowColumnCol)
+        If RowColumnCol Is Nothing Then RowColumnCol = New Collection
         OrderRowIndex(RowColumnCol, RowCount)
         OrderColumIndex(RowColumnCol, ColumnCount)
         SetRowColumnIndex(RowColumnCol)
@@ -243,6 +246,8 @@ Public Class RowColumnOrderClass
                 Next
                 ' Only the first two blocks decide whether the whole cell is sorted left-to-right
                 ' or top-to-bottom.
+                maxYmbr = objs(0).Obj.DblMbr.YMax
+                minYmbr = objs(0).Obj.DblMbr.YMin
                 If IsRowOver(objs(0).Obj.DblMbr, objs(1).Obj.DblMbr) = True Then
                     OrderObjsX(objs)
                 Else
