@@ -153,9 +153,8 @@ Public Class VerticalPipeIdentify
             For Each pipeId In pipeIdList
                 Dim data As AZFMDataClass = Nothing
                 If pipeDatasDic.TryGetValue(pipeId, data) Then
-                    ' Pipes that already have a diameter are skipped, in both the diameter pass
-                    ' and the number pass.
-                    If data.Diameter <> 0 Then Continue For
+                    ' Pipes that already have a diameter are skipped in the diameter pass.
+                    If textType = TextTypeEnum.Diameter AndAlso data.Diameter <> 0 Then Continue For
                     For Each pipeLine In items.GraphyObjs
                         ' Each pipe adds at most one point, the first intersection not within 2
                         ' units of a point already recorded.
