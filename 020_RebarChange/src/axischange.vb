@@ -232,6 +232,7 @@ Public Class Axischange
                     zlLineCol.Remove(j)
                     zlLineCol.Remove(i)
                     zlLineCol.Add(mline)
+                    isMerge = True
                     Exit For
                 End If
             Next
@@ -425,7 +426,7 @@ Public Class Axischange
                 arc.zfsign = Nothing
                 arclines.Add(arc)
             ElseIf TypeOf obj.data(i) Is UnionBlock Then
-                GetLineArc(obj.data(i), lines, arclines)
+                GetZLLineArc(obj.data(i), lines, arclines)
             End If
         Next
     End Sub
@@ -577,6 +578,8 @@ Public Class Axischange
         ' Per-run collections are cleared before the stages run again. The results end up in the
         ' group fields.
         mConponentSucNum = 0
+        otherLineCol.Clear()
+        zfLeaveCol.Clear()
         zfsigncol.Clear()
         zfLinecol.Clear()
         zfArcCol.Clear()
@@ -655,6 +658,8 @@ Public Class Axischange
     ''' </summary>
     Public Sub ZNFMAxisChangeMain(ByRef AxislineList As List(Of AxisLineClass), ByRef AxisArcList As List(Of AxisArcClass))
         mConponentSucNum = 0
+        otherLineCol.Clear()
+        zfLeaveCol.Clear()
         zfsigncol.Clear()
         zfLinecol.Clear()
         zfArcCol.Clear()
@@ -785,9 +790,8 @@ Public Class Axischange
         End If
         DeleteSameZF()
         GetGroupLine()
-        GetGroupArc()
 
-        If zlLineGroupCol.Count = 0 AndAlso zlArcGroupcol.Count = 0 AndAlso noGroupLeList.Count = 0 AndAlso noGroupArcList.Count = 0 Then
+        If zlLineGroupCol.Count = 0 AndAlso zlArcCol.Count = 0 AndAlso noGroupLeList.Count = 0 AndAlso noGroupArcList.Count = 0 Then
             Exit Sub
         End If
         Dim mzfsign As zfSign
@@ -808,15 +812,26 @@ Public Class Axischange
             noGroupLeList.Add(Objct)
         Next
         '获取剩余的没有字标符号的线，指向最近距离
-        UnionNobzLine(zfsigncol)
+        Dim leaveSignCol As New Collection
+        For Each mzfsign In zfsigncol
+            If mzfsign.lines Is Nothing OrElse mzfsign.lines.length = 1 Then
+                leaveSignCol.Add(mzfsign)
+            End If
+        Next
+        For Each mzfsign In zfLeaveCol
+            leaveSignCol.Add(mzfsign)
+        Next
+        zfLeaveCol.Clear()
+        UnionNobzLine(leaveSignCol)
         '获取剩余的弧边，指向最近距离
 
-        For Each mzfsign In zfsigncol
-            ' UnionNobzLine removes the signs it gives to lines. Every sign still in zfsigncol is
-            ' then queued for the arc step.
+        For Each mzfsign In leaveSignCol
+            ' UnionNobzLine removes the signs it gives to lines. Every sign still in leaveSignCol
+            ' is then queued for the arc step.
             zfLeaveCol.Add(mzfsign)
         Next
         LeaveZFToArc()
+        GetGroupArc()
     End Sub
     Private Sub DeleteSameZF()
         Dim i As Integer
@@ -1098,6 +1113,7 @@ Public Class Axischange
 
                     listZf.RemoveAt(j)
                     listZf.RemoveAt(i)
+                    j = i + 1
                 Else
                     j += 1
                 End If
@@ -1328,6 +1344,7 @@ Public Class Axischange
         End While
 
 
+        i = 1
         While i <= zfLeaveCol.Count
             mzfsign = zfLeaveCol(i)
             Minfind = False
