@@ -99,9 +99,11 @@ Partial Public Class PolegjzsClass
                 ang.Add(gr.Ang)
             Next
 
-            ' The angle list is reduced to its shortest repeating unit, and the loop below
-            ' collects the first run of edges that matches that unit exactly.
+            ' The angle list is reduced to its shortest repeating unit, with the second edge's
+            ' angle added when it holds one angle, and the loop below collects the first run of
+            ' edges that matches it.
             ang = GetSubAngle(ang)
+            If ang.Count = 1 AndAlso item.Length > 1 Then ang.Add(item(1).Ang)
             '对每一个角度进行循环，构建最大的子集
             maxlylinshuxing = New List(Of GraphyInfo)
             For index = 0 To item.Length - 1
@@ -142,6 +144,7 @@ Partial Public Class PolegjzsClass
                 Next
                 If k < item.Length Then Continue For
                 rotatelistangListdistancelist = GetSubAngle(rotatelistangListdistancelist)
+                If rotatelistangListdistancelist.Count = 1 AndAlso rotateObjitem.Length > 1 Then rotatelistangListdistancelist.Add(rotateObjitem(1).Ang)
 
                 '对每一个角度进行循环，构建最大的子集
                 Dim maxsameDistanceList As New List(Of GraphyInfo)
@@ -337,6 +340,7 @@ Partial Public Class PolegjzsClass
                 Next
 
                 ang = GetSubAngle(ang)
+                If ang.Count = 1 AndAlso item.Length > 1 Then ang.Add(item(1).Ang)
                 '对每一个角度进行循环，构建最大的子集
                 maxlylinshuxing = New List(Of GraphyInfo)
                 For index = 0 To item.Length - 1
@@ -372,6 +376,7 @@ Partial Public Class PolegjzsClass
                     Next
                     If k < item.Length Then Continue For
                     rotatelistangListdistancelist = GetSubAngle(rotatelistangListdistancelist)
+                    If rotatelistangListdistancelist.Count = 1 AndAlso rotateObjitem.Length > 1 Then rotatelistangListdistancelist.Add(rotateObjitem(1).Ang)
 
                     '对每一个角度进行循环，构建最大的子集
                     Dim maxsameDistanceList As New List(Of GraphyInfo)
