@@ -164,4 +164,15 @@ Public Class GeometryJobTests
             Assert.Null(Uncovered(LayerObjectClass.ConstructGraphy(P(510, 510), 5, 0, 90), byBox))
         Next
     End Sub
+
+    <Fact> Public Sub MirroredOutlineKeepsItsRoundedCornerOnTheMirroredCorner()
+        ' A 1000 square with its upper right corner rounded by radius 100, mirrored about the
+        ' level line through its middle: the rounding goes to the lower right corner.
+        Dim outline = LayerObjectClass.ConstructGraphy(New GraphicsBlock() {Seg(0, 0, 1000, 0), Seg(1000, 0, 1000, 900),
+            LayerObjectClass.ConstructGraphy(P(900, 900), 100, 0, 90), Seg(900, 1000, 0, 1000), Seg(0, 1000, 0, 0)})
+        Dim mirrored As GraphicsBlock = Nothing
+        LayerObjectClass.GetJXObj(outline, 0, mirrored)
+        Dim arc = CType(mirrored, UnionBlock).data.OfType(Of ArcBlock)().Single()
+        Assert.Equal({800.0, 0.0, 1000.0, 200.0}, {arc.DblMbr.XMin, arc.DblMbr.YMin, arc.DblMbr.XMax, arc.DblMbr.YMax})
+    End Sub
 End Class

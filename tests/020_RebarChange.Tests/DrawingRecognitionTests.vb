@@ -139,4 +139,183 @@ Public Class DrawingRecognitionTests
         Assert.Equal({3000.0, 0.0, 3600.0, 800.0}, Box(res(1).graphyObj))
         Assert.Null(res(1).zBzStr)
     End Sub
+
+    <Fact> Public Sub SlabRebarLineBetweenTwoBeamsIsKeptBesideAColumn()
+        ' The slab and bar of SlabRebarLineGetsItsLabelAndTheSlabItLiesIn, with a column at the
+        ' slab's top edge.
+        Dim boards As New List(Of BoardData) From {New BoardData With {.MxId = "B1", .Profle = Outline(0, 0, 6000, 0, 6000, 4000, 0, 4000)}}
+        Dim beams As New List(Of BeamData) From {
+            New BeamData With {.MxId = "L1", .width = 300, .Profle = Outline(-300, -300, 0, -300, 0, 4300, -300, 4300)},
+            New BeamData With {.MxId = "L2", .width = 300, .Profle = Outline(6000, -300, 6300, -300, 6300, 4300, 6000, 4300)}}
+        Dim rebar As New List(Of MxDrawEntity) From {Line(-150, 2000, 6150, 2000), Line(6150, 2000, 6150, 1800)}
+        Dim label As New List(Of MxDrawEntity) From {Text("1C10@200", 2500, 2050, 250)}
+        Dim slab As New GJBoardChange
+        Dim param As New BoardParam
+        slab.BoardRebar(label, rebar, New List(Of CoreWallData), beams, boards, param)
+        param.IndependentCol.Add(New IndependentProfle With {.MxId = "Z1", .width = 400, .Profle = Cad(Outline(2800, 3800, 3200, 3800, 3200, 4200, 2800, 4200))})
+        Dim infos = slab.GetBoardInfo(param, Nothing)
+        Dim bar = infos.Single()
+        Assert.Equal("1C10@200", bar.bjBz)
+        Assert.Equal({"L1", "L2"}, bar.BeamList.Select(Function(b) b.MxId).OrderBy(Function(m) m))
+    End Sub
+
+    ' The column recogniser has no public entry; its grouping step is reached by reflection.
+    Private Shared Function SplitColumnByNames(group As PoleDataGroupClass) As List(Of PoleDataGroupClass)
+        Dim m = GetType(GJPoleChange).GetMethod("BzClassification", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Return CType(m.Invoke(New GJPoleChange, {group}), List(Of PoleDataGroupClass))
+    End Function
+
+    Private Shared Function Entry(s As String, Optional type As DataTypeEnum = DataTypeEnum.InSituInformation) As GraphyTableClass
+        Return New GraphyTableClass With {.obj = Cad(Text(s, 0, 0)), .type = type}
+    End Function
+
+    Private Shared Function Strs(entries As List(Of GraphyTableClass)) As String()
+        Return entries.Select(Function(e) CType(e.obj, TextObjectBlock).TextStr).ToArray()
+    End Function
+
+    ' A stirrup-only annotation, with its leader line.
+    Private Shared Function StirrupAnnotation() As ColumnDetailsConcentTextClass
+        Dim a As New ColumnDetailsConcentTextClass With {.type = DataTypeEnum.ConcentrateLine}
+        a.ColumnDetailsText.HoopingTexts.Add(Entry("A8@100"))
+        a.GraphyList.Add(Cad(Line(0, 0, 0, 500)))
+        Return a
+    End Function
+
+    <Fact> Public Sub CommaNamedColumnsEachGetTheirLevelAndTheStirrupsOnce()
+        ' "KZ1,KZ2" with levels "-0.050~3.600,3.600~7.200", a stirrup, a core stirrup and a stirrup-only annotation.
+        Dim col As New PoleDataGroupClass
+        Dim pos = col.ColumnDetailsData.ColumnDetailsPosText
+        pos.NameTexts.Add(Entry("KZ1,KZ2"))
+        pos.LevelTexts.Add(Entry("-0.050~3.600,3.600~7.200"))
+        pos.HoopingTexts.AddRange({Entry("A8@200"), Entry("A10@100", DataTypeEnum.kernelHooping)})
+        Dim ann = StirrupAnnotation()
+        col.ColumnDetailsData.ColumnDetailsConcentTextList.Add(ann)
+        Dim res = SplitColumnByNames(col)
+        Assert.Equal({"KZ1", "KZ2"}, res.SelectMany(Function(g) Strs(g.ColumnDetailsData.ColumnDetailsPosText.NameTexts)))
+        Assert.Equal({"-0.050~3.600", "3.600~7.200"}, res.SelectMany(Function(g) Strs(g.ColumnDetailsData.ColumnDetailsPosText.LevelTexts)))
+        For Each g In res
+            Assert.Equal({"A8@200", "A10@100"}, Strs(g.ColumnDetailsData.ColumnDetailsPosText.HoopingTexts))
+            Dim a = g.ColumnDetailsData.ColumnDetailsConcentTextList.Single()
+            Assert.Equal({"A8@100"}, Strs(a.ColumnDetailsText.HoopingTexts))
+            Assert.Equal(DataTypeEnum.ConcentrateLine, a.type)
+            Assert.Same(ann.GraphyList, a.GraphyList)
+        Next
+    End Sub
+
+    <Fact> Public Sub BracketNamedColumnsBothGetTheirCentralBarsAllAtOneAngle()
+        ' "KZ1(KZ2)" with two central bar texts at the same angle and a stirrup-only annotation.
+        Dim col As New PoleDataGroupClass
+        Dim pos = col.ColumnDetailsData.ColumnDetailsPosText
+        pos.NameTexts.Add(Entry("KZ1(KZ2)"))
+        pos.ZXSteelTexts.AddRange({Entry("2C20", DataTypeEnum.CentralTendon), Entry("2C22", DataTypeEnum.CentralTendon)})
+        Dim ann = StirrupAnnotation()
+        col.ColumnDetailsData.ColumnDetailsConcentTextList.Add(ann)
+        Dim res = SplitColumnByNames(col)
+        Assert.Equal({"KZ1", "KZ2"}, res.SelectMany(Function(g) Strs(g.ColumnDetailsData.ColumnDetailsPosText.NameTexts)))
+        For Each g In res
+            Assert.Equal({"2C22", "2C20"}, Strs(g.ColumnDetailsData.ColumnDetailsPosText.ZXSteelTexts))
+            Dim a = g.ColumnDetailsData.ColumnDetailsConcentTextList.Single()
+            Assert.Equal(DataTypeEnum.ConcentrateLine, a.type)
+            Assert.Same(ann.GraphyList, a.GraphyList)
+        Next
+    End Sub
+
+    ' The pieces of a stirrup outline, each as its rounded box.
+    Private Shared Function StirrupPieces(ParamArray xy As Double()) As String()
+        Dim ps = Enumerable.Range(0, xy.Length \ 2).Select(Function(i) New PointDouble(xy(2 * i), xy(2 * i + 1))).ToArray()
+        Dim hoop = CType(New PolegjzsClass().ApendPolyGJ1(ps, ps.First().Equals(ps.Last())), UnionBlock)
+        Return hoop.data.Cast(Of GraphicsBlock)().Select(Function(g) TypeName(g) & ":" & String.Join(",", Box(g).Select(Function(v) Math.Round(v, 3)))).ToArray()
+    End Function
+
+    <Fact> Public Sub CornerOfAnOpenStirrupIsRoundedAboutTheCorner()
+        ' A bar bent once at (1100, 100), with cover 10: its three arcs are the hooks at both ends
+        ' and, last, the rounding at the bend, each of radius 10 about its own point.
+        Dim arcs = StirrupPieces(100, 100, 1100, 100, 1100, 1100).Where(Function(t) t.StartsWith("ArcBlock"))
+        Assert.Equal({"ArcBlock:90,90,110,110", "ArcBlock:1090,1090,1110,1110", "ArcBlock:1090,90,1110,110"}, arcs)
+    End Sub
+
+    <Fact> Public Sub ClosedStirrupIsTheSameWhicheverCornerItIsDrawnFrom()
+        ' One square stirrup, drawn from its lower left and from its upper right corner: the hooks
+        ' go to the lower left corner both times.
+        Assert.Equal(StirrupPieces(100, 100, 1100, 100, 1100, 1100, 100, 1100, 100, 100),
+                     StirrupPieces(1100, 1100, 100, 1100, 100, 100, 1100, 100, 1100, 1100))
+    End Sub
+
+    ' A 200 high text whose MBR carries its width and height, as the girder recogniser reads them.
+    Private Shared Function SizedText(s As String, x As Double, y As Double) As TextObjectBlock
+        Dim t = CType(Cad(Text(s, x, y, 200)), TextObjectBlock)
+        t.MBR.XMax = CInt(t.DblMbr.XMax - t.DblMbr.XMin) : t.MBR.YMax = CInt(t.DblMbr.YMax - t.DblMbr.YMin)
+        Return t
+    End Function
+
+    <Fact> Public Sub GirderLeaderAnnotationKeepsItsSpacedHoopAndWaistText()
+        ' A 300 wide girder along X, named by a leader from its top with a hoop text in the
+        ' spacing form and a waist text below the name.
+        Dim girder As New GirderKsDataClass With {.curEleId = 1}
+        Dim seg As New GraphsKsDataClass
+        seg.GirderGraphs.elemId = 11 : seg.GirderGraphs.width = 300 : seg.GirderGraphs.lineObj = CType(Cad(Line(0, 0, 6000, 0)), PolyLineBlock)
+        girder.GraphsKsDataList.Add(seg)
+        Dim texts As New List(Of TextObjectBlock) From {
+            SizedText("桩号=DK1", 2050, 1050), SizedText("⌀10@100", 2050, 800), SizedText("N4⌀12", 2050, 550)}
+        Dim rec As New GirderRebarRecognizeClass
+        rec.Init(texts, New List(Of GraphicsBlock) From {Cad(Line(2000, 0, 2000, 1000))}, New List(Of GirderKsDataClass) From {girder}, New Dictionary(Of String, List(Of String)), False)
+        Dim jz = rec.RebarRecognizeMain().Single().JZRebarInfo
+        Assert.Equal({"桩号=DK1", "⌀10@100", "", "N.4⌀12"}, {jz.namestr, jz.gjstr, jz.gjzs, jz.yjstr})
+    End Sub
+
+    <Fact> Public Sub GirdersOfOneNameShareInSituBarsButKeepTheirOwnSegmentIds()
+        ' Two 300 wide girders named 桩号=DK1, the lower one with its top bar and an unnamed
+        ' leader below it carrying a bar and a hoop text.
+        Dim girders As New List(Of GirderKsDataClass)
+        For Each g In {(1, 11, 0.0), (2, 22, 5000.0)}
+            Dim girder As New GirderKsDataClass With {.curEleId = g.Item1}
+            Dim seg As New GraphsKsDataClass
+            seg.GirderGraphs.elemId = g.Item2 : seg.GirderGraphs.width = 300 : seg.GirderGraphs.lineObj = CType(Cad(Line(0, g.Item3, 6000, g.Item3)), PolyLineBlock)
+            girder.GraphsKsDataList.Add(seg)
+            girders.Add(girder)
+        Next
+        Dim texts As New List(Of TextObjectBlock) From {
+            SizedText("桩号=DK1", 2050, 1050), SizedText("4⌀25", 2050, 800), SizedText("桩号=DK1", 2050, 6050),
+            SizedText("2⌀20", 4050, -1200), SizedText("⌀8@200", 4050, -1450)}
+        Dim leaders As New List(Of GraphicsBlock) From {Cad(Line(2000, 0, 2000, 1000)), Cad(Line(2000, 5000, 2000, 6000)), Cad(Line(4000, 0, 4000, -1000))}
+        Dim rec As New GirderRebarRecognizeClass
+        rec.Init(texts, leaders, girders, New Dictionary(Of String, List(Of String)), False)
+        Dim res = rec.RebarRecognizeMain(True).OrderBy(Function(g) g.curEleId).ToList()
+        Assert.Equal({"4⌀25", "4⌀25"}, res.Select(Function(g) g.JZRebarInfo.upzjstr))
+        ' The upper girder takes the lower one's in-situ bars, each entry keeping its own segment.
+        Assert.Equal({"11:2⌀20:⌀8@200", "22:2⌀20:⌀8@200"}, res.Select(Function(g) String.Join(":", g.YWRebarInfo(0).elemID, g.YWRebarInfo(0).midstr, g.YWRebarInfo(0).gjstr)))
+    End Sub
+
+    <Fact> Public Sub AxisDrawnInOverlappingPiecesBecomesOneAxis()
+        ' Axis 1 drawn as three overlapping pieces; the first two merge, then the third joins them.
+        Dim axes As New List(Of MxDrawEntity) From {Line(0, 0, 0, 4000), Line(0, 3500, 0, 7000), Line(0, 6500, 0, 9000)}
+        Dim bubbles As New List(Of MxDrawEntity) From {Circle(0, 9400, 400), Text("1", -80, 9250)}
+        Dim ax As New Axischange
+        ax.InitInfoChange(bubbles, axes)
+        Dim res As New List(Of AxisLineClassMx)
+        ax.ChangeAxis(res)
+        Dim got = res.Select(Function(a) String.Join(",", a.AxisLineSx, a.AxisLineSy, a.AxisLineEx, a.AxisLineEy, a.AxisOperatorStart, a.AxisOperatorEnd))
+        Assert.Equal({"0,0,0,9400,,1"}, got)
+    End Sub
+
+    <Fact> Public Sub ArcAxesGetTheLabelsOfTheirBubbles()
+        ' A sector about (0,0): radial axis 1 along x, bubble on a leader from its end; arc axes A
+        ' (radius 6000) and B (radius 9000) from 0 to 90 degrees end on axis 1. At their upper ends A
+        ' runs to the centre of its bubble and B reaches its bubble by a leader.
+        Dim arcA As New MxDrawArc, arcB As New MxDrawArc
+        arcA.Center = Pt(0, 0) : arcA.Radius = 6000 : arcA.StartAngle = 0 : arcA.EndAngle = Math.PI / 2
+        arcB.Center = Pt(0, 0) : arcB.Radius = 9000 : arcB.StartAngle = 0 : arcB.EndAngle = Math.PI / 2
+        Dim bubbles As New List(Of MxDrawEntity) From {
+            Circle(10000, 0, 400), Text("1", 9920, -150), Line(9000, 0, 9600, 0),
+            Circle(0, 6000, 400), Text("A", -80, 5850),
+            Circle(0, 10000, 400), Text("B", -80, 9850), Line(0, 9000, 0, 9600)}
+        Dim ax As New Axischange
+        ax.InitInfoChange(bubbles, New List(Of MxDrawEntity) From {Line(0, 0, 9000, 0), arcA, arcB})
+        Dim lines As New List(Of AxisLineClass), arcs As New List(Of AxisArcClass)
+        ax.ZNFMAxisChangeMain(lines, arcs)
+        Dim labels = Function(signs As zfSign()) If(signs Is Nothing, "", String.Join(",", signs.Select(Function(s) s.zftext.zfstr)))
+        Assert.Equal({"1"}, lines.Select(Function(a) labels(a.AxisOperator)))
+        ' Label 1 went to its axis by the leader, so it stays off arc B, whose end that leader starts at.
+        Assert.Equal({"A", "B"}, arcs.OrderBy(Function(a) a.Radius).Select(Function(a) labels(a.AxisOperator)))
+    End Sub
 End Class
