@@ -99,8 +99,9 @@ Public Class DrawingRecognitionTests
         Assert.Equal({"4000,4000=3.500", "4003,4000=3.500"}, got)
     End Sub
 
-    <Fact> Public Sub SlabRebarLineGetsItsLabelAndTheSlabItLiesIn()
-        ' A 6000 x 4000 slab between two 300 wide beams, and one bottom bar across it with its label.
+    ' A 6000 x 4000 slab between two 300 wide beams, and one bottom bar across it with its label;
+    ' the bar the recogniser finds, with the given columns added to the drawing's members.
+    Private Shared Function SlabBarBetweenTwoBeams(ParamArray columns As IndependentProfle()) As BoardInfoClass
         Dim boards As New List(Of BoardData) From {New BoardData With {.MxId = "B1", .Profle = Outline(0, 0, 6000, 0, 6000, 4000, 0, 4000)}}
         Dim beams As New List(Of BeamData) From {
             New BeamData With {.MxId = "L1", .width = 300, .Profle = Outline(-300, -300, 0, -300, 0, 4300, -300, 4300)},
@@ -110,8 +111,12 @@ Public Class DrawingRecognitionTests
         Dim slab As New GJBoardChange
         Dim param As New BoardParam
         slab.BoardRebar(label, rebar, New List(Of CoreWallData), beams, boards, param)
-        Dim infos = slab.GetBoardInfo(param, Nothing)
-        Dim bar = infos.Single()
+        param.IndependentCol.AddRange(columns)
+        Return slab.GetBoardInfo(param, Nothing).Single()
+    End Function
+
+    <Fact> Public Sub SlabRebarLineGetsItsLabelAndTheSlabItLiesIn()
+        Dim bar = SlabBarBetweenTwoBeams()
         Assert.Equal("1C10@200", bar.bjBz)
         Assert.Equal({"B1"}, bar.BoardList.Select(Function(b) b.MxId))
         Assert.Equal({"L1", "L2"}, bar.BeamList.Select(Function(b) b.MxId).OrderBy(Function(m) m))
@@ -141,20 +146,8 @@ Public Class DrawingRecognitionTests
     End Sub
 
     <Fact> Public Sub SlabRebarLineBetweenTwoBeamsIsKeptBesideAColumn()
-        ' The slab and bar of SlabRebarLineGetsItsLabelAndTheSlabItLiesIn, with a column at the
-        ' slab's top edge.
-        Dim boards As New List(Of BoardData) From {New BoardData With {.MxId = "B1", .Profle = Outline(0, 0, 6000, 0, 6000, 4000, 0, 4000)}}
-        Dim beams As New List(Of BeamData) From {
-            New BeamData With {.MxId = "L1", .width = 300, .Profle = Outline(-300, -300, 0, -300, 0, 4300, -300, 4300)},
-            New BeamData With {.MxId = "L2", .width = 300, .Profle = Outline(6000, -300, 6300, -300, 6300, 4300, 6000, 4300)}}
-        Dim rebar As New List(Of MxDrawEntity) From {Line(-150, 2000, 6150, 2000), Line(6150, 2000, 6150, 1800)}
-        Dim label As New List(Of MxDrawEntity) From {Text("1C10@200", 2500, 2050, 250)}
-        Dim slab As New GJBoardChange
-        Dim param As New BoardParam
-        slab.BoardRebar(label, rebar, New List(Of CoreWallData), beams, boards, param)
-        param.IndependentCol.Add(New IndependentProfle With {.MxId = "Z1", .width = 400, .Profle = Cad(Outline(2800, 3800, 3200, 3800, 3200, 4200, 2800, 4200))})
-        Dim infos = slab.GetBoardInfo(param, Nothing)
-        Dim bar = infos.Single()
+        ' The same slab and bar, with a column at the slab's top edge.
+        Dim bar = SlabBarBetweenTwoBeams(New IndependentProfle With {.MxId = "Z1", .width = 400, .Profle = Cad(Outline(2800, 3800, 3200, 3800, 3200, 4200, 2800, 4200))})
         Assert.Equal("1C10@200", bar.bjBz)
         Assert.Equal({"L1", "L2"}, bar.BeamList.Select(Function(b) b.MxId).OrderBy(Function(m) m))
     End Sub
