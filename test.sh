@@ -5,6 +5,8 @@ set -uo pipefail
 # The progress windows' worker threads (005) call Application.DoEvents, which under Mono reads the X connection beside
 # the UI thread; Xlib's input-method code is not safe for that and crashed the run at random: input methods are off.
 export MONO_WINFORMS_XIM_STYLE=disabled
+# A native crash ends the runner at once, with its managed stack: Mono's crash reporter hung on one until the timeout.
+export MONO_DEBUG=no-gdb-backtrace
 cd "$(dirname "$0")"
 dotnet build AlvoRa.sln -c Debug -nologo -v q || { echo "build failed"; exit 1; }
 runner="$(ls "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)"
@@ -22,7 +24,11 @@ rm -rf tests/results; mkdir -p tests/results
 for proj in $(grep -o 'tests[\\/][^"]*\.[cv][sb]proj' AlvoRa.sln | tr '\\' '/'); do
   name="$(basename "$proj" | sed 's/\.[cv][sb]proj$//')"
   dll="$(dirname "$proj")/bin/Debug/net48/$name.dll"
-  MONO_IOMAP=all timeout 900 mono "$runner" "$dll" -noshadow -noappdomain -xml "tests/results/$name.xml" || status=1
+  run() { MONO_IOMAP=all timeout 900 mono "$runner" "$dll" -noshadow -noappdomain -xml "tests/results/$name.xml"; }
+  run; rc=$?
+  # The runner died without results (seen once: a double free in libgdiplus' font code, outside the tests): once more.
+  if [ ! -f "tests/results/$name.xml" ]; then echo "$name: the runner died, running it once more"; run; rc=$?; fi
+  [ "$rc" -eq 0 ] || status=1
   if [ -f "tests/results/$name.xml" ]; then
     p=$(grep -o 'passed="[0-9]*"' "tests/results/$name.xml" | head -1 | grep -o '[0-9]*')
     f=$(grep -o 'failed="[0-9]*"' "tests/results/$name.xml" | head -1 | grep -o '[0-9]*')
