@@ -21,10 +21,10 @@ for _ in $(seq 300); do [ -s "$xready" ] && break; sleep 0.1; done
 export DISPLAY=":$(cat "$xready")"
 passed=0; failed=0; status=0
 rm -rf tests/results; mkdir -p tests/results
+run() { MONO_IOMAP=all timeout 900 mono "$runner" "$dll" -noshadow -noappdomain -xml "tests/results/$name.xml"; }
 for proj in $(grep -o 'tests[\\/][^"]*\.[cv][sb]proj' AlvoRa.sln | tr '\\' '/'); do
   name="$(basename "$proj" | sed 's/\.[cv][sb]proj$//')"
   dll="$(dirname "$proj")/bin/Debug/net48/$name.dll"
-  run() { MONO_IOMAP=all timeout 900 mono "$runner" "$dll" -noshadow -noappdomain -xml "tests/results/$name.xml"; }
   run; rc=$?
   # The runner died without results (seen once: a double free in libgdiplus' font code, outside the tests): once more.
   if [ ! -f "tests/results/$name.xml" ]; then echo "$name: the runner died, running it once more"; run; rc=$?; fi
