@@ -1,4 +1,4 @@
-// Stand-in for the outside COM map engine MapFileCoreLib.MIGraphy that 015_CadLib's CadCore drives.
+// Stand-in for the outside COM map engine MapFileCoreLib.MIGraphy that CadLib's CadCore drives.
 // Only the members CadLib calls. It draws nothing and reads no map files; it keeps layers and
 // objects in memory so that CadCore's object calls (AddObj/GetObj/GetAllObj/DelObj/EditObj) work.
 // File and real coordinates are the same here (no map projection), screen = real.

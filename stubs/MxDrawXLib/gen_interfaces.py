@@ -1,6 +1,6 @@
 # Stand-in for the MxDraw CAD control's COM library (MxDrawXLib): writes Interfaces.g.cs, the COM-style
 # interface pair (IMxDrawX with the members, MxDrawX with [CoClass]) of every XClass, from the public
-# members of the classes here and in 017_MxDrawXLib/src. Run it again after adding members.
+# members of the classes here and in MxDrawXLib/src. Run it again after adding members.
 import re, glob, hashlib, os
 here = os.path.dirname(os.path.abspath(__file__))
 base = {'Entity': 'McDbObject', 'Curve': 'Entity', 'Text': 'Entity', 'MText': 'Entity', 'BlockReference': 'Entity',
@@ -14,7 +14,7 @@ for n in 'LayerTable BlockTable LinetypeTable TextStyleTable DimStyleTable'.spli
 for n in 'LayerTableIterator BlockTableIterator BlockTableRecordIterator'.split(): base[n] = 'SymbolTableIterator'
 iname = lambda n: 'IMxDrawObject' if n == 'McDbObject' else 'IMxDraw' + n
 members = {}
-files = sorted(glob.glob(os.path.join(here, '*.cs'))) + sorted(glob.glob(os.path.join(here, '../../017_MxDrawXLib/src/*.cs')))
+files = sorted(glob.glob(os.path.join(here, '*.cs'))) + sorted(glob.glob(os.path.join(here, '../../MxDrawXLib/src/*.cs')))
 for f in files:
     if f.endswith('Interfaces.g.cs'): continue
     lines = open(f, encoding='utf-8').read().split('\n'); depth = 0; cur = None; cdepth = 0

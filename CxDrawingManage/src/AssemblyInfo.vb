@@ -1,0 +1,3 @@
+' The tests reach the designer's controls of the forms (Friend) to press their buttons.
+<Assembly: System.Runtime.CompilerServices.InternalsVisibleTo("CxDrawingManage.Tests")>
+<Assembly: System.Runtime.CompilerServices.InternalsVisibleTo("AlvoRa.Tests")>
