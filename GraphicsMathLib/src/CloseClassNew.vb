@@ -424,8 +424,8 @@ Public Class CloseClassNew
         Dim sArc As CadLib.ArcBlock = CType(sUserPt.Obj, CadLib.ArcBlock) '生成多段线
         sWidth = BlockInfoDic(sUserPt.Tkey).width / 2
         sWidth += extendLen
-        sPt = GetOriginPtByMbr(CType(sArc, CadLib.GraphicsBlock).DblMbr)
-        sRadiu = GetRadiusByMbr(CType(sArc, CadLib.GraphicsBlock).DblMbr)
+        sPt = GetOriginPtByMbr(sArc.DblMbr)
+        sRadiu = GetRadiusByMbr(sArc.DblMbr)
         ' Arc angles are read as 360 minus EndAng and 360 minus StartAng, which mirrors them and
         ' swaps start with end. For example, StartAng 30 and EndAng 120 give sSAng 240 and sEAng
         ' 330. Every arc in this class is read this way and rebuilt from the converted pair, so
@@ -436,8 +436,8 @@ Public Class CloseClassNew
         Dim eArc As CadLib.ArcBlock = CType(eUserPt.Obj, CadLib.ArcBlock) '生成多段线
         eWidth = BlockInfoDic(eUserPt.Tkey).width / 2
         eWidth += extendLen
-        ePt = GetOriginPtByMbr(CType(eArc, CadLib.GraphicsBlock).DblMbr)
-        eRadiu = GetRadiusByMbr(CType(eArc, CadLib.GraphicsBlock).DblMbr)
+        ePt = GetOriginPtByMbr(eArc.DblMbr)
+        eRadiu = GetRadiusByMbr(eArc.DblMbr)
         eSAng = 360 - eArc.EndAng
         eEAng = 360 - eArc.StartAng
         '计算半径 后要根据两个弧的大小 端点的角度等生成一个弧
@@ -584,8 +584,8 @@ Public Class CloseClassNew
             linept = New CadLib.PointDouble
             linept2 = New CadLib.PointDouble
             pline.GetBegEndPoint(linept, linept2) '获取线的两个点
-            arcpt = ComponentMath.GetOriginPtByMbr(CType(parc, CadLib.GraphicsBlock).DblMbr)
-            arcr = ComponentMath.GetRadiusByMbr(CType(parc, CadLib.GraphicsBlock).DblMbr)
+            arcpt = ComponentMath.GetOriginPtByMbr(parc.DblMbr)
+            arcr = ComponentMath.GetRadiusByMbr(parc.DblMbr)
             arcsang = 360 - parc.EndAng
             arceang = 360 - parc.StartAng
 
@@ -620,8 +620,8 @@ Public Class CloseClassNew
             linept = New CadLib.PointDouble
             linept2 = New CadLib.PointDouble
             pline.GetBegEndPoint(linept, linept2) '获取线的两个点
-            arcpt = ComponentMath.GetOriginPtByMbr(CType(parc, CadLib.GraphicsBlock).DblMbr)
-            arcr = ComponentMath.GetRadiusByMbr(CType(parc, CadLib.GraphicsBlock).DblMbr)
+            arcpt = ComponentMath.GetOriginPtByMbr(parc.DblMbr)
+            arcr = ComponentMath.GetRadiusByMbr(parc.DblMbr)
             arcsang = 360 - parc.EndAng
             arceang = 360 - parc.StartAng
             GetLength1AndLength2(linept, linept2, lineWidth, arcpt, arcr, arcsang, arceang, arcWidth, ltdSLine, ltdELine, tempSPts, tempEPts)

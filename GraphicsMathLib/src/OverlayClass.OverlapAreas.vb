@@ -320,7 +320,7 @@ Partial Public Class OverlayClass
         Dim reKeyList As New ArrayList
         If Not lineObjs Is Nothing Then
             For i As Integer = 0 To lineObjs.Length - 1
-                Dim mbr1 As MBRDoubleVar = CType(lineObjs(i), GraphicsBlock).DblMbr
+                Dim mbr1 As MBRDoubleVar = lineObjs(i).DblMbr
                 Dim begPt1 As PointDouble
                 begPt1 = Nothing
                 Dim endPt1 As PointDouble
@@ -331,7 +331,7 @@ Partial Public Class OverlayClass
                 pts(1) = endPt1
                 For j As Integer = 0 To lineObjs.Length - 1
                     If i = j Then Continue For
-                    Dim mbr2 As MBRDoubleVar = CType(lineObjs(j), GraphicsBlock).DblMbr
+                    Dim mbr2 As MBRDoubleVar = lineObjs(j).DblMbr
                     ' The MBR overlap test skips pairs that cannot touch before any intersection
                     ' math runs.
                     If Not IsMbrOver(mbr1, mbr2) Then Continue For
@@ -350,11 +350,11 @@ Partial Public Class OverlayClass
                 Next
                 If Not arcObjs Is Nothing Then
                     For j As Integer = 0 To arcObjs.Length - 1
-                        Dim mbr2 As MBRDoubleVar = CType(arcObjs(j), GraphicsBlock).DblMbr
+                        Dim mbr2 As MBRDoubleVar = arcObjs(j).DblMbr
                         If Not IsMbrOver(mbr1, mbr2) Then Continue For
                         Dim arc1 As ArcBlock = arcObjs(j)
-                        Dim arcCen As PointDouble = ComponentMath.GetOriginPtByMbr(CType(arc1, GraphicsBlock).DblMbr)
-                        Dim r As Double = ComponentMath.GetRadiusByMbr(CType(arc1, GraphicsBlock).DblMbr)
+                        Dim arcCen As PointDouble = ComponentMath.GetOriginPtByMbr(arc1.DblMbr)
+                        Dim r As Double = ComponentMath.GetRadiusByMbr(arc1.DblMbr)
                         Dim startAng As Double = 360.0 - arc1.EndAng
                         Dim endAng As Double = 360.0 - arc1.StartAng
                         Dim interPts() As PointDouble = Nothing
@@ -392,13 +392,13 @@ Partial Public Class OverlayClass
         End If
         If Not arcObjs Is Nothing Then
             For l As Integer = 0 To arcObjs.Length - 1
-                Dim mbr1 As MBRDoubleVar = CType(arcObjs(l), GraphicsBlock).DblMbr
+                Dim mbr1 As MBRDoubleVar = arcObjs(l).DblMbr
                 Dim begPt1, endPt1 As PointDouble
                 begPt1 = Nothing
                 endPt1 = Nothing
                 arcObjs(l).GetBegEndPoint(begPt1, endPt1)
-                Dim arcCen As PointDouble = ComponentMath.GetOriginPtByMbr(CType(arcObjs(l), GraphicsBlock).DblMbr)
-                Dim Arc_r As Double = ComponentMath.GetRadiusByMbr(CType(arcObjs(l), GraphicsBlock).DblMbr)
+                Dim arcCen As PointDouble = ComponentMath.GetOriginPtByMbr(arcObjs(l).DblMbr)
+                Dim Arc_r As Double = ComponentMath.GetRadiusByMbr(arcObjs(l).DblMbr)
                 Dim startAng As Double = 360.0 - arcObjs(l).EndAng
                 Dim endAng As Double = 360.0 - arcObjs(l).StartAng
                 ' The arc's split points start with its own endpoints and collect crossings with
@@ -406,7 +406,7 @@ Partial Public Class OverlayClass
                 Dim arcPt As PointDouble() = {begPt1, endPt1}
                 If Not lineObjs Is Nothing Then
                     For i As Integer = 0 To lineObjs.Length - 1
-                        Dim mbr2 As MBRDoubleVar = CType(lineObjs(i), GraphicsBlock).DblMbr
+                        Dim mbr2 As MBRDoubleVar = lineObjs(i).DblMbr
                         If Not IsMbrOver(mbr1, mbr2) Then Continue For
                         Dim begPt2, endPt2 As PointDouble
                         begPt2 = Nothing
@@ -428,11 +428,11 @@ Partial Public Class OverlayClass
                 End If
                 For i As Integer = 0 To arcObjs.Length - 1
                     If l = i Then Continue For
-                    Dim mbr2 As MBRDoubleVar = CType(arcObjs(i), GraphicsBlock).DblMbr
+                    Dim mbr2 As MBRDoubleVar = arcObjs(i).DblMbr
                     If Not IsMbrOver(mbr1, mbr2) Then Continue For
                     Dim arc2 As ArcBlock = arcObjs(i)
-                    Dim arc2Cen As PointDouble = ComponentMath.GetOriginPtByMbr(CType(arc2, GraphicsBlock).DblMbr)
-                    Dim arc_2_ro As Double = ComponentMath.GetRadiusByMbr(CType(arc2, GraphicsBlock).DblMbr)
+                    Dim arc2Cen As PointDouble = ComponentMath.GetOriginPtByMbr(arc2.DblMbr)
+                    Dim arc_2_ro As Double = ComponentMath.GetRadiusByMbr(arc2.DblMbr)
                     Dim start_2_ang As Double = 360.0 - arc2.EndAng
                     Dim end_2_ang As Double = 360.0 - arc2.StartAng
                     ' Arcs judged parallel by IsArcParallel give no discrete crossings, so the
