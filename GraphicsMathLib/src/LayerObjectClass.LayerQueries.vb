@@ -344,8 +344,8 @@ Partial Public Class LayerObjectClass
         ' fno is mapped through the paper id to the real layer before searching.
         Dim frofno As Integer = cadobj.GetRealFno(paperid, fno)
         Dim FidArr() As Integer = Nothing
-        ' True if any object's field 2 equals type.
-        cadobj.GetFidsByField(frofno, FidArr, 2, type)
+        ' True if any object's FieldCode.Type field equals type.
+        cadobj.GetFidsByField(frofno, FidArr, FieldCode.Type, type)
         If FidArr Is Nothing OrElse FidArr.Length = 0 Then
             Return False
         End If
