@@ -30,8 +30,7 @@ Public Class SameGraphyClass
             SrcUnionObj = Obj
         End If
         Dim tmpUnionObj As UnionBlock = GetJXObj()  '标准对象
-        Dim blurn = IsSameAreaGraphy(SrcUnionObj, tmpUnionObj)
-        If blurn Then
+        If IsSameAreaGraphy(SrcUnionObj, tmpUnionObj) Then
             Dim len As Double = CType(SrcUnionObj.data(1), GraphicsBlock).CalcLen '各段长度
             ' data is read from 1 to Count.
             For index = 2 To SrcUnionObj.data.Count
