@@ -112,8 +112,8 @@ Partial Public Class ComponentMath
         ' Linear by distance from pt1, rounded on assignment to Integer. Example: heights 10 and
         ' 20, with pt 3 from pt1 on a 10-long span, give 13. pt1 and pt2 must differ when the
         ' heights do.
-        Dim HestHei As Integer = len2 / len1 * detaHei
-        Return HestHei + height1
+        Dim heightRise As Integer = len2 / len1 * detaHei
+        Return heightRise + height1
     End Function
 
     Public Shared Function CalHeight(bpt As PointDouble, height1 As Integer, ept As PointDouble, height2 As Integer, pt As PointDouble, orig As PointDouble) As Integer
@@ -139,8 +139,8 @@ Partial Public Class ComponentMath
         End If
         ' Linear by angle around orig. Example: end angles 0 and 90, pt at 45, heights 10 and 30
         ' give 20.
-        Dim HestHei As Integer = detaAng1 / detaAng * detaHei
-        Return HestHei + height1
+        Dim heightRise As Integer = detaAng1 / detaAng * detaHei
+        Return heightRise + height1
     End Function
 
     Public Shared Sub SwapValue(ByRef Pt1 As PointDouble, ByRef Pt2 As PointDouble)

@@ -99,13 +99,13 @@ Public Class GraphicsBlockDataClass
         Dim mbr As MBRVar = Nothing
         GetMbrValue(obj, mbr)
         Dim originPt As PointDouble = GetOriginPtByMbr(obj.DblMbr)
-        Dim bigs As List(Of Integer) = Nothing
+        Dim tkeys As List(Of Integer) = Nothing
         Dim dblMbr As MBRDoubleVar = GetDblMbrbyMbr(mbr)
-        GetTkeyListBymbr(dblMbr, bigs)
-        ' bigs stays Nothing when nothing has been inserted yet.
-        If bigs Is Nothing Then Return
-        For i As Integer = 0 To bigs.Count - 1
-            Dim binfo As BlockInfo = GetBlockInfoByTkey(bigs(i))
+        GetTkeyListBymbr(dblMbr, tkeys)
+        ' tkeys stays Nothing when nothing has been inserted yet.
+        If tkeys Is Nothing Then Return
+        For i As Integer = 0 To tkeys.Count - 1
+            Dim binfo As BlockInfo = GetBlockInfoByTkey(tkeys(i))
             Dim bobj As GraphicsBlock = binfo.Obj
             If IsLineOverAreaGraphy(bobj, obj) Then
                 Dim BPt1 As PointDouble = New PointDouble
@@ -128,7 +128,7 @@ Public Class GraphicsBlockDataClass
                     ' The old line is replaced by two lines meeting at crossPt, keeping its type
                     ' and width. AddLine drops a half of zero length. Exit For allows only one
                     ' split per call, while endpoint matches above keep scanning.
-                    DeleteObj(bigs(i))
+                    DeleteObj(tkeys(i))
                     AddLine(crossPt, BPt1, binfo.Type, binfo.Width)
                     AddLine(crossPt, BPt2, binfo.Type, binfo.Width)
                     plPs.Add(crossPt)

@@ -342,10 +342,10 @@ Partial Public Class LayerObjectClass
     '是否有层属性
     Public Shared Function IsReIns(ByVal type As Integer, ByVal fno As Integer, ByVal paperid As Integer, ByVal cadobj As CadCore) As Boolean
         ' fno is mapped through the paper id to the real layer before searching.
-        Dim frofno As Integer = cadobj.GetRealFno(paperid, fno)
+        Dim realFno As Integer = cadobj.GetRealFno(paperid, fno)
         Dim FidArr() As Integer = Nothing
         ' True if any object's FieldCode.Type field equals type.
-        cadobj.GetFidsByField(frofno, FidArr, FieldCode.Type, type)
+        cadobj.GetFidsByField(realFno, FidArr, FieldCode.Type, type)
         If FidArr Is Nothing OrElse FidArr.Length = 0 Then
             Return False
         End If

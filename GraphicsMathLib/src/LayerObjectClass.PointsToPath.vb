@@ -37,8 +37,8 @@ Partial Public Class LayerObjectClass
                 Dim pt1 As PointDouble = CType(ps.Item(i - 1), UserPoint).Pt
                 Dim pt2 As PointDouble = CType(ps.Item(i), UserPoint).Pt
                 GetBegEndPtAngle(pt1, pt2, graphy, StartAng, EndAng)
-                Dim unuarc As ArcBlock = ConstructGraphy(cpt, GetRadiusByMbr(graphy.DblMbr), StartAng, EndAng)
-                Union.data.Add(unuarc)
+                Dim newArc As ArcBlock = ConstructGraphy(cpt, GetRadiusByMbr(graphy.DblMbr), StartAng, EndAng)
+                Union.data.Add(newArc)
                 ReDim Preserve temp(temp.Length + 1)
                 temp(temp.Length - 2) = CType(ps.Item(i - 1), UserPoint).Pt
                 temp(temp.Length - 1) = CType(ps.Item(i), UserPoint).Pt

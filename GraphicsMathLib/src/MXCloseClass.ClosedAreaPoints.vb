@@ -62,18 +62,18 @@ hg000:
             For i = 0 To closeList.Count - 2
                 Dim menPt As PointDouble = CType(closeList(i), UserPoint).Pt
                 If ComponentMath.IsSamePoint(endDb, menPt) Then
-                    Dim cloe2 As New ArrayList
+                    Dim closedLoop As New ArrayList
                     ' A match at index 0 means the list already starts and ends on the same point,
                     ' so it is returned unchanged.
                     If i = 0 Then Return closeList
                     ' The loop starts at the last point, then adds points after the match. With 6
                     ' points matching at index 2, the result is p5, p3, p4, p5.
-                    cloe2.Add(CType(closeList(closeList.Count - 1), UserPoint))
+                    closedLoop.Add(CType(closeList(closeList.Count - 1), UserPoint))
                     For ii = i + 1 To closeList.Count - 1
-                        cloe2.Add(closeList(ii))
+                        closedLoop.Add(closeList(ii))
 
                     Next
-                    Return cloe2
+                    Return closedLoop
                 End If
 
             Next

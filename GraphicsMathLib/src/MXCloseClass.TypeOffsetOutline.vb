@@ -69,10 +69,10 @@ Partial Public Class MXCloseClass
                         Dim cpt11 As PointDouble = DirectCast(RePs.Item(RePs.Count - 1), UserPoint).Pt
                         Dim cpt12 As PointDouble = DirectCast(RePs.Item(RePs.Count), UserPoint).Pt
                         Dim cpt13 As PointDouble = ComponentMath.GetOriginPtByMbr(objIn2.DblMbr)
-                        Dim je1 As Double = ComponentMath.GetRadiusByMbr(objIn2.DblMbr)
+                        Dim arcRadius As Double = ComponentMath.GetRadiusByMbr(objIn2.DblMbr)
                         Dim ds1 As Double = 0, de1 As Double = 0
                         LayerObjectClass.GetBegEndPtAngle(cpt11, cpt12, DirectCast(objIn2, ArcBlock), ds1, de1)
-                        objIn2 = LayerObjectClass.ConstructGraphy(cpt13, je1, ds1, de1)
+                        objIn2 = LayerObjectClass.ConstructGraphy(cpt13, arcRadius, ds1, de1)
                     End If
                 End If
                 Pt1type = DirectCast(RePs.Item(1), UserPoint).fid
@@ -90,10 +90,10 @@ Partial Public Class MXCloseClass
                         Dim cpt11 As PointDouble = DirectCast(RePs.Item(1), UserPoint).Pt
                         Dim cpt12 As PointDouble = DirectCast(RePs.Item(2), UserPoint).Pt
                         Dim cpt13 As PointDouble = ComponentMath.GetOriginPtByMbr(objIn1.DblMbr)
-                        Dim je1 As Double = ComponentMath.GetRadiusByMbr(objIn1.DblMbr)
+                        Dim arcRadius As Double = ComponentMath.GetRadiusByMbr(objIn1.DblMbr)
                         Dim ds1 As Double = 0, de1 As Double = 0
                         LayerObjectClass.GetBegEndPtAngle(cpt11, cpt12, DirectCast(objIn1, ArcBlock), ds1, de1)
-                        objIn1 = LayerObjectClass.ConstructGraphy(cpt13, je1, ds1, de1)
+                        objIn1 = LayerObjectClass.ConstructGraphy(cpt13, arcRadius, ds1, de1)
                     End If
                 End If
             Else
@@ -114,9 +114,9 @@ Partial Public Class MXCloseClass
                         Dim cpt12 As PointDouble = DirectCast(RePs.Item(i), UserPoint).Pt
                         Dim ds1 As Double = 0, de1 As Double = 0
                         Dim cpt13 As PointDouble = ComponentMath.GetOriginPtByMbr(objIn2.DblMbr)
-                        Dim je1 As Double = ComponentMath.GetRadiusByMbr(objIn2.DblMbr)
+                        Dim arcRadius As Double = ComponentMath.GetRadiusByMbr(objIn2.DblMbr)
                         LayerObjectClass.GetBegEndPtAngle(cpt11, cpt12, DirectCast(objIn2, ArcBlock), ds1, de1)
-                        objIn2 = LayerObjectClass.ConstructGraphy(cpt13, je1, ds1, de1)
+                        objIn2 = LayerObjectClass.ConstructGraphy(cpt13, arcRadius, ds1, de1)
                     End If
                 End If
                 ' i is below RePs.Count in this branch, so i + 1 is a valid index.
@@ -136,10 +136,10 @@ Partial Public Class MXCloseClass
                         Dim cpt11 As PointDouble = DirectCast(RePs.Item(i), UserPoint).Pt
                         Dim cpt12 As PointDouble = DirectCast(RePs.Item(i + 1), UserPoint).Pt
                         Dim cpt13 As PointDouble = ComponentMath.GetOriginPtByMbr(objIn1.DblMbr)
-                        Dim je1 As Double = ComponentMath.GetRadiusByMbr(objIn1.DblMbr)
+                        Dim arcRadius As Double = ComponentMath.GetRadiusByMbr(objIn1.DblMbr)
                         Dim ds1 As Double = 0, de1 As Double = 0
                         LayerObjectClass.GetBegEndPtAngle(cpt11, cpt12, DirectCast(objIn1, ArcBlock), ds1, de1)
-                        objIn1 = LayerObjectClass.ConstructGraphy(cpt13, je1, ds1, de1)
+                        objIn1 = LayerObjectClass.ConstructGraphy(cpt13, arcRadius, ds1, de1)
                     End If
                 End If
             End If
@@ -253,16 +253,16 @@ Partial Public Class MXCloseClass
 
         Dim nt2 As Integer
         '第一根是线1
-        Dim tmpUNoion As UnionBlock = Nothing
+        Dim tmpUnion As UnionBlock = Nothing
         ' The chosen loop is the first one from which the centre is visible. If none passes, RId
         ' stays 0 and the first loop is used. When aps is Nothing the method exits earlier and the
         ' result stays empty.
         For nt2 = 0 To aps.Length - 1
             '外部边上的点，不能是内部的边
-            tmpUNoion = Nothing
-            LayerObjectClass.PsTransToUnion(MxCadObj, aps(nt2), tmpUNoion)
+            tmpUnion = Nothing
+            LayerObjectClass.PsTransToUnion(MxCadObj, aps(nt2), tmpUnion)
             '判断全部点有没有
-            If Not LayerObjectClass.IsVisible(tmpUNoion, PtOri) Then Continue For
+            If Not LayerObjectClass.IsVisible(tmpUnion, PtOri) Then Continue For
             RId = nt2
             Exit For
         Next
@@ -289,10 +289,10 @@ Partial Public Class MXCloseClass
                     Dim cpt12 As PointDouble = DirectCast(col.Item(j), UserPoint).Pt
 
                     Dim cpt13 As PointDouble = ComponentMath.GetOriginPtByMbr(Gra1.DblMbr)
-                    Dim je1 As Double = ComponentMath.GetRadiusByMbr(Gra1.DblMbr)
+                    Dim arcRadius As Double = ComponentMath.GetRadiusByMbr(Gra1.DblMbr)
                     Dim ds1 As Double = 0, de1 As Double = 0
                     LayerObjectClass.GetBegEndPtAngle(cpt11, cpt12, DirectCast(Gra1, ArcBlock), ds1, de1)
-                    Gra1 = LayerObjectClass.ConstructGraphy(cpt13, je1, ds1, de1)
+                    Gra1 = LayerObjectClass.ConstructGraphy(cpt13, arcRadius, ds1, de1)
                 End If
             End If
             '赋值

@@ -1396,11 +1396,11 @@ Public Class MXGirderBreakClass
                         ' 360 when the arc passes 0, so it can be compared with the arc's range.
                         ' Example: on an arc from 300 to 420, a crossing at 30 is tested as 390
                         ' and lies inside.
-                        Dim edsd As Double = GetLineAngle(newPs(n), MidArcs(li).OriginPt)
+                        Dim crossAngle As Double = GetLineAngle(newPs(n), MidArcs(li).OriginPt)
                         If MidArcs(li).EndAngle > 360 Then
-                            If edsd < MidArcs(li).StartAngle Then edsd += 360
+                            If crossAngle < MidArcs(li).StartAngle Then crossAngle += 360
                         End If
-                        If edsd > MidArcs(li).EndAngle OrElse edsd < MidArcs(li).StartAngle Then
+                        If crossAngle > MidArcs(li).EndAngle OrElse crossAngle < MidArcs(li).StartAngle Then
                         Else
                             SaveOldArcInfo(li, newPs(n))
                             SaveCrossPS(newPs(n))
@@ -1433,11 +1433,11 @@ Public Class MXGirderBreakClass
                     If IsSamePoint(pts(0), newPs(n)) Or IsSamePoint(pts(1), newPs(n)) Then
                         SaveCrossPS(newPs(n))
                     Else
-                        Dim edsd As Double = GetLineAngle(newPs(n), MidArcs(li).OriginPt)
+                        Dim crossAngle As Double = GetLineAngle(newPs(n), MidArcs(li).OriginPt)
                         If MidArcs(li).EndAngle > 360 Then
-                            If edsd < MidArcs(li).StartAngle Then edsd += 360
+                            If crossAngle < MidArcs(li).StartAngle Then crossAngle += 360
                         End If
-                        If edsd > MidArcs(li).EndAngle OrElse edsd < MidArcs(li).StartAngle Then
+                        If crossAngle > MidArcs(li).EndAngle OrElse crossAngle < MidArcs(li).StartAngle Then
                         Else
                             SaveWithWidthOldArcInfo(li, newPs(n))
                             SaveCrossPS(newPs(n))

@@ -30,16 +30,16 @@ Partial Public Class OverlayClass
         End If
 
         graphys = Nothing
-        Dim friendOjb As GraphicsBlock = Nothing
+        Dim obj1Union As GraphicsBlock = Nothing
         Dim graphyObj1 As GraphicsBlock = Nothing
         For Each obj1 As UnionBlock In graphs
-            ' friendOjb and graphyObj1 are ByRef outputs that are overwritten on each pass, so
+            ' obj1Union and graphyObj1 are ByRef outputs that are overwritten on each pass, so
             ' their values from an earlier item are not kept.
-            LayerObjectClass.UionObjToUnion(PubModule.CadObj, obj1, friendOjb)
+            LayerObjectClass.UionObjToUnion(PubModule.CadObj, obj1, obj1Union)
             LayerObjectClass.UionObjToUnion(PubModule.CadObj, graph1, graphyObj1)
             ' Only blocks whose union form differs from obj2's are kept, in their original order.
             ' graphys stays Nothing when every block matches or graphs is empty.
-            If LayerObjectClass.IsSameGraphy(friendOjb, graphyObj1) = False Then
+            If LayerObjectClass.IsSameGraphy(obj1Union, graphyObj1) = False Then
                 If graphys Is Nothing Then
                     ReDim graphys(0)
                     graphys(0) = obj1
