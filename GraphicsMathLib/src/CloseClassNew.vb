@@ -1459,8 +1459,7 @@ Public Class CloseClassNew
         Dim Union As GraphicsBlock = Nothing
         UnionPsToUnion(Ps, Union)
         If Union Is Nothing Then Return False
-        Dim Flag As Boolean = IsVisible(Union, Pt)
-        Return Flag
+        Return IsVisible(Union, Pt)
     End Function
     '1、点的方向 2、最新的方向的角度点到下一个未被处理的点 3、
     '点的方向 最后面的一个点或者前面的点的连接

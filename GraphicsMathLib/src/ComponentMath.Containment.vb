@@ -720,8 +720,7 @@ Partial Public Class ComponentMath
             ' about 1.414.
             DX0 = (Y21 * F31 - Y31 * F21) / D
             Dim DY0 As Double = (X21 * F31 - X31 * F21) / -D
-            Dim tempRadius As Double = Sqrt((X1 - DX0) * (X1 - DX0) + (Y1 - DY0) * (Y1 - DY0))
-            Return tempRadius
+            Return Sqrt((X1 - DX0) * (X1 - DX0) + (Y1 - DY0) * (Y1 - DY0))
         End If
     End Function
     ''' <summary>

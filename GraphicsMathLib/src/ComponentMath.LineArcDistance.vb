@@ -187,7 +187,6 @@ Partial Public Class ComponentMath
                 allPt(allPt.Length - 1) = quadTwoPt
             End If
         Next
-        Dim objMbr As MBRDoubleVar = LayerObjectClass.GetMbrValue(allPt)
-        Return objMbr
+        Return LayerObjectClass.GetMbrValue(allPt)
     End Function
 End Class

@@ -190,8 +190,7 @@ Partial Public Class LayerObjectClass
             Ps(4) = pt5
             Ps(5) = pt1
             Ps(6) = Ps(0)
-            Dim tmpblock As GraphicsBlock = ConstructGraphy(Ps)
-            Return tmpblock
+            Return ConstructGraphy(Ps)
         ElseIf TypeOf Block1 Is ArcBlock Then
             Dim lines(3) As PolyLineBlock
             Dim arcs(1) As ArcBlock
@@ -203,8 +202,7 @@ Partial Public Class LayerObjectClass
             lines(3) = ConstructGraphy(pt2, pt6)
             arcs(0) = Block1
             arcs(1) = Block2
-            Dim tmpBlock As GraphicsBlock = ConstructGraphy(lines, arcs)
-            Return tmpBlock
+            Return ConstructGraphy(lines, arcs)
         Else
             Return Nothing
         End If
