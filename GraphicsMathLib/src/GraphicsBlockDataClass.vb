@@ -1050,7 +1050,6 @@ Public Class GraphicsBlockDataClass
                         SaveCrossPS(PtS(k))
                     ElseIf Ang1 Then '首端打断
                         Dim temp As Integer = 0
-                        MediPs(i) = MediPs(i)
                         MediPs(i + 1) = PtS(k)
                         SaveCrossPS(PtS(k))
                     Else
@@ -1240,7 +1239,6 @@ Public Class GraphicsBlockDataClass
                     ' angle instead of splitting the arc.
                     If IsSamePoint(Pten, PtS(0)) Then
                         '起点靠近pts(0)
-                        MidArcs(i).StartAngle = MidArcs(i).StartAngle
                         MidArcs(i).EndAngle = GetLineAngle(PtS(0), MidArcs(i).OriginPt)
                         If MidArcs(i).StartAngle > MidArcs(i).EndAngle Then
                             MidArcs(i).EndAngle += 360
@@ -1256,7 +1254,6 @@ Public Class GraphicsBlockDataClass
                         End If
 
                         MidArcs(i).StartAngle = t
-                        MidArcs(i).EndAngle = MidArcs(i).EndAngle
                         SaveCrossPS(PtS(0))
                     Else '交点在中间
                         '保存新加入的圆弧
@@ -1276,7 +1273,6 @@ Public Class GraphicsBlockDataClass
                     Dim Pten As PointDouble = Ptss(1)
                     If IsSamePoint(Pten, PtS(1)) Then
                         '起点靠近pts(1)
-                        MidArcs(i).StartAngle = MidArcs(i).StartAngle
                         MidArcs(i).EndAngle = GetLineAngle(PtS(1), MidArcs(i).OriginPt)
                         If MidArcs(i).StartAngle > MidArcs(i).EndAngle Then
                             MidArcs(i).EndAngle += 360
@@ -1286,7 +1282,6 @@ Public Class GraphicsBlockDataClass
                     ElseIf IsSamePoint(Ptst, PtS(1)) Then
                         '末端靠近pts（1）
                         MidArcs(i).StartAngle = GetLineAngle(PtS(1), MidArcs(i).OriginPt)
-                        MidArcs(i).EndAngle = MidArcs(i).EndAngle
                         SaveCrossPS(PtS(1))
                     Else '交点在中间
                         Dim temp As Double = GetLineAngle(PtS(1), MidArcs(i).OriginPt)

@@ -602,7 +602,6 @@ Partial Public Class MXCloseClass
         If pos = -1 Then
             '点 pt
             '相关线 0
-            pt1 = pt1
             ' ArrayList.Add returns the new position, and LinkPsAngle is resized to match it.
             pos = AllPs.Add(pt1)
             ReDim Preserve LinkPsAngle(pos)
@@ -613,7 +612,6 @@ Partial Public Class MXCloseClass
             pt1 = CType(AllPs(pos), PointDouble)
         End If
         If pos2 = -1 Then
-            pt2 = pt2
             '相关线 ..
             pos2 = AllPs.Add(pt2)
             ReDim Preserve LinkPsAngle(pos2)

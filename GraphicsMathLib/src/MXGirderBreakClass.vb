@@ -1305,7 +1305,6 @@ Public Class MXGirderBreakClass
                         Dim n As Integer
                         n = 0
                         ' Crossing at the piece's end: the end is snapped onto the exact crossing.
-                        MediPs(li) = MediPs(li)
                         MediPs(li + 1) = newPs(i)
                         SaveCrossPS(newPs(i))
 
@@ -1354,7 +1353,6 @@ Public Class MXGirderBreakClass
                     Else  '交点为终点
                         Dim n As Integer
                         n = 0
-                        MediPs(li) = MediPs(li)
                         MediPs(li + 1) = newPs(i)
                         SaveCrossPS(newPs(i))
 
@@ -1602,7 +1600,6 @@ Public Class MXGirderBreakClass
                 ' and raised by 360 if it falls below the start, which snaps the end onto the
                 ' exact crossing.
                 If IsSamePoint(ed1, newPs(0)) Then  '相等
-                    MidArcs(i).StartAngle = MidArcs(i).StartAngle
                     MidArcs(i).EndAngle = GetLineAngle(newPs(0), MidArcs(i).OriginPt)
                     If MidArcs(i).StartAngle > MidArcs(i).EndAngle Then MidArcs(i).EndAngle += 360
                     SaveCrossPS(newPs(0))
@@ -1610,7 +1607,6 @@ Public Class MXGirderBreakClass
                     ' The only crossing is at the arc's start, so the start angle is reset from
                     ' the crossing.
                     MidArcs(i).StartAngle = GetLineAngle(newPs(0), MidArcs(i).OriginPt)
-                    MidArcs(i).EndAngle = MidArcs(i).EndAngle
                     SaveCrossPS(newPs(0))
                 Else
                     Dim sad1 As Double = GetLineAngle(newPs(0), MidArcs(i).OriginPt)
@@ -1629,13 +1625,11 @@ Public Class MXGirderBreakClass
                 st1 = ste1s(0)
                 ed1 = ste1s(1)
                 If IsSamePoint(ed1, newPs(1)) Then  '相等
-                    MidArcs(i).StartAngle = MidArcs(i).StartAngle
                     MidArcs(i).EndAngle = GetLineAngle(newPs(1), MidArcs(i).OriginPt)
                     If MidArcs(i).StartAngle > MidArcs(i).EndAngle Then MidArcs(i).EndAngle += 360
                     SaveCrossPS(newPs(1))
                 ElseIf IsSamePoint(st1, newPs(1)) Then
                     MidArcs(i).StartAngle = GetLineAngle(newPs(1), MidArcs(i).OriginPt)
-                    MidArcs(i).EndAngle = MidArcs(i).EndAngle
                     SaveCrossPS(newPs(1))
                 Else
                     Dim sad1 As Double = GetLineAngle(newPs(1), MidArcs(i).OriginPt)
@@ -1748,13 +1742,11 @@ Public Class MXGirderBreakClass
                 st1 = ste1s(0)
                 ed1 = ste1s(1)
                 If IsSamePoint(ed1, newPs(0)) Then  '相等
-                    MidArcs(i).StartAngle = MidArcs(i).StartAngle
                     MidArcs(i).EndAngle = GetLineAngle(newPs(0), MidArcs(i).OriginPt)
                     If MidArcs(i).StartAngle > MidArcs(i).EndAngle Then MidArcs(i).EndAngle += 360
                     SaveCrossPS(newPs(0))
                 ElseIf IsSamePoint(st1, newPs(0)) Then
                     MidArcs(i).StartAngle = GetLineAngle(newPs(0), MidArcs(i).OriginPt)
-                    MidArcs(i).EndAngle = MidArcs(i).EndAngle
                     SaveCrossPS(newPs(0))
                 Else
                     Dim sad1 As Double = GetLineAngle(newPs(0), MidArcs(i).OriginPt)
@@ -1772,13 +1764,11 @@ Public Class MXGirderBreakClass
                 st1 = ste1s(0)
                 ed1 = ste1s(1)
                 If IsSamePoint(ed1, newPs(1)) Then  '相等
-                    MidArcs(i).StartAngle = MidArcs(i).StartAngle
                     MidArcs(i).EndAngle = GetLineAngle(newPs(1), MidArcs(i).OriginPt)
                     If MidArcs(i).StartAngle > MidArcs(i).EndAngle Then MidArcs(i).EndAngle += 360
                     SaveCrossPS(newPs(1))
                 ElseIf IsSamePoint(st1, newPs(1)) Then
                     MidArcs(i).StartAngle = GetLineAngle(newPs(1), MidArcs(i).OriginPt)
-                    MidArcs(i).EndAngle = MidArcs(i).EndAngle
                     SaveCrossPS(newPs(1))
                 Else
                     Dim sad1 As Double = GetLineAngle(newPs(1), MidArcs(i).OriginPt)

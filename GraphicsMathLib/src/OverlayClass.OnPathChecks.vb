@@ -916,9 +916,7 @@ Partial Public Class OverlayClass
             Return False
         ElseIf (pos01 And pos02) Then
             pt1 = Pt
-            pt2 = pt2
         ElseIf (pos03 And pos04) Then
-            pt1 = pt1
             pt2 = Pt
         End If
 
