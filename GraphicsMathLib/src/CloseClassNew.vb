@@ -2629,7 +2629,7 @@ Public Class CloseClassNew
         Dim Obj1 As CadLib.GraphicsBlock = Nothing
         Dim Obj2 As CadLib.GraphicsBlock = Nothing
         Dim SPro As CadLib.GraphicsBlock = Nothing
-        Dim SDemp As CadLib.GraphicsBlock = Nothing
+        Dim firstEmitted As CadLib.GraphicsBlock = Nothing
         Dim tempEndObj As CadLib.GraphicsBlock = Nothing
         tempEndObj = CType(Ps.Item(2), UserPointNew).Obj
         Dim curPt As CadLib.PointDouble = New CadLib.PointDouble
@@ -2655,10 +2655,10 @@ Public Class CloseClassNew
                 '抹平 两条一样的线只要前面一条线 一条弧段的末尾和起点一样 不能使用UnionTowObj
                 tempEndObj = Obj2 '接头有交点的处理
             Else
-                ' SDemp remembers the first piece emitted, for the closing merge below.
-                If SDemp Is Nothing Then
+                ' firstEmitted remembers the first piece emitted, for the closing merge below.
+                If firstEmitted Is Nothing Then
                     '假如是第一个图元记录下来，第一条线
-                    SDemp = tempEndObj
+                    firstEmitted = tempEndObj
                 End If
                 If TypeOf tempEndObj Is CadLib.PolyLineBlock Then
                     Dim sPt As CadLib.PointDouble = New CadLib.PointDouble
@@ -2702,7 +2702,7 @@ Public Class CloseClassNew
             End If
         Next
         '处理第二个元件
-        If SDemp Is Nothing Then
+        If firstEmitted Is Nothing Then
             If TypeOf tempEndObj Is CadLib.PolyLineBlock Then
                 Dim lineSPt As New CadLib.PointDouble
                 Dim lineEPt As New CadLib.PointDouble
@@ -2735,7 +2735,7 @@ Public Class CloseClassNew
             ' If the last piece continues the first across entry 1's point, the merged piece is
             ' added and the first piece is removed. Collection indexes from 1, so Remove(1) drops
             ' the earliest piece.
-            If UnionTowObj(tempEndObj, SDemp, CType(Ps(1), UserPointNew).pt, boardObjs) = True Then
+            If UnionTowObj(tempEndObj, firstEmitted, CType(Ps(1), UserPointNew).pt, boardObjs) = True Then
                 tempEndObj = boardObjs
                 If TypeOf tempEndObj Is CadLib.PolyLineBlock Then
                     Dim lineSPt As New CadLib.PointDouble

@@ -879,20 +879,20 @@ Partial Public Class ComponentMath
 
         '得到相交线后，我们求出交点
         '求解有可能无解，所以验证是否有解
-        Dim varTest As Double = 0
+        Dim discriminant As Double = 0
         ' Within 1 unit of tangency the discriminant is forced to 0, so both roots coincide and Ps
         ' holds the same point twice.
         If Math.Abs(Radius - Pndbl) < 1 Then
             '如果线与圆弧相切，则相交后算的交点不到1个，所以不用计算
-            varTest = 0
+            discriminant = 0
         Else
 
             ' This is the discriminant of (1 + k²)t² + (2k(b − B) − 2A)t + ((b − B)² + A² − r²) =
             ' 0, where t is the free coordinate.
-            varTest = (2 * mLineK * (mLineB - mArcB) - 2 * mArcA) * (2 * mLineK * (mLineB - mArcB) - 2 * mArcA) - _
+            discriminant = (2 * mLineK * (mLineB - mArcB) - 2 * mArcA) * (2 * mLineK * (mLineB - mArcB) - 2 * mArcA) - _
                 4 * (1 + mLineK * mLineK) * ((mLineB - mArcB) * (mLineB - mArcB) + mArcA * mArcA - Radius * Radius)
         End If
-        If varTest < 0 Then
+        If discriminant < 0 Then
             '不存在点
             Exit Sub
         End If
@@ -900,23 +900,23 @@ Partial Public Class ComponentMath
         ReDim Ps(1)
         If Math.Abs(pt1.X - pt2.X) < 1 Then
             '如果线与y轴平行,则X为因变量
-            Dim X1 As Double = (-(2 * mLineK * (mLineB - mArcB) - 2 * mArcA) + Math.Sqrt(varTest)) / (2 * (1 + mLineK * mLineK))
+            Dim X1 As Double = (-(2 * mLineK * (mLineB - mArcB) - 2 * mArcA) + Math.Sqrt(discriminant)) / (2 * (1 + mLineK * mLineK))
             Dim Y1 As Double = mLineK * X1 + mLineB
             ' X1 holds the Y coordinate in this branch, so the result is put back as (Y1, X1).
             Ps(0) = New PointDouble(Y1, X1)
             ConstructPointdouble(Ps(0))
-            X1 = (-(2 * mLineK * (mLineB - mArcB) - 2 * mArcA) - Math.Sqrt(varTest)) / (2 * (1 + mLineK * mLineK))
+            X1 = (-(2 * mLineK * (mLineB - mArcB) - 2 * mArcA) - Math.Sqrt(discriminant)) / (2 * (1 + mLineK * mLineK))
             Y1 = mLineK * X1 + mLineB
             Ps(1) = New PointDouble(Y1, X1)
 
             ConstructPointdouble(Ps(1))
         Else
             '如果线与y轴不平行，y是因变量
-            Dim X1 As Double = (-(2 * mLineK * (mLineB - mArcB) - 2 * mArcA) + Math.Sqrt(varTest)) / (2 * (1 + mLineK * mLineK))
+            Dim X1 As Double = (-(2 * mLineK * (mLineB - mArcB) - 2 * mArcA) + Math.Sqrt(discriminant)) / (2 * (1 + mLineK * mLineK))
             Dim Y1 As Double = mLineK * X1 + mLineB
             Ps(0) = New PointDouble(X1, Y1)
             ConstructPointdouble(Ps(0))
-            X1 = (-(2 * mLineK * (mLineB - mArcB) - 2 * mArcA) - Math.Sqrt(varTest)) / (2 * (1 + mLineK * mLineK))
+            X1 = (-(2 * mLineK * (mLineB - mArcB) - 2 * mArcA) - Math.Sqrt(discriminant)) / (2 * (1 + mLineK * mLineK))
             Y1 = mLineK * X1 + mLineB
             Ps(1) = New PointDouble(X1, Y1)
             ConstructPointdouble(Ps(1))

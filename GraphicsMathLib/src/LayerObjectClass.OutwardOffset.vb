@@ -121,8 +121,8 @@ Partial Public Class LayerObjectClass
                 ePt = GetExtendPt(c0, StartAng, R)
                 ' The mid angle is the plain average. For example, 30 and 90 give 60, and the
                 ' reversed arc passes through that point.
-                Dim Ajust As Double = (StartAng + endAng) / 2
-                midPt1 = GetExtendPt(c0, Ajust, R)
+                Dim midAng As Double = (StartAng + endAng) / 2
+                midPt1 = GetExtendPt(c0, midAng, R)
             End If
             newgr = Nothing
             ' A piece that already starts at the current point is kept. Any other piece is assumed
@@ -426,13 +426,13 @@ Partial Public Class LayerObjectClass
                 ' adds two segments.
                 If TypeOf Ele Is CadLib.PolyLineBlock Then '直线
                     For J = 0 To PtS.Length - 2
-                        Dim grx10 As CadLib.GraphicsBlock = ConstructGraphy(PtS(J), PtS(J + 1))
+                        Dim segment As CadLib.GraphicsBlock = ConstructGraphy(PtS(J), PtS(J + 1))
                         If newgr Is Nothing Then
                             ReDim newgr(0)
                         Else
                             ReDim Preserve newgr(newgr.Length)
                         End If
-                        newgr(newgr.Length - 1) = grx10
+                        newgr(newgr.Length - 1) = segment
                     Next
                 Else '圆弧
                     Dim c0 = GetOriginPtByMbr(Ele.DblMbr), R = GetRadiusByMbr(Ele.DblMbr)

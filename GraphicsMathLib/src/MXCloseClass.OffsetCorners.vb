@@ -423,10 +423,10 @@ Partial Public Class MXCloseClass
 
         Next
         '清除不合要求的集合，对最后一个点进行处理
-        Dim Flrs As Collection = Nothing
+        Dim filtered As Collection = Nothing
         ' Only the filtered groups are returned; the unfiltered collection is dropped.
-        FilterYGX(Objs, Flrs)
-        Objs = Flrs
+        FilterYGX(Objs, filtered)
+        Objs = filtered
     End Sub
 
 #End Region

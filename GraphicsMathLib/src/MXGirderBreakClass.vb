@@ -494,8 +494,8 @@ Public Class MXGirderBreakClass
                 Exit Sub
             Else
                 If Math.Abs(ds - 0) < 1 Then
-                    Dim NJoD As New PointDouble
-                    NJoD = Nothing
+                    Dim cutPt As New PointDouble
+                    cutPt = Nothing
                     ' Feet of the new line's end points on the existing line. When both feet fall
                     ' on it, the new line sits inside the existing one, which is replaced by the
                     ' two parts outside. Example: existing (0,0)-(10,0) and new (3,0)-(6,0) leave
@@ -515,9 +515,9 @@ Public Class MXGirderBreakClass
                         ' Only one foot is on the existing line, so the lines overlap partly and
                         ' the existing line is cut at that foot.
                         If IsBreakLine(line2pt1, line2pt2, Newpt2) Then
-                            NJoD = Newpt2
+                            cutPt = Newpt2
                         ElseIf IsBreakLine(line2pt1, line2pt2, Newpt3) Then
-                            NJoD = Newpt3
+                            cutPt = Newpt3
                         Else
                             ' Neither foot is on the existing line. It is deleted when its own
                             ' start projects onto the new line, meaning the new line covers it.
@@ -526,17 +526,17 @@ Public Class MXGirderBreakClass
                             If IsBreakLine(line1pt1, line1pt2, Newpt2) Then DeleteObj(fid)
                             Exit Sub
                         End If
-                        Dim ONJoD As New PointDouble
-                        ONJoD = Nothing
+                        Dim keptEndPt As New PointDouble
+                        keptEndPt = Nothing
                         ' The end of the existing line that stays is chosen here: line2pt2 when
                         ' line2pt1 projects onto the new line, otherwise line2pt1.
                         Newpt2 = NormalLineInterSect(line2pt1, line1pt1, line1pt2)
                         If IsBreakLine(line1pt1, line1pt2, Newpt2) Then
-                            ONJoD = line2pt2
+                            keptEndPt = line2pt2
                         Else
-                            ONJoD = line2pt1
+                            keptEndPt = line2pt1
                         End If
-                        EditObj(fid, ONJoD, NJoD)
+                        EditObj(fid, keptEndPt, cutPt)
                     End If
                 End If
             End If
@@ -1531,18 +1531,18 @@ Public Class MXGirderBreakClass
             '  2.2 两个交点
             '3、其中一个点、两个交点   
             If FB AndAlso LB Then
-                Dim ste1s() As PointDouble = New PointDouble(1) {}
-                GetArcTowPs(MidArcs(i).OriginPt, MidArcs(i).Radius, MidArcs(i).StartAngle, MidArcs(i).EndAngle, ste1s)
+                Dim arcEnds() As PointDouble = New PointDouble(1) {}
+                GetArcTowPs(MidArcs(i).OriginPt, MidArcs(i).Radius, MidArcs(i).StartAngle, MidArcs(i).EndAngle, arcEnds)
                 Dim st1, ed1 As PointDouble
-                st1 = ste1s(0)
-                ed1 = ste1s(1)
+                st1 = arcEnds(0)
+                ed1 = arcEnds(1)
                 ' Both crossings pass, and the first is at the arc's end. Only the second one
                 ' splits the arc, and when it lies at the arc's start the arc is left whole.
                 If IsSamePoint(ed1, newPs(0)) Then   '终点 与 交点 相等 
                     If IsSamePoint(st1, newPs(1)) Then Continue For '起点也相等
-                    Dim sad1 As Double = GetLineAngle(newPs(1), MidArcs(i).OriginPt)
+                    Dim crossAngle As Double = GetLineAngle(newPs(1), MidArcs(i).OriginPt)
                     ' No split is made at a crossing whose angle is above the arc's end angle.
-                    If sad1 > MidArcs(i).EndAngle Then
+                    If crossAngle > MidArcs(i).EndAngle Then
                         Continue For
                     Else
                         SaveOldArcInfo(i, newPs(1))
@@ -1552,8 +1552,8 @@ Public Class MXGirderBreakClass
                     If IsSamePoint(ed1, newPs(1)) Then '终点也相等 
                         Continue For
                     Else
-                        Dim sad1 As Double = GetLineAngle(newPs(1), MidArcs(i).OriginPt)
-                        If sad1 > MidArcs(i).EndAngle Then
+                        Dim crossAngle As Double = GetLineAngle(newPs(1), MidArcs(i).OriginPt)
+                        If crossAngle > MidArcs(i).EndAngle Then
                             Continue For
                         Else
                             SaveOldArcInfo(i, newPs(1))
@@ -1561,16 +1561,16 @@ Public Class MXGirderBreakClass
                         End If
                     End If
                 ElseIf IsSamePoint(ed1, newPs(1)) Then '两交点 其中一个点 是终点
-                    Dim sad1 As Double = GetLineAngle(newPs(0), MidArcs(i).OriginPt)
-                    If sad1 > MidArcs(i).EndAngle Then
+                    Dim crossAngle As Double = GetLineAngle(newPs(0), MidArcs(i).OriginPt)
+                    If crossAngle > MidArcs(i).EndAngle Then
                         Continue For
                     Else
                         SaveOldArcInfo(i, newPs(0))
                         SaveCrossPS(newPs(0))
                     End If
                 ElseIf IsSamePoint(st1, newPs(1)) Then '中一个点 是起点
-                    Dim sad1 As Double = GetLineAngle(newPs(0), MidArcs(i).OriginPt)
-                    If sad1 > MidArcs(i).EndAngle Then
+                    Dim crossAngle As Double = GetLineAngle(newPs(0), MidArcs(i).OriginPt)
+                    If crossAngle > MidArcs(i).EndAngle Then
                         Continue For
                     Else
                         SaveOldArcInfo(i, newPs(0))
@@ -1579,11 +1579,11 @@ Public Class MXGirderBreakClass
                 Else
                     '不相等的情况下  对交点进行检测  是否在弧段上 
                     '这里仅存在部分在弧段上  有一个部分在圆弧上
-                    Dim sad1 As Double = GetLineAngle(newPs(0), MidArcs(i).OriginPt)
-                    Dim sad2 As Double = GetLineAngle(newPs(1), MidArcs(i).OriginPt)
+                    Dim crossAngle As Double = GetLineAngle(newPs(0), MidArcs(i).OriginPt)
+                    Dim crossAngle2 As Double = GetLineAngle(newPs(1), MidArcs(i).OriginPt)
                     ' Two interior crossings split the arc into three pieces.
-                    If sad1 > MidArcs(i).EndAngle Then Continue For
-                    If sad2 > MidArcs(i).EndAngle Then Continue For
+                    If crossAngle > MidArcs(i).EndAngle Then Continue For
+                    If crossAngle2 > MidArcs(i).EndAngle Then Continue For
                     SaveOldArcInfo(i, newPs(0), newPs(1))
                     SaveCrossPS(newPs(0))
                     SaveCrossPS(newPs(1))
@@ -1591,11 +1591,11 @@ Public Class MXGirderBreakClass
                 End If
 
             ElseIf FB Then
-                Dim ste1s() As PointDouble = New PointDouble(1) {}
-                GetArcTowPs(MidArcs(i).OriginPt, MidArcs(i).Radius, MidArcs(i).StartAngle, MidArcs(i).EndAngle, ste1s)
+                Dim arcEnds() As PointDouble = New PointDouble(1) {}
+                GetArcTowPs(MidArcs(i).OriginPt, MidArcs(i).Radius, MidArcs(i).StartAngle, MidArcs(i).EndAngle, arcEnds)
                 Dim st1, ed1 As PointDouble
-                st1 = ste1s(0)
-                ed1 = ste1s(1)
+                st1 = arcEnds(0)
+                ed1 = arcEnds(1)
                 ' The only crossing is at the arc's end. The end angle is reset from the crossing
                 ' and raised by 360 if it falls below the start, which snaps the end onto the
                 ' exact crossing.
@@ -1609,8 +1609,8 @@ Public Class MXGirderBreakClass
                     MidArcs(i).StartAngle = GetLineAngle(newPs(0), MidArcs(i).OriginPt)
                     SaveCrossPS(newPs(0))
                 Else
-                    Dim sad1 As Double = GetLineAngle(newPs(0), MidArcs(i).OriginPt)
-                    If sad1 > MidArcs(i).EndAngle Then
+                    Dim crossAngle As Double = GetLineAngle(newPs(0), MidArcs(i).OriginPt)
+                    If crossAngle > MidArcs(i).EndAngle Then
                         Continue For
                     Else
                         SaveOldArcInfo(i, newPs(0))
@@ -1619,11 +1619,11 @@ Public Class MXGirderBreakClass
                 End If
             ElseIf LB Then
                 ' Same handling as the branch above, for the second crossing only.
-                Dim ste1s() As PointDouble = New PointDouble(1) {}
-                GetArcTowPs(MidArcs(i).OriginPt, MidArcs(i).Radius, MidArcs(i).StartAngle, MidArcs(i).EndAngle, ste1s)
+                Dim arcEnds() As PointDouble = New PointDouble(1) {}
+                GetArcTowPs(MidArcs(i).OriginPt, MidArcs(i).Radius, MidArcs(i).StartAngle, MidArcs(i).EndAngle, arcEnds)
                 Dim st1, ed1 As PointDouble
-                st1 = ste1s(0)
-                ed1 = ste1s(1)
+                st1 = arcEnds(0)
+                ed1 = arcEnds(1)
                 If IsSamePoint(ed1, newPs(1)) Then  '相等
                     MidArcs(i).EndAngle = GetLineAngle(newPs(1), MidArcs(i).OriginPt)
                     If MidArcs(i).StartAngle > MidArcs(i).EndAngle Then MidArcs(i).EndAngle += 360
@@ -1632,8 +1632,8 @@ Public Class MXGirderBreakClass
                     MidArcs(i).StartAngle = GetLineAngle(newPs(1), MidArcs(i).OriginPt)
                     SaveCrossPS(newPs(1))
                 Else
-                    Dim sad1 As Double = GetLineAngle(newPs(1), MidArcs(i).OriginPt)
-                    If sad1 > MidArcs(i).EndAngle Then
+                    Dim crossAngle As Double = GetLineAngle(newPs(1), MidArcs(i).OriginPt)
+                    If crossAngle > MidArcs(i).EndAngle Then
                         Continue For
                     Else
                         SaveOldArcInfo(i, newPs(1))
@@ -1680,15 +1680,15 @@ Public Class MXGirderBreakClass
             '  2.2 两个交点
             '3、其中一个点、两个交点   
             If FB AndAlso LB Then
-                Dim ste1s() As PointDouble = New PointDouble(1) {}
-                GetArcTowPs(MidArcs(i).OriginPt, MidArcs(i).Radius, MidArcs(i).StartAngle, MidArcs(i).EndAngle, ste1s)
+                Dim arcEnds() As PointDouble = New PointDouble(1) {}
+                GetArcTowPs(MidArcs(i).OriginPt, MidArcs(i).Radius, MidArcs(i).StartAngle, MidArcs(i).EndAngle, arcEnds)
                 Dim st1, ed1 As PointDouble
-                st1 = ste1s(0)
-                ed1 = ste1s(1)
+                st1 = arcEnds(0)
+                ed1 = arcEnds(1)
                 If IsSamePoint(ed1, newPs(0)) Then   '终点 与 交点 相等 
                     If IsSamePoint(st1, newPs(1)) Then Continue For '起点也相等
-                    Dim sad1 As Double = GetLineAngle(newPs(1), MidArcs(i).OriginPt)
-                    If sad1 > MidArcs(i).EndAngle Then
+                    Dim crossAngle As Double = GetLineAngle(newPs(1), MidArcs(i).OriginPt)
+                    If crossAngle > MidArcs(i).EndAngle Then
                         Continue For
                     Else
                         SaveWithWidthOldArcInfo(i, newPs(1))
@@ -1698,8 +1698,8 @@ Public Class MXGirderBreakClass
                     If IsSamePoint(ed1, newPs(1)) Then '终点也相等 
                         Continue For
                     Else
-                        Dim sad1 As Double = GetLineAngle(newPs(1), MidArcs(i).OriginPt)
-                        If sad1 > MidArcs(i).EndAngle Then
+                        Dim crossAngle As Double = GetLineAngle(newPs(1), MidArcs(i).OriginPt)
+                        If crossAngle > MidArcs(i).EndAngle Then
                             Continue For
                         Else
                             SaveWithWidthOldArcInfo(i, newPs(1))
@@ -1707,16 +1707,16 @@ Public Class MXGirderBreakClass
                         End If
                     End If
                 ElseIf IsSamePoint(ed1, newPs(1)) Then '两交点 其中一个点 是终点
-                    Dim sad1 As Double = GetLineAngle(newPs(0), MidArcs(i).OriginPt)
-                    If sad1 > MidArcs(i).EndAngle Then
+                    Dim crossAngle As Double = GetLineAngle(newPs(0), MidArcs(i).OriginPt)
+                    If crossAngle > MidArcs(i).EndAngle Then
                         Continue For
                     Else
                         SaveWithWidthOldArcInfo(i, newPs(0))
                         SaveCrossPS(newPs(0))
                     End If
                 ElseIf IsSamePoint(st1, newPs(1)) Then '中一个点 是起点
-                    Dim sad1 As Double = GetLineAngle(newPs(0), MidArcs(i).OriginPt)
-                    If sad1 > MidArcs(i).EndAngle Then
+                    Dim crossAngle As Double = GetLineAngle(newPs(0), MidArcs(i).OriginPt)
+                    If crossAngle > MidArcs(i).EndAngle Then
                         Continue For
                     Else
                         SaveWithWidthOldArcInfo(i, newPs(0))
@@ -1725,10 +1725,10 @@ Public Class MXGirderBreakClass
                 Else
                     '不相等的情况下  对交点进行检测  是否在弧段上 
                     '这里仅存在部分在弧段上  有一个部分在圆弧上
-                    Dim sad1 As Double = GetLineAngle(newPs(0), MidArcs(i).OriginPt)
-                    Dim sad2 As Double = GetLineAngle(newPs(1), MidArcs(i).OriginPt)
-                    If sad1 > MidArcs(i).EndAngle Then Continue For
-                    If sad2 > MidArcs(i).EndAngle Then Continue For
+                    Dim crossAngle As Double = GetLineAngle(newPs(0), MidArcs(i).OriginPt)
+                    Dim crossAngle2 As Double = GetLineAngle(newPs(1), MidArcs(i).OriginPt)
+                    If crossAngle > MidArcs(i).EndAngle Then Continue For
+                    If crossAngle2 > MidArcs(i).EndAngle Then Continue For
                     SaveWithWidthOldArcInfo(i, newPs(0), newPs(1))
                     SaveCrossPS(newPs(0))
                     SaveCrossPS(newPs(1))
@@ -1736,11 +1736,11 @@ Public Class MXGirderBreakClass
                 End If
 
             ElseIf FB Then
-                Dim ste1s() As PointDouble = New PointDouble(1) {}
-                GetArcTowPs(MidArcs(i).OriginPt, MidArcs(i).Radius, MidArcs(i).StartAngle, MidArcs(i).EndAngle, ste1s)
+                Dim arcEnds() As PointDouble = New PointDouble(1) {}
+                GetArcTowPs(MidArcs(i).OriginPt, MidArcs(i).Radius, MidArcs(i).StartAngle, MidArcs(i).EndAngle, arcEnds)
                 Dim st1, ed1 As PointDouble
-                st1 = ste1s(0)
-                ed1 = ste1s(1)
+                st1 = arcEnds(0)
+                ed1 = arcEnds(1)
                 If IsSamePoint(ed1, newPs(0)) Then  '相等
                     MidArcs(i).EndAngle = GetLineAngle(newPs(0), MidArcs(i).OriginPt)
                     If MidArcs(i).StartAngle > MidArcs(i).EndAngle Then MidArcs(i).EndAngle += 360
@@ -1749,8 +1749,8 @@ Public Class MXGirderBreakClass
                     MidArcs(i).StartAngle = GetLineAngle(newPs(0), MidArcs(i).OriginPt)
                     SaveCrossPS(newPs(0))
                 Else
-                    Dim sad1 As Double = GetLineAngle(newPs(0), MidArcs(i).OriginPt)
-                    If sad1 > MidArcs(i).EndAngle Then
+                    Dim crossAngle As Double = GetLineAngle(newPs(0), MidArcs(i).OriginPt)
+                    If crossAngle > MidArcs(i).EndAngle Then
                         Continue For
                     Else
                         SaveWithWidthOldArcInfo(i, newPs(0))
@@ -1758,11 +1758,11 @@ Public Class MXGirderBreakClass
                     End If
                 End If
             ElseIf LB Then
-                Dim ste1s() As PointDouble = New PointDouble(1) {}
-                GetArcTowPs(MidArcs(i).OriginPt, MidArcs(i).Radius, MidArcs(i).StartAngle, MidArcs(i).EndAngle, ste1s)
+                Dim arcEnds() As PointDouble = New PointDouble(1) {}
+                GetArcTowPs(MidArcs(i).OriginPt, MidArcs(i).Radius, MidArcs(i).StartAngle, MidArcs(i).EndAngle, arcEnds)
                 Dim st1, ed1 As PointDouble
-                st1 = ste1s(0)
-                ed1 = ste1s(1)
+                st1 = arcEnds(0)
+                ed1 = arcEnds(1)
                 If IsSamePoint(ed1, newPs(1)) Then  '相等
                     MidArcs(i).EndAngle = GetLineAngle(newPs(1), MidArcs(i).OriginPt)
                     If MidArcs(i).StartAngle > MidArcs(i).EndAngle Then MidArcs(i).EndAngle += 360
@@ -1771,8 +1771,8 @@ Public Class MXGirderBreakClass
                     MidArcs(i).StartAngle = GetLineAngle(newPs(1), MidArcs(i).OriginPt)
                     SaveCrossPS(newPs(1))
                 Else
-                    Dim sad1 As Double = GetLineAngle(newPs(1), MidArcs(i).OriginPt)
-                    If sad1 > MidArcs(i).EndAngle Then
+                    Dim crossAngle As Double = GetLineAngle(newPs(1), MidArcs(i).OriginPt)
+                    If crossAngle > MidArcs(i).EndAngle Then
                         Continue For
                     Else
                         SaveWithWidthOldArcInfo(i, newPs(1))

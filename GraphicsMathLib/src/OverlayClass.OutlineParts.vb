@@ -674,16 +674,16 @@ Partial Public Class OverlayClass
     ''' <param name="fno"></param>
     ''' <remarks></remarks>
     Public Shared Sub DeleteTempDrawing(ByVal CadObj As CadLib.CadCore, ByVal fno As Integer)
-        Dim dobjno() As Integer = Nothing
+        Dim fids() As Integer = Nothing
         ' All object numbers are collected before any are deleted, so deleting does not change the
         ' list being walked.
-        CadObj.GetAllObjs(fno, dobjno)
+        CadObj.GetAllObjs(fno, fids)
         ' An empty layer, or one that gives no list, returns without doing anything.
-        If dobjno Is Nothing OrElse dobjno.Length = 0 Then
+        If fids Is Nothing OrElse fids.Length = 0 Then
             Return
         End If
-        For i As Integer = 0 To dobjno.Length - 1
-            CadObj.DeleteObject(fno, dobjno(i))
+        For i As Integer = 0 To fids.Length - 1
+            CadObj.DeleteObject(fno, fids(i))
         Next
     End Sub
     ''' <summary>

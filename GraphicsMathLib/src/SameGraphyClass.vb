@@ -522,17 +522,17 @@ Public Class SameGraphyClass
         ' within 0.01 of maxLen.
         For Each index In indxes
             maxIndex = index
-            Dim gray(Graphyinfos.Length - 1) As GraphyInfo
+            Dim rotatedInfos(Graphyinfos.Length - 1) As GraphyInfo
             ' Copies from the start index to the end first, then the segments before it, which
             ' keeps the cyclic order.
             For index1 = maxIndex To Graphyinfos.Length - 1
-                gray(index1 - maxIndex) = Graphyinfos(index1)
+                rotatedInfos(index1 - maxIndex) = Graphyinfos(index1)
             Next
 
             For index1 = 0 To maxIndex - 1
-                gray(Graphyinfos.Length - maxIndex + index1) = Graphyinfos(index1)
+                rotatedInfos(Graphyinfos.Length - maxIndex + index1) = Graphyinfos(index1)
             Next
-            GraphyInfolist.Add(gray)
+            GraphyInfolist.Add(rotatedInfos)
         Next
         reMaxLen = maxLen
     End Sub
