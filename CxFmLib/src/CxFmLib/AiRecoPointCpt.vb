@@ -1702,7 +1702,7 @@ Partial Public MustInherit Class AiRecoPointCpt
         ' A polyline candidate is returned as the same object, with nothing joined to it. Only a
         ' plain line is extended below.
         If TypeOf curve Is MxDrawPolyline Then
-            pl = CType(CType(curve, MxDrawPolyline), MxDrawPolyline)
+            pl = CType(curve, MxDrawPolyline)
             Return pl
         End If
         Dim le As MxDrawLine = CType(curve, MxDrawLine)

@@ -107,7 +107,7 @@ Public Class BeamRebarEditForm
             ' pH is the height passed to matchRebarValue: the beam height for the beam symbol,
             ' and the span's draw height for the span symbol.
             pH = MeXInstanceBaseBeam.Height
-            Dim beamSymble = CType(MeXInstanceBaseBeam.GetXSymble, XSymbleBaseBeam)
+            Dim beamSymble = MeXInstanceBaseBeam.GetXSymble
             Call AddData(SA_TypeName, MeXInstanceBaseBeam.FullName)
             Call AddData(SA_CustomName_HooppjMsg, beamSymble.Hooppj)
             Call AddData(SA_CustomName_JzUpMsg, beamSymble.JzUp)
@@ -225,7 +225,7 @@ Public Class BeamRebarEditForm
         Dim value As String = ""
         Dim setValue = CType(GridView1.GetRow(GridView1.FocusedRowHandle), RebarParameter)
         If currRebarName = SA_CustomName_BeamSymbol Then
-            Dim beamSymble = CType(MeXInstanceBaseBeam.GetXSymble, XSymbleBaseBeam)
+            Dim beamSymble = MeXInstanceBaseBeam.GetXSymble
             ' The type-name row writes nothing; ShowingEditor also keeps it from being edited.
             If setValue.ParameterName = SA_TypeName Then
             ElseIf setValue.ParameterName = SA_CustomName_HooppjMsg Then
@@ -519,7 +519,7 @@ Public Class BeamRebarEditForm
             If CustomRebarFun.matchRebarValue(rebarName, pStr, False, value, pH, isFb) = True Then
                 Dim match_SituWidth_SituHeigth As Boolean = False
                 If form.currRebarName = SA_CustomName_BeamSymbol Then
-                    Dim beamSymble = CType(form.MeXInstanceBaseBeam.GetXSymble, XSymbleBaseBeam)
+                    Dim beamSymble = form.MeXInstanceBaseBeam.GetXSymble
                     If rebarName = SA_CustomName_HooppjMsg Then
                         beamSymble.Hooppj = value
                     ElseIf rebarName = SA_CustomName_JzUpMsg Then

@@ -411,7 +411,7 @@ Public Class CustomBoardRebar
                         ' Both sides are wrapped in commas, so only a whole id on the list matches.
                         ' Id "1A" does not match a stored list "21A,30".
                         If ("," & item.BoardList & ",").Contains("," & itemText & ",") Then
-                            CType(item.GetEntity, MxDrawEntity).Erase()
+                            item.GetEntity.Erase()
                             Exit For
                         End If
                     Next
@@ -419,7 +419,7 @@ Public Class CustomBoardRebar
                 For Each item In listInstanceDj
                     For Each itemText In listSymblebjbz
                         If ("," & item.BoardList & ",").Contains("," & itemText & ",") Then
-                            CType(item.GetEntity, MxDrawEntity).Erase()
+                            item.GetEntity.Erase()
                             Exit For
                         End If
                     Next
@@ -556,7 +556,7 @@ Public Class CustomBoardRebar
         ' The add event fires once with the first saved entity, and only when at least one bar was
         ' saved.
         If listInstanceBoardRebar.Count > 0 Then
-            PubModule.m_DbM.RaiseAddInstanceEnd(Nothing, New AddInstanceEndEventArgs(CType(listInstanceBoardRebar(0), XInstanceBoardRebar).GetEntity))
+            PubModule.m_DbM.RaiseAddInstanceEnd(Nothing, New AddInstanceEndEventArgs(listInstanceBoardRebar(0).GetEntity))
             PubModule.m_DbM.CptCadObj.UpdateDisplay()
         End If
     End Sub
@@ -730,7 +730,7 @@ Public Class CustomBoardRebar
                 Select Case ui.go
                     Case MCAD_McUiPrStatus.mcCancel
                         For Each item In pickRange.listBoard
-                            CType(item.GetEntity, MxDrawEntity).Highlight(False)
+                            item.GetEntity.Highlight(False)
                         Next
                         Exit Sub
                     Case MCAD_McUiPrStatus.mcKeyWord
@@ -743,7 +743,7 @@ Public Class CustomBoardRebar
                             Dim borad As XInstanceBoard = DirectCast(currBoard, XInstanceBoard)
                             Dim isHava As Boolean = IsNeedBoard(pickRange.listBoard, borad)
                             If isHava Then
-                                CType(borad.GetEntity, MxDrawEntity).Highlight(True)
+                                borad.GetEntity.Highlight(True)
                                 pickRange.listBoard.Add(borad)
                                 Dim listPolyline As New List(Of MxDrawPolyline)
                                 For Each item In pickRange.listBoard
@@ -1435,9 +1435,9 @@ L7:
                         listFjZzCurveClass.AddRange(listTempFjZzCurveClass)
                         ' The host's handle becomes the single id in BeamList or CoreWallList.
                         If currFjZzCurveClass.meXInstanceBase.ComponentType = "jx_BeamMember" Then
-                            pItem.BeamList = CType(currFjZzCurveClass.meXInstanceBase.GetEntity, MxDrawEntity).handle
+                            pItem.BeamList = currFjZzCurveClass.meXInstanceBase.GetEntity.handle
                         ElseIf currFjZzCurveClass.meXInstanceBase.ComponentType = "jx_CoreWallMember" Then
-                            pItem.CoreWallList = CType(currFjZzCurveClass.meXInstanceBase.GetEntity, MxDrawEntity).handle
+                            pItem.CoreWallList = currFjZzCurveClass.meXInstanceBase.GetEntity.handle
                         End If
                         ' A zero size on either side marks a one-sided bar as LFACE, carrying its
                         ' edge text in ComboBox2; otherwise the bar is RFACE with ComboBox1.

@@ -39,7 +39,7 @@ Public Class Pole
         Layer = ent.Layer
         Dim Objent = CType(ent.Clone, MxDrawXLib.MxDrawEntity)
         If TypeOf Objent Is MxDrawXLib.MxDrawPolyline Then
-            Dim copyPl As MxDrawXLib.MxDrawPolyline = CType(CType(Objent, MxDrawXLib.MxDrawEntity).Clone, MxDrawXLib.MxDrawPolyline)
+            Dim copyPl As MxDrawXLib.MxDrawPolyline = CType(Objent.Clone, MxDrawXLib.MxDrawPolyline)
             ' Collinear vertices are merged with tolerance 1 first, so a split straight side does
             ' not push the point count past what IsRect accepts.
             copyPl = RaldaZa.MxBase.MxMath.PolylineUtil.MergeColinearPoint(copyPl, 1)
