@@ -107,7 +107,7 @@ Public Class GroupGriderParagraphManager
                 Else
                     Dim pb As GroupParallBox = mList(hasInserctLocation.First.mListItem).ListParallBox(hasInserctLocation.First.ParallBoxItem)
                     Dim gs As GroupGriderParagraph = pb.Item(hasInserctLocation.First.pParallBoxItem)
-                    For Each t As LocationRecord In CType(hasInserctLocation, IEnumerable(Of LocationRecord)).Skip(1)
+                    For Each t As LocationRecord In hasInserctLocation.Skip(1)
                         Dim GroupPararllBox As GroupParallBox = mList(t.mListItem).ListParallBox(t.ParallBoxItem)
                         For i As Integer = 0 To GroupPararllBox.Item(t.pParallBoxItem).Count - 1
                             AddGriderParagraph(gs, GroupPararllBox.Item(t.pParallBoxItem).Item(i))
@@ -115,7 +115,7 @@ Public Class GroupGriderParagraphManager
                     Next
                     ' The absorbed group is removed from its box once its paragraphs have been
                     ' merged into gs.
-                    For Each t As LocationRecord In CType(hasInserctLocation, IEnumerable(Of LocationRecord)).Skip(1).Reverse()
+                    For Each t As LocationRecord In hasInserctLocation.Skip(1).Reverse()
                         mList(t.mListItem).ListParallBox(t.ParallBoxItem).Remove(t.pParallBoxItem)
                     Next
                     Me.AddGriderParagraph(gs, gp)

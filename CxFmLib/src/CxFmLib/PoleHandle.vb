@@ -277,7 +277,7 @@ Namespace CxFmLib
                     ' Circle symbols are skipped because only polygon shapes are compared here.
                     ' The comparison also yields the insert point, rotation and mirror.
                     If TypeOf symbleItem Is RenraRio.XDbSymble.XSymbleColunmCircle Then Continue For
-                    If RaldaZa.MxBase.MxMath.PolylineUtil.IsSameClosedPolyline(CType(symbleItem, RenraRio.XDbSymble.XSymblePoint).GetGeometry(), PoleJiaolPort, TempPto.InsertPt, TempPto.RotateAng, TempPto.IsMirror) Then
+                    If RaldaZa.MxBase.MxMath.PolylineUtil.IsSameClosedPolyline(symbleItem.GetGeometry(), PoleJiaolPort, TempPto.InsertPt, TempPto.RotateAng, TempPto.IsMirror) Then
                         resInsCol = RenraRio.DrawXInstance.DrawColunm(symbleItem, TempPto.InsertPt, TempPto.GetRotateAngle, TempPto.IsMirror, pDrawData)
                         resPto.MappingSymble = EMappingSymble.MappingSymbleGraphy
                         Exit For
@@ -298,7 +298,7 @@ Namespace CxFmLib
                         symbole = m_DbM.MxDraw.CreateXSymbleRectColunm(mMgrSy.GetMaxDefultName(), pDrawData.FloorNum, CInt(geo.Length), CInt(geo.Width), False)
                         ' The match result is not used. The call only fills TempPto with the
                         ' placement of the new rectangle symbol.
-                        RaldaZa.MxBase.MxMath.PolylineUtil.IsSameClosedPolyline(CType(symbole, RenraRio.XDbSymble.XSymblePoint).GetGeometry(),
+                        RaldaZa.MxBase.MxMath.PolylineUtil.IsSameClosedPolyline(symbole.GetGeometry(),
                                                                           PoleJiaolPort,
                                                                           TempPto.InsertPt, TempPto.RotateAng, TempPto.IsMirror)
                         resInsCol = RenraRio.DrawXInstance.DrawColunm(symbole, TempPto.InsertPt, TempPto.RotateAng, TempPto.IsMirror, pDrawData)

@@ -67,7 +67,7 @@ Partial Public Class GeneralDrawingMethod
                 Dim fdBeam As XSymbleFoundationBeam = CType(PubModule.m_UiM.DrawParam.CurrNewXSymbleOfType.myXSymble, XSymbleFoundationBeam)
                 ' For example, a width of 200 gives 100, the distance from the centre line to each
                 ' edge.
-                pWidth = CType(fdBeam, XSymbleBaseBeam).Width / 2
+                pWidth = fdBeam.Width / 2
 
             ElseIf PubModule.m_UiM.DrawParam.CurrNewXSymbleOfType.ParentID = XSymbleTypeEnum.GT_Beam Then
 
@@ -76,7 +76,7 @@ Partial Public Class GeneralDrawingMethod
 
                 Dim beam As XSymbleBeam = CType(PubModule.m_UiM.DrawParam.CurrNewXSymbleOfType.myXSymble, XSymbleBeam)
 
-                pWidth = CType(beam, XSymbleBaseBeam).Width / 2
+                pWidth = beam.Width / 2
 
             ElseIf PubModule.m_UiM.DrawParam.CurrNewXSymbleOfType.ParentID = XSymbleTypeEnum.GT_CoreWall Then
 
@@ -84,14 +84,14 @@ Partial Public Class GeneralDrawingMethod
                 worldDraw.Color = ConvertColorToInt32(color.R, color.G, color.B)
 
                 Dim corWall As XSymbleCoreWall = CType(PubModule.m_UiM.DrawParam.CurrNewXSymbleOfType.myXSymble, XSymbleCoreWall)
-                pWidth = CType(corWall, XSymbleBaseWall).Width / 2
+                pWidth = corWall.Width / 2
             ElseIf PubModule.m_UiM.DrawParam.CurrNewXSymbleOfType.ParentID = XSymbleTypeEnum.GT_BrickWall Then
 
                 Dim color As System.Drawing.Color = PubModule.m_DbM.SystemDb.GjColor.GetGjColorItemByType(GjColorSobstanceEnum.GJ_BRICKWALL).GetColor()
                 worldDraw.Color = ConvertColorToInt32(color.R, color.G, color.B)
 
                 Dim brickWall As XSymbleBrickWall = CType(PubModule.m_UiM.DrawParam.CurrNewXSymbleOfType.myXSymble, XSymbleBrickWall)
-                pWidth = CType(brickWall, XSymbleBaseWall).Width / 2
+                pWidth = brickWall.Width / 2
             End If
 
 

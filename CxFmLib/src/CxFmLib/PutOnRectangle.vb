@@ -201,7 +201,7 @@ Partial Public Class GeneralDrawingMethod
                 worldDraw.Color = ConvertColorToInt32(color.R, color.G, color.B)
 
                 Dim fdBeam As XSymbleFoundationBeam = CType(PubModule.m_UiM.DrawParam.CurrNewXSymbleOfType.myXSymble, XSymbleFoundationBeam)
-                pWidth = CType(fdBeam, XSymbleBaseBeam).Width / 2
+                pWidth = fdBeam.Width / 2
 
             ElseIf PubModule.m_UiM.DrawParam.CurrNewXSymbleOfType.ParentID = XSymbleTypeEnum.GT_Beam Then
                 Dim color As System.Drawing.Color = PubModule.m_DbM.SystemDb.GjColor.GetGjColorItemByType(GjColorSobstanceEnum.GJ_BEAM).GetColor()
@@ -210,7 +210,7 @@ Partial Public Class GeneralDrawingMethod
 
                 Dim beam As XSymbleBeam = CType(PubModule.m_UiM.DrawParam.CurrNewXSymbleOfType.myXSymble, XSymbleBeam)
 
-                pWidth = CType(beam, XSymbleBaseBeam).Width / 2
+                pWidth = beam.Width / 2
             ElseIf PubModule.m_UiM.DrawParam.CurrNewXSymbleOfType.ParentID = XSymbleTypeEnum.GT_CoreWall Then
 
                 Dim color As System.Drawing.Color = PubModule.m_DbM.SystemDb.GjColor.GetGjColorItemByType(GjColorSobstanceEnum.GJ_CORWALL).GetColor()
@@ -218,7 +218,7 @@ Partial Public Class GeneralDrawingMethod
 
                 Dim corWall As XSymbleCoreWall = CType(PubModule.m_UiM.DrawParam.CurrNewXSymbleOfType.myXSymble, XSymbleCoreWall)
 
-                pWidth = CType(corWall, XSymbleBaseWall).Width / 2
+                pWidth = corWall.Width / 2
 
             ElseIf PubModule.m_UiM.DrawParam.CurrNewXSymbleOfType.ParentID = XSymbleTypeEnum.GT_BrickWall Then
 
@@ -227,7 +227,7 @@ Partial Public Class GeneralDrawingMethod
 
                 Dim brickWall As XSymbleBrickWall = CType(PubModule.m_UiM.DrawParam.CurrNewXSymbleOfType.myXSymble, XSymbleBrickWall)
 
-                pWidth = CType(brickWall, XSymbleBaseWall).Width / 2
+                pWidth = brickWall.Width / 2
 
             End If
 

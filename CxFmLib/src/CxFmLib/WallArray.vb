@@ -48,7 +48,7 @@ Namespace CxFmLib
             ' Needs BoxCxLineArry set and List1 and List2 non-empty. The stored line runs from the
             ' start of the first List1 curve to its closest point on the first List2 curve.
             Dim wallLine As MxDrawPoint = arg.List1(0).GetStarPt()
-            Dim olineclosept As MxDrawPoint = CType(arg.List2(0).GetLineAt(0), CxCurve).GetClosePt(wallLine, True)
+            Dim olineclosept As MxDrawPoint = arg.List2(0).GetLineAt(0).GetClosePt(wallLine, True)
             Dim wallBoxLine As CxLine = CxLine.CreateSC(wallLine, olineclosept)
             BoxCxLineArry.Add(wallBoxLine, True)
 
@@ -88,8 +88,8 @@ Namespace CxFmLib
                         If mRemovedLines.Exists(Function(l) l Is boxLine) Then Continue For
                         ' Only wall lines parallel or opposite to the span can close it.
                         If GeometryMath.IsSameOrInverseAngle(angle, boxLine.Angle) Then
-                            Dim tmpPt1 As MxDrawPoint = CType(boxLine, CxCurve).GetClosePt(pt1, True)
-                            Dim tmpPt2 As MxDrawPoint = CType(boxLine, CxCurve).GetClosePt(pt2, True)
+                            Dim tmpPt1 As MxDrawPoint = boxLine.GetClosePt(pt1, True)
+                            Dim tmpPt2 As MxDrawPoint = boxLine.GetClosePt(pt2, True)
 
                             ' Goes on only when the projected span and the wall line pass the
                             ' cover test.
@@ -99,7 +99,7 @@ Namespace CxFmLib
                                 ' of the four points less the wall length. For example, a wall
                                 ' from 0 to 3000 with a projected span from 0 to 3150 gives 3150 -
                                 ' 3000 = 150.
-                                Dim length As Double = points.Item(0).DistanceTo(points.Item(1)) - CType(boxLine, CxCurve).Distance()
+                                Dim length As Double = points.Item(0).DistanceTo(points.Item(1)) - boxLine.Distance()
                                 ' The first wall line within presion (default 200) decides; 150
                                 ' from the example passes.
                                 If length <= presion Then
