@@ -13,7 +13,7 @@ Namespace CxFmLib
         End Sub
         Public Function ContainsAngle(pang As Double) As Boolean
             For Each v In ListAngle
-                If RaldaZa.MxBase.MxMath.GeometryMath.IsSameAngle(CDbl(v), pang, 1) Then
+                If RaldaZa.MxBase.MxMath.GeometryMath.IsSameAngle(v, pang, 1) Then
                     Return True
                 End If
             Next
