@@ -2164,7 +2164,6 @@ Namespace CxFmLib
                             If GeometryMath.IsSegmentCoverSegment(startPt, listPt(1), mLine.GetStartPoint, mLine.GetEndPoint, False) Then
                                 Continue For
                             End If
-                            isBentAngle = isBentAngle
                         End If
                     Else
                         isBentAngle = True

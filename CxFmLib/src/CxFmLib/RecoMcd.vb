@@ -1202,12 +1202,10 @@ Partial Public MustInherit Class RecoMcd
                 reMcdDim.Width = 800
                 reMcdDim.Height = 1000
                 reMcdDim.IsDefault = True
-                reMcdDim.Text = reMcdDim.Text
             ElseIf reMcdDim.Type = McdDim.TEXT_DOOR Then
                 reMcdDim.Width = 900
                 reMcdDim.Height = 2100
                 reMcdDim.IsDefault = True
-                reMcdDim.Text = reMcdDim.Text
             End If
         End If
         Dim mcTextStr1 As String = reMcdDim.Text
