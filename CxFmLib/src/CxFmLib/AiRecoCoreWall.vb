@@ -519,8 +519,7 @@ Public Class BoxCxWall
 		For i As Integer = 0 To mList.Count - 1
 			arr(i) = mList(i).Curve
 		Next
-		Dim maxBox As MxDrawPoints = FMMath.GetMaxBoundingBox(arr)
-		Return maxBox
+		Return FMMath.GetMaxBoundingBox(arr)
 	End Function
 
 End Class

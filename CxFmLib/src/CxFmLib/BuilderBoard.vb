@@ -717,8 +717,7 @@ Partial Public Class BuilderBoard
             ' With several remaining parts, they are reduced to minimal loops and the largest is
             ' returned.
             CompareList = ZenriRen.CloseClass.GetMultiMinArea(CompareList) '现在创建板与所有图块相交的公共部分合并为最小轮廓线
-            Dim maxPl As MxDrawPolyline = maxArea(CompareList) ' 再得到重叠面积最大的区域
-            Return maxPl
+            Return maxArea(CompareList) ' 再得到重叠面积最大的区域
         End If
 
 
@@ -764,8 +763,7 @@ Partial Public Class BuilderBoard
             Return CompareList.Item(0)  '当次模式只选1个，则直接取该区域
         Else
             CompareList = ZenriRen.CloseClass.GetMultiMinArea(CompareList) '现在创建板与所有图块相交的公共部分合并为最小轮廓线
-            Dim maxPl As MxDrawPolyline = maxArea(CompareList) ' 再得到重叠面积最大的区域
-            Return maxPl
+            Return maxArea(CompareList) ' 再得到重叠面积最大的区域
         End If
 
 

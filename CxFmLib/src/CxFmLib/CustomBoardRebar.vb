@@ -1139,8 +1139,7 @@ L7:
                         pt2 = templPt
                     End If
                 End If
-                Dim resultLine = ConstructLine(pt1, pt2)
-                Return resultLine
+                Return ConstructLine(pt1, pt2)
             End If
             Return Nothing
         End Function

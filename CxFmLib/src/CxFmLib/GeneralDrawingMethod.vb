@@ -290,8 +290,7 @@ Partial Public Class GeneralDrawingMethod
                     arc.Radius = arc.Radius + pWidth / 2
                 End If
             End If
-            Dim areaPoly As MxDrawPolyline = MxMath.PolylineUtil.NewPolyline(arc)
-            Return areaPoly
+            Return MxMath.PolylineUtil.NewPolyline(arc)
         Else
             Return Nothing
         End If

@@ -304,8 +304,7 @@ Public Class PickAxisForm
     ''' </summary>
     Private Function GetColorStr(pickEntity As MxDrawEntity) As String
         Dim entityColor = RaldaZa.MxBase.MxGraphic.GraphicEdit.GetEntityColor(pickEntity)
-        Dim colorStr As String = String.Format("0,{0},{1},{2}", entityColor.GetRed(), entityColor.GetGreen(), entityColor.GetBlue())
-        Return colorStr
+        Return String.Format("0,{0},{1},{2}", entityColor.GetRed(), entityColor.GetGreen(), entityColor.GetBlue())
     End Function
 
     ''' <summary>

@@ -336,8 +336,7 @@ Public MustInherit Class RecoBase
     ''' <remarks></remarks>
     Public Function GetErrPrefix() As String
         ' For floor 3 and component type text A this gives "3层A:".
-        Dim prefix As String = String.Format("{0}层{1}:", mFloorNum, GetComponentType)
-        Return prefix
+        Return String.Format("{0}层{1}:", mFloorNum, GetComponentType)
     End Function
     ''' <summary>
     ''' 删除类型相同的图元

@@ -753,8 +753,7 @@ Partial Public MustInherit Class RecoMcd
         Dim pline1 As MxDrawPoint = New MxDrawPointClass()
         Dim pline2 As MxDrawPoint = New MxDrawPointClass()
         GetNoOrderLinePt(leFirst, leSecond, pline1, pline2, False)
-        Dim centerPt As MxDrawPoint = MxMath.GeometryMath.GetCenterPoint(pline1, pline2)
-        Return centerPt
+        Return MxMath.GeometryMath.GetCenterPoint(pline1, pline2)
     End Function
     ''' <summary>
     ''' With GetFar True, each output is the endpoint of one line farther from the other line's

@@ -10,8 +10,7 @@ Public Class ResultDrawPointComponent
             Return 0
         End If
         ' Measured the other way round, 90 becomes 270.
-        Dim oAng As Double = 360 - (RotateAng)
-        Return oAng
+        Return 360 - (RotateAng)
     End Function
     Public RotateAng As Double
     Public IsMirror As Boolean

@@ -114,8 +114,7 @@ Namespace CxFmLib
             ' Reads the current support, not just any support of the filtered types.
             Dim pSupport = mDicSupportBase.Item(mCurrentSupportId)
             If TypeOf (pSupport) Is SupportBeam Then
-                Dim pBeamSupport = DirectCast(pSupport, SupportBeam)
-                Return pBeamSupport
+                Return DirectCast(pSupport, SupportBeam)
             End If
             Return Nothing
         End Function

@@ -62,8 +62,7 @@ Namespace CxFmLib
         ''' <returns></returns>
         Public Overrides Function Copy() As SupportBase
             ' The copy shares the span but builds a fresh outline, and it keeps the span's Id.
-            Dim use As New SupportBeam(pGriderSpan)
-            Return use
+            Return New SupportBeam(pGriderSpan)
         End Function
     End Class
     ''' <summary>
@@ -77,8 +76,7 @@ Namespace CxFmLib
         End Sub
         Public Overrides Function Copy() As SupportBase
             ' The copy holds the same polyline object, not a duplicate.
-            Dim use As New SupportColumn(EageLine)
-            Return use
+            Return New SupportColumn(EageLine)
         End Function
     End Class
     Public Class SupportCoreWall
@@ -88,8 +86,7 @@ Namespace CxFmLib
             SetApiObjctDefautId()
         End Sub
         Public Overrides Function Copy() As SupportBase
-            Dim use As New SupportCoreWall(EageLine)
-            Return use
+            Return New SupportCoreWall(EageLine)
         End Function
     End Class
 
@@ -100,8 +97,7 @@ Namespace CxFmLib
             SetApiObjctDefautId()
         End Sub
         Public Overrides Function Copy() As SupportBase
-            Dim use As New SupportIF(EageLine)
-            Return use
+            Return New SupportIF(EageLine)
         End Function
     End Class
 

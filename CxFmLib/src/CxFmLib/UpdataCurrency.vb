@@ -1367,8 +1367,7 @@ mALl:
                 ifMaxNumber = CInt(numStr)
             End If
         Next
-        Dim listStr As String = PrifixDefultName + CStr(ifMaxNumber + 1)
-        Return listStr
+        Return PrifixDefultName + CStr(ifMaxNumber + 1)
     End Function
 
     ''' <summary>
