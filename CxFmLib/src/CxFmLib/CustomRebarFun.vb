@@ -180,12 +180,12 @@ Namespace CxFmLib
                         ' becomes "⊙@200".
                         If chars(0) = "⊙" OrElse chars(0) = "Φ" Then
                             If IsNumeric(chars(1)) Then
-                                Dim sdfd As String = chars(0) & "@"
+                                Dim withAt As String = chars(0) & "@"
                                 If chars.Count > 1 Then
                                     For svi As Integer = 1 To chars.Count - 1
-                                        sdfd = sdfd & chars(svi)
+                                        withAt = withAt & chars(svi)
                                     Next
-                                    value = sdfd
+                                    value = withAt
                                 End If
                             End If
                         End If
