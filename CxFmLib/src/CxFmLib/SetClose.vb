@@ -322,7 +322,7 @@ Partial Public Class SetClose
             Dim filter As String = "(Layer=" + CStr(currFloor) + m_jzS
 
             Dim polyline As MxDrawPolyline = New MxDrawPolylineClass()
-            Dim expandMargin As Double = m_DbM.ProjectDefaultDb.Parameter(CType(1050005, RenraRio.DB.BuildParameter)).AsDouble()
+            Dim expandMargin As Double = m_DbM.ProjectDefaultDb.Parameter(RenraRio.DB.BuildParameter.CoreWall_EndToColumn_MaxDist).AsDouble()
             ' The column outline grows by the project margin plus 0.1, so walls lying exactly at
             ' the margin are still caught.
             polyline = MxMath.PolylineUtil.ScalePolyline(poleBox.mPolyline, expandMargin + 0.1)
