@@ -741,8 +741,8 @@ Public Class CustomBoardRebar
                         Dim currBoard As XInstance = XElementCreate.CreateAttrBase(PubModule.m_DbM.CptCadObj, ui.Entity)
                         If Not currBoard Is Nothing AndAlso currBoard.ComponentType = ModuleConst.Cx_b_Board Then
                             Dim borad As XInstanceBoard = DirectCast(currBoard, XInstanceBoard)
-                            Dim isHava As Boolean = IsNeedBoard(pickRange.listBoard, borad)
-                            If isHava Then
+                            Dim isNeeded As Boolean = IsNeedBoard(pickRange.listBoard, borad)
+                            If isNeeded Then
                                 borad.GetEntity.Highlight(True)
                                 pickRange.listBoard.Add(borad)
                                 Dim listPolyline As New List(Of MxDrawPolyline)
