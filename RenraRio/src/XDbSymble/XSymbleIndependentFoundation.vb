@@ -46,7 +46,7 @@ Namespace XDbSymble
         <Sort.PropertyOrder(21), DisplayName("截面长A1(mm)"), CategoryAttribute("尺寸")>
         Public Property A1() As Integer
             Get
-                Return CInt(mCus.GetLong("a1"))
+                Return mCus.GetLong("a1")
             End Get
             Set(ByVal Value As Integer)
                 ' Unlike the constructor, an invalid value here is dropped without an error and
@@ -64,7 +64,7 @@ Namespace XDbSymble
         <Sort.PropertyOrder(22), DisplayName("截面高B1(mm)"), CategoryAttribute("尺寸")>
         Public Property B1() As Integer
             Get
-                Return CInt(mCus.GetLong("b1"))
+                Return mCus.GetLong("b1")
             End Get
             Set(ByVal Value As Integer)
                 If IsInvalidIntValue(Value) Then
@@ -78,7 +78,7 @@ Namespace XDbSymble
         <Sort.PropertyOrder(24), DisplayName("截面长A2(mm)"), CategoryAttribute("尺寸")>
         Public Property A2() As Integer
             Get
-                Return CInt(mCus.GetLong("a2"))
+                Return mCus.GetLong("a2")
             End Get
             Set(ByVal Value As Integer)
                 If IsInvalidIntValue(Value) Then
@@ -92,7 +92,7 @@ Namespace XDbSymble
         <Sort.PropertyOrder(25), DisplayName("截面高B2(mm)"), CategoryAttribute("尺寸")>
         Public Property B2() As Integer
             Get
-                Return CInt(mCus.GetLong("b2"))
+                Return mCus.GetLong("b2")
             End Get
             Set(ByVal Value As Integer)
                 If IsInvalidIntValue(Value) Then
@@ -105,7 +105,7 @@ Namespace XDbSymble
         <Sort.PropertyOrder(26), DisplayName("厚度H2(mm)"), CategoryAttribute("尺寸")>
         Public Property H2() As Integer
             Get
-                Return CInt(mCus.GetLong("h2"))
+                Return mCus.GetLong("h2")
             End Get
             Set(ByVal Value As Integer)
                 If IsInvalidIntValue(Value) Then
@@ -208,7 +208,7 @@ Namespace XDbSymble
         <Sort.PropertyOrder(21), DisplayName("截面长A1(mm)"), CategoryAttribute("尺寸")>
         Public Property A1() As Integer
             Get
-                Return CInt(mCus.GetLong("a1"))
+                Return mCus.GetLong("a1")
             End Get
             Set(ByVal Value As Integer)
                 ' An invalid value is dropped without an error and the old size stays.
@@ -224,7 +224,7 @@ Namespace XDbSymble
         <Sort.PropertyOrder(22), DisplayName("截面高B1(mm)"), CategoryAttribute("尺寸")>
         Public Property B1() As Integer
             Get
-                Return CInt(mCus.GetLong("b1"))
+                Return mCus.GetLong("b1")
             End Get
             Set(ByVal Value As Integer)
                 If IsInvalidIntValue(Value) Then
@@ -238,7 +238,7 @@ Namespace XDbSymble
         <Sort.PropertyOrder(24), DisplayName("截面长A2(mm)"), CategoryAttribute("尺寸")>
         Public Property A2() As Integer
             Get
-                Return CInt(mCus.GetLong("a2"))
+                Return mCus.GetLong("a2")
             End Get
             Set(ByVal Value As Integer)
                 If IsInvalidIntValue(Value) Then
@@ -251,7 +251,7 @@ Namespace XDbSymble
         <Sort.PropertyOrder(25), DisplayName("截面高B2(mm)"), CategoryAttribute("尺寸")>
         Public Property B2() As Integer
             Get
-                Return CInt(mCus.GetLong("b2"))
+                Return mCus.GetLong("b2")
             End Get
             Set(ByVal Value As Integer)
                 If IsInvalidIntValue(Value) Then
@@ -264,7 +264,7 @@ Namespace XDbSymble
         <Sort.PropertyOrder(26), DisplayName("厚度H2(mm)"), CategoryAttribute("尺寸")>
         Public Property H2() As Integer
             Get
-                Return CInt(mCus.GetLong("h2"))
+                Return mCus.GetLong("h2")
             End Get
             Set(ByVal Value As Integer)
                 If IsInvalidIntValue(Value) Then
@@ -277,7 +277,7 @@ Namespace XDbSymble
         <Sort.PropertyOrder(27), DisplayName("截面长A3(mm)"), CategoryAttribute("尺寸")>
         Public Property A3() As Integer
             Get
-                Return CInt(mCus.GetLong("a3"))
+                Return mCus.GetLong("a3")
             End Get
             Set(ByVal Value As Integer)
                 If IsInvalidIntValue(Value) Then
@@ -290,7 +290,7 @@ Namespace XDbSymble
         <Sort.PropertyOrder(28), DisplayName("截面高B3(mm)"), CategoryAttribute("尺寸")>
         Public Property B3() As Integer
             Get
-                Return CInt(mCus.GetLong("b3"))
+                Return mCus.GetLong("b3")
             End Get
             Set(ByVal Value As Integer)
                 If IsInvalidIntValue(Value) Then
@@ -303,7 +303,7 @@ Namespace XDbSymble
         <Sort.PropertyOrder(29), DisplayName("厚度H3(mm)"), CategoryAttribute("尺寸")>
         Public Property H3() As Integer
             Get
-                Return CInt(mCus.GetLong("h3"))
+                Return mCus.GetLong("h3")
             End Get
             Set(ByVal Value As Integer)
                 If IsInvalidIntValue(Value) Then
