@@ -343,7 +343,7 @@ Namespace DB
                 ' If no floor contains the elevation, signFalse = 1 and no floors are added.
                 If endNum = 0 OrElse beginNum = 0 Then signFalse = 1
                 If beginNum <> 0 Then
-                    For i = CInt(endNum) To CInt(beginNum)
+                    For i = endNum To beginNum
                         ' Floor number 0 is never emitted, so a range from -2 to 3 gives
                         ' -2,-1,1,2,3.
                         If i = 0 Then Continue For
@@ -381,7 +381,7 @@ Namespace DB
                         signFalse = 1
                     End If
                     If beginNum <> 0 Then
-                        For i = CInt(beginNum + isAdd) To CInt(endNum)
+                        For i = beginNum + isAdd To endNum
                             If i = 0 Then Continue For
                             DisPlayNum.Add(i)
                         Next
@@ -422,13 +422,13 @@ Namespace DB
                         If endNum = 0 OrElse beginNum = 0 Then signFalse = 1
                         If endNum <> 0 AndAlso beginNum <> 0 Then
                             If bFloorContainLayer = True Then
-                                For i = CInt(beginNum) To CInt(endNum)
+                                For i = beginNum To endNum
                                     If i = 0 Then Continue For
                                     DisPlayNum.Add(i)
                                 Next
 
                             Else
-                                For i = CInt(beginNum + isAdd) To CInt(endNum)
+                                For i = beginNum + isAdd To endNum
                                     If i = 0 Then Continue For
                                     DisPlayNum.Add(i)
                                 Next
