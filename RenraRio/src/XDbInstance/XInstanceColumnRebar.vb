@@ -956,40 +956,40 @@ Public Class XInstanceColumnRebar
                 If aArc IsNot Nothing Then
                     Dim sPt As MxDrawPoint = aArc.GetStartPoint()
                     Dim ePt As MxDrawPoint = aArc.GetEndPoint()
-                    Dim ojb As Double = MxMath.GeometryMath.GetLineAngle(aArc.GetStartPoint(), aArc.Center)
-                    Dim obj1 As Double = MxMath.GeometryMath.AddAngle(ojb, 135)
+                    Dim startToCenterAngle As Double = MxMath.GeometryMath.GetLineAngle(aArc.GetStartPoint(), aArc.Center)
+                    Dim startHookAngle As Double = MxMath.GeometryMath.AddAngle(startToCenterAngle, 135)
                     ' Each hook is 10 long, turned 135 degrees from the direction to the centre.
                     ' The 20-long tails below are set at 90 degrees to the hooks.
-                    Dim sPothcn As MxDrawPoint = MxMath.GeometryMath.GetExtendPoint(aArc.GetStartPoint(), MxMath.GeometryMath.AngleToRadian(obj1), 10)
+                    Dim startHookPt As MxDrawPoint = MxMath.GeometryMath.GetExtendPoint(aArc.GetStartPoint(), MxMath.GeometryMath.AngleToRadian(startHookAngle), 10)
 
-                    Dim ojbx As Double = MxMath.GeometryMath.GetLineAngle(aArc.GetEndPoint(), aArc.Center)
-                    Dim ojbx1 As Double = MxMath.GeometryMath.AddAngle(ojbx, -135)
-                    Dim biPothcn As MxDrawPoint = MxMath.GeometryMath.GetExtendPoint(aArc.GetEndPoint(), MxMath.GeometryMath.AngleToRadian(ojbx1), 10)
+                    Dim endToCenterAngle As Double = MxMath.GeometryMath.GetLineAngle(aArc.GetEndPoint(), aArc.Center)
+                    Dim endHookAngle As Double = MxMath.GeometryMath.AddAngle(endToCenterAngle, -135)
+                    Dim endHookPt As MxDrawPoint = MxMath.GeometryMath.GetExtendPoint(aArc.GetEndPoint(), MxMath.GeometryMath.AngleToRadian(endHookAngle), 10)
                     ' The start and end points and the hook directions are taken before the radius
                     ' grows by 10, so the hooks start from the arc's original ends.
                     aArc.Radius = aArc.Radius + 10
                     listEntity.Add(aArc)
-                    Dim line1 As Double = MxMath.GeometryMath.GetLineRadian(sPt, sPothcn)
+                    Dim line1 As Double = MxMath.GeometryMath.GetLineRadian(sPt, startHookPt)
                     Dim line2 As Double = MxMath.GeometryMath.GetLineRadian(sPt, sPt)
-                    Dim hcBfbr1 As MxDrawArc = MxGraphic.GraphicConstruct.ConstructArc(line1, line2, sPt, 10)
+                    Dim startBend As MxDrawArc = MxGraphic.GraphicConstruct.ConstructArc(line1, line2, sPt, 10)
 
                     '末端
                     Dim line3 As Double = MxMath.GeometryMath.GetLineRadian(ePt, sPt)
-                    Dim line4 As Double = MxMath.GeometryMath.GetLineRadian(ePt, biPothcn)
-                    Dim hcBfbr2 As MxDrawArc = MxGraphic.GraphicConstruct.ConstructArc(line3, line4, ePt, 10)
+                    Dim line4 As Double = MxMath.GeometryMath.GetLineRadian(ePt, endHookPt)
+                    Dim endBend As MxDrawArc = MxGraphic.GraphicConstruct.ConstructArc(line3, line4, ePt, 10)
 
-                    listEntity.Add(hcBfbr1)
-                    listEntity.Add(hcBfbr2)
-                    Dim oneA1SecondTo As Double = MxMath.GeometryMath.GetLineAngle(sPothcn, sPt)
-                    Dim oneA1SecondTo90 As Double = MxMath.GeometryMath.AddAngle(oneA1SecondTo, 90)
-                    Dim hphcftyrm As MxDrawPoint = MxMath.GeometryMath.GetExtendPoint(sPothcn, MxMath.GeometryMath.AngleToRadian(oneA1SecondTo90), 20)
-                    Dim oneA1SecondTo1 As Double = MxMath.GeometryMath.GetLineAngle(biPothcn, ePt)
-                    Dim oneA1SecondTo901 As Double = MxMath.GeometryMath.AddAngle(oneA1SecondTo1, -90)
-                    Dim hphcftyrm1 As MxDrawPoint = MxMath.GeometryMath.GetExtendPoint(biPothcn, MxMath.GeometryMath.AngleToRadian(oneA1SecondTo901), 20)
-                    Dim hctgt1 As MxDrawLine = GraphicConstruct.ConstructLine(hphcftyrm, sPothcn)
-                    Dim hctgt2 As MxDrawLine = GraphicConstruct.ConstructLine(hphcftyrm1, biPothcn)
-                    listEntity.Add(hctgt1)
-                    listEntity.Add(hctgt2)
+                    listEntity.Add(startBend)
+                    listEntity.Add(endBend)
+                    Dim startHookBackAngle As Double = MxMath.GeometryMath.GetLineAngle(startHookPt, sPt)
+                    Dim startTailAngle As Double = MxMath.GeometryMath.AddAngle(startHookBackAngle, 90)
+                    Dim startTailPt As MxDrawPoint = MxMath.GeometryMath.GetExtendPoint(startHookPt, MxMath.GeometryMath.AngleToRadian(startTailAngle), 20)
+                    Dim endHookBackAngle As Double = MxMath.GeometryMath.GetLineAngle(endHookPt, ePt)
+                    Dim endTailAngle As Double = MxMath.GeometryMath.AddAngle(endHookBackAngle, -90)
+                    Dim endTailPt As MxDrawPoint = MxMath.GeometryMath.GetExtendPoint(endHookPt, MxMath.GeometryMath.AngleToRadian(endTailAngle), 20)
+                    Dim startTail As MxDrawLine = GraphicConstruct.ConstructLine(startTailPt, startHookPt)
+                    Dim endTail As MxDrawLine = GraphicConstruct.ConstructLine(endTailPt, endHookPt)
+                    listEntity.Add(startTail)
+                    listEntity.Add(endTail)
                 End If
             Else
                 listEntity = ChangeGjShape(listPoint)
@@ -1816,12 +1816,12 @@ Public Class XInstanceColumnRebar
         Next
     End Sub
     Public Sub test1(ByVal allLine As List(Of MxDrawLine))
-        Dim iNdex As Integer = 0
-        For Each pLinde As MxDrawLine In allLine
-            Dim powint As MxDrawPoint = MxMath.GeometryMath.GetCenterPoint(pLinde.StartPoint, pLinde.EndPoint)
-            Dim watrTExre As MxDrawText = GraphicConstruct.ConstructText(CStr(iNdex), powint, 0, 100)
-            mCadObj.DrawEntity(watrTExre)
-            iNdex += 1
+        Dim index As Integer = 0
+        For Each pLine As MxDrawLine In allLine
+            Dim midPt As MxDrawPoint = MxMath.GeometryMath.GetCenterPoint(pLine.StartPoint, pLine.EndPoint)
+            Dim indexText As MxDrawText = GraphicConstruct.ConstructText(CStr(index), midPt, 0, 100)
+            mCadObj.DrawEntity(indexText)
+            index += 1
         Next
     End Sub
 
