@@ -36,8 +36,7 @@ Public Class FloorManager
         Get
             Dim bottomLayerNumber As Integer = _floorList.Min(Function(f) f.Num)
 
-            Dim bottomFloorLevel As FloorLevel = _floorList.FirstOrDefault(Function(f) f.Num = bottomLayerNumber)
-            Return bottomFloorLevel
+            Return _floorList.FirstOrDefault(Function(f) f.Num = bottomLayerNumber)
         End Get
     End Property
     Public ReadOnly Property FloorList As List(Of FloorLevel)
@@ -53,8 +52,7 @@ Public Class FloorManager
                 AddFloor(1, 0, 1)
             End If
 
-            Dim lists As List(Of FloorLevel) = _floorList.Where(Function(f) f.Num <> TopFloor.Num).ToList
-            Return lists
+            Return _floorList.Where(Function(f) f.Num <> TopFloor.Num).ToList
         End Get
     End Property
 
@@ -383,8 +381,7 @@ Public Class FloorManager
 
     Public Function GetFloorLevel(floorNum As Integer, Optional interFloorNum As Integer = 0) As FloorLevel
         ' InterFloorNum 0 selects the storey itself rather than a mezzanine.
-        Dim floor As FloorLevel = _floorList.FirstOrDefault(Function(f) f.Num = floorNum AndAlso f.InterFloorNum = interFloorNum)
-        Return floor
+        Return _floorList.FirstOrDefault(Function(f) f.Num = floorNum AndAlso f.InterFloorNum = interFloorNum)
     End Function
 
     Public Function GetInterFloorsByNum(num As Integer) As List(Of FloorLevel)

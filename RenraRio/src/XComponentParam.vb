@@ -264,8 +264,7 @@ Public Class XComponentParam
         Dim tyCus = CType(tyCusObj, MxDrawXLib.MxDrawCustomEntity)
         Dim startPTY = tyCus.GetPoint(btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(76))
         Dim desPty = tyCus.GetPoint(btFy13pd5uf4WC4h18.kgbOBx7BanbFa22Hp9.ol99ukmDA(92))
-        Dim ang = RaldaZa.MxBase.MxMath.GeometryMath.GetLineRadian(startPTY, desPty)
-        Return ang
+        Return RaldaZa.MxBase.MxMath.GeometryMath.GetLineRadian(startPTY, desPty)
     End Function
 
     '' <summary>

@@ -134,8 +134,7 @@ Public Class TableMatchKeyWord
                 ' Split keeps empty entries, so "A||B" gives {"A", "", "B"} and an empty Header
                 ' gives {""}. A Header attribute missing from the XML leaves Nothing here, and the
                 ' call throws.
-                Dim res As String() = item.Header.Split("|"c)
-                Return res
+                Return item.Header.Split("|"c)
             End If
         Next
 
@@ -152,8 +151,7 @@ Public Class TableMatchKeyWord
             If item.Name = type Then
                 ' Same split rules as the header: empty segments are kept, and a missing KeyWord
                 ' attribute throws.
-                Dim res As String() = item.KeyWord.Split("|"c)
-                Return res
+                Return item.KeyWord.Split("|"c)
             End If
         Next
 

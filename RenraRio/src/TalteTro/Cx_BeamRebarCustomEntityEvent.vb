@@ -472,8 +472,7 @@ Namespace TalteTro
             pt.x = 0
             pt.y = 0
             Dim txt As MxDrawText = GraphicConstruct.ConstructText(str, pt, 0, m_DbM.SystemDb.SystemConfig.RebarTextHeigh)
-            Dim dis As Double = GraphicParameter.GetTextLength(txt)
-            Return dis
+            Return GraphicParameter.GetTextLength(txt)
         End Function
 
         ''' <summary>

@@ -160,8 +160,7 @@ Friend Class Cx_BoardRebarCustomEntityEvent
         If str = "" Then Return 0
         Dim pText As MxDrawText = GraphicConstruct.ConstructText(str, New MxDrawPoint() With {.X = 0, .Y = 0},
             0, PubModule.m_DbM.SystemDb.SystemConfig.BoardRebarTextHeigh)
-        Dim len As Double = GraphicParameter.GetTextLength(pText)
-        Return len
+        Return GraphicParameter.GetTextLength(pText)
     End Function
     ''' <summary>
     ''' Reports the outline's bounding box. It returns without setting extents when Org or End is

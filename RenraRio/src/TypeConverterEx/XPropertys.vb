@@ -158,8 +158,7 @@ Public Class XPropertys
 
         Dim props As PropertyDescriptor() = DirectCast(list.ToArray(GetType(System.ComponentModel.PropertyDescriptor)), PropertyDescriptor())
 
-        Dim pdc As System.ComponentModel.PropertyDescriptorCollection = New System.ComponentModel.PropertyDescriptorCollection(props)
-        Return pdc
+        Return New System.ComponentModel.PropertyDescriptorCollection(props)
     End Function
 
     Public Function GetProperties() As System.ComponentModel.PropertyDescriptorCollection Implements ICustomTypeDescriptor.GetProperties

@@ -840,8 +840,7 @@ Namespace XDbInstance
 
         Public Function GetOffsetLocationCuve() As MxDrawPolyline
             Dim pCus As New RenraRio.TalteTro.CustomBeam(mCadObj, mCus)
-            Dim pPoly As MxDrawPolyline = pCus.GetLocation(True)
-            Return pPoly
+            Return pCus.GetLocation(True)
         End Function
         Public Overrides Function GetGeometry() As MxDrawPolyline
             Return XComponentParam.GetBeamProfle(mCadObj, mCus)

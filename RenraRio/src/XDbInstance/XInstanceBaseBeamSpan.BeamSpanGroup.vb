@@ -106,8 +106,7 @@ Namespace XDbInstance
             If marc Is Nothing Then
                 Return 0
             End If
-            Dim dd As Double = RaldaZa.MxBase.MxMath.PolylineUtil.GetBulge(marc.StartAngle, marc.EndAngle)
-            Return dd
+            Return RaldaZa.MxBase.MxMath.PolylineUtil.GetBulge(marc.StartAngle, marc.EndAngle)
         End Function
 
         ''' <summary>

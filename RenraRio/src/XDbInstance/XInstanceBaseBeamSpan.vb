@@ -555,8 +555,7 @@ Public MustInherit Class XInstanceBaseBeamSpan
     ''' </summary>
     Public ReadOnly Property spanNum As Integer
         Get
-            Dim text As Integer = mCus.GetLong("SpanNum")
-            Return text
+            Return mCus.GetLong("SpanNum")
         End Get
     End Property
 

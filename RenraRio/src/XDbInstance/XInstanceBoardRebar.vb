@@ -646,8 +646,7 @@ Namespace XDbInstance
                 ' The winner is rebuilt from its stored handle rather than kept from the loop.
                 Dim handleObject = m_DbM.CptCadObj.HandleToObject(strHandle)
                 Dim hCadEnt As MxDrawEntity = handleObject
-                Dim XInstance As XInstance = CreateAttrBase(m_DbM.CptCadObj, hCadEnt)
-                Return XInstance
+                Return CreateAttrBase(m_DbM.CptCadObj, hCadEnt)
             Else
                 Return Nothing
             End If
@@ -719,8 +718,7 @@ Namespace XDbInstance
             If strHandle <> "" Then
                 Dim handleObject = m_DbM.CptCadObj.HandleToObject(strHandle)
                 Dim hCadEnt As MxDrawEntity = handleObject
-                Dim XInstance As XInstance = CreateAttrBase(m_DbM.CptCadObj, hCadEnt)
-                Return XInstance
+                Return CreateAttrBase(m_DbM.CptCadObj, hCadEnt)
             Else
                 Return Nothing
             End If

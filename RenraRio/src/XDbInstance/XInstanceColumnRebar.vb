@@ -178,8 +178,7 @@ Public Class XInstanceColumnRebar
         Dim e As MxDrawPolyline = GetEageLine()
         ' The -20 offset gives the shrunken closed line. All bar positions and inner-line entities
         ' derive from it, not from the outline.
-        Dim aam As MxDrawPolyline = PolylineUtil.ScalePolyline(e, -20)
-        Return aam
+        Return PolylineUtil.ScalePolyline(e, -20)
     End Function
     '边最小点
     Public Function GetMinPt() As MxDrawPoint
@@ -1054,8 +1053,7 @@ Public Class XInstanceColumnRebar
         Dim minPt As New MxDrawPoint
         Dim maxPt As New MxDrawPoint
         eageLine.GetBoundingBox(minPt, maxPt)
-        Dim CenterPt As MxDrawPoint = MxMath.GeometryMath.GetCenterPoint(minPt, maxPt)
-        Return CenterPt
+        Return MxMath.GeometryMath.GetCenterPoint(minPt, maxPt)
     End Function
 
     '绘制纵筋

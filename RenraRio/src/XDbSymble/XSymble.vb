@@ -187,8 +187,7 @@ Namespace XDbSymble
         ''' </summary>
         ''' <returns></returns>
         Public Function GetInstances() As List(Of MxDrawXLib.MxDrawEntity)
-            Dim ilst As List(Of MxDrawXLib.MxDrawEntity) = GraphicFilter.GetEntityOfXData(XDataRec_XInst, GetHandle(), "", "")
-            Return ilst
+            Return GraphicFilter.GetEntityOfXData(XDataRec_XInst, GetHandle(), "", "")
         End Function
 
         ''' <summary>
