@@ -127,10 +127,10 @@ Public Class FloorManager
                 floor.Name = GetChangeName(floor)
             Next
 
-            Dim jWhat As Boolean = False
+            Dim crossedZero As Boolean = False
             For j As Integer = 0 To sameNum - 1
                 Dim num As Integer = currentFloorLevel.Num
-                If jWhat Then
+                If crossedZero Then
                     num += (j + 2)
                 Else
                     num += (j + 1)
@@ -138,7 +138,7 @@ Public Class FloorManager
                 ' Crossing 0 jumps straight to 1, and every later new floor is shifted by one
                 ' more.
                 If num = 0 Then
-                    jWhat = True
+                    crossedZero = True
                     num = 1
                 End If
                 Dim levelDouble As Double = _floorList.FirstOrDefault(Function(f) f.Num = currentFloorLevel.Num).Level

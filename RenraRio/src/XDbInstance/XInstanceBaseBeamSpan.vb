@@ -924,9 +924,9 @@ Public MustInherit Class XInstanceBaseBeamSpan
                 Else
 
 
-                    Dim snoe As XInstanceBaseBeamSpan = ins.GetSpan(n)
-                    If Not snoe Is Nothing Then
-                        If snoe.StartSupportHandle = "" Then
+                    Dim nextSpan As XInstanceBaseBeamSpan = ins.GetSpan(n)
+                    If Not nextSpan Is Nothing Then
+                        If nextSpan.StartSupportHandle = "" Then
                             Dim hdltop As String = ins.DrawBeamRebar("角筋上", n, insHandle)
                             mCus.SetString("DrawEndZZEntity", hdltop)
                         End If

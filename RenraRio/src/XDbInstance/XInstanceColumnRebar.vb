@@ -1618,8 +1618,8 @@ Public Class XInstanceColumnRebar
         ' Produces the ordered straight lines that bars are placed on. Collinear points are merged
         ' (tolerance 1) and each line is oriented by certainCxline. Lines are then extended to
         ' meet each other inside the inner line, and finally sorted.
-        Dim aaam As MxDrawPolyline = PolylineUtil.MergeColinearPoint(bhcPolyline, 1)
-        Dim cxLines As List(Of CxLine) = CxGeometryUtil.PolylineToCxLines(aaam)
+        Dim mergedPolyline As MxDrawPolyline = PolylineUtil.MergeColinearPoint(bhcPolyline, 1)
+        Dim cxLines As List(Of CxLine) = CxGeometryUtil.PolylineToCxLines(mergedPolyline)
         Dim mstartPt As New MxDrawPoint
         Dim mendPt As New MxDrawPoint
         bhcPolyline.GetBoundingBox(mstartPt, mendPt)

@@ -342,8 +342,8 @@ Inherits XSymbleCurve
         If isRefreshOther = True Then
             Dim myInstanceList = GetInstances2()
             For Each item In myInstanceList
-                Dim tbbb = CType(item, RenraRio.XDbInstance.XInstanceBaseBeam)
-                tbbb.AsserRebar()
+                Dim beam = CType(item, RenraRio.XDbInstance.XInstanceBaseBeam)
+                beam.AsserRebar()
             Next
         End If
     End Sub
