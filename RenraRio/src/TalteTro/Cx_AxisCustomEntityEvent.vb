@@ -73,7 +73,7 @@ Class Cx_AxisCustomEntityEvent
     Private Sub DrawCircle(ByVal pt As MxDrawPoint, ByVal name As String, ByVal pDraw As MxDrawWorldDraw)
         ' The circle radius is 500 and the text height is 400, so the label fits inside the
         ' circle.
-        pDraw.DrawCircle(pt.x, pt.y, 500)
+        pDraw.DrawCircle(pt.x, pt.y, AxisCircleRadius)
         If Not String.IsNullOrEmpty(name) Then
             pDraw.DrawText(pt.x, pt.y, name, 400, 0, MCAD_McHorizontalAlignment.mcHorizontalAlignmentCenter, MCAD_McVerticalAlignment.mcVerticalAlignmentMiddle)
         End If
