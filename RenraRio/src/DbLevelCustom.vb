@@ -17,9 +17,9 @@ Public Class DbLevelCustom
                 topLevel = ifRect.TopLevel
                 bottomLevel = ifRect.BottomLevel
             Case XDbInstance.EComponentType.PrimaryRectColumn
-                Dim ific As XDbInstance.XInstanceColumn = CType(pIns, XDbInstance.XInstanceColumn)
-                topLevel = ific.TopLevel
-                bottomLevel = ific.BottomLevel
+                Dim column As XDbInstance.XInstanceColumn = CType(pIns, XDbInstance.XInstanceColumn)
+                topLevel = column.TopLevel
+                bottomLevel = column.BottomLevel
             Case "参照墙"
                 Dim mWall As XDbInstance.XInstanceCoreWall = CType(pIns, XDbInstance.XInstanceCoreWall)
                 topLevel = mWall.TopLevel

@@ -129,9 +129,9 @@ Inherits XSymbleCurve
             ' which clamps anything outside 2..6 to 2.
             Dim tString = Regex.Match(value, mstrule)
             If tString.Success Then
-                Dim haa = tString.Value
-                value = value.Replace(haa, "")
-                Dim tmpRegex = Regex.Match(haa, gc.NumRegex)
+                Dim legCountText = tString.Value
+                value = value.Replace(legCountText, "")
+                Dim tmpRegex = Regex.Match(legCountText, gc.NumRegex)
                 If tmpRegex.Success Then
                     StirrupsNum = CInt(tmpRegex.Value)
                 End If
