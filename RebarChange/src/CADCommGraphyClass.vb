@@ -2197,7 +2197,7 @@ Public Class CADCommGraphyClass
             End If
         End If
         '生成一个mbr
-        CType(uni, GraphicsBlock).DblMbr = Obj.DblMbr
+        uni.DblMbr = Obj.DblMbr
         reObj = uni
     End Sub
     ''' <summary>

@@ -536,7 +536,7 @@ Partial Public Class ComGirderChangeClass
             textinfo.fid = 1
             textinfo.str = com.TextStr
             textinfo.angle = com.Angle
-            textinfo.MBR = CType(com, GraphicsBlock).MBR
+            textinfo.MBR = com.MBR
             textinfo.mbrpt = CADCommTextClass.GetTextMidPt(com)
             ' pt keeps the text insertion point, while mbrpt holds the text midpoint.
             textinfo.pt = New PointDouble(CType(obj, TextObjectBlock).X, CType(obj, TextObjectBlock).Y)

@@ -57,7 +57,7 @@ Partial Public Class ComGirderChangeClass
                     ii += 1
                 End While
                 ' No line joined during a full pass over both lists, so the group is complete.
-                If CBool(isS) = False Then
+                If isS = False Then
                     Dim girderss As New Girder
                     girderss.llist0 = llist0
                     girderss.llist1 = llist1

@@ -126,7 +126,7 @@ Public Class PoleChangeClass
             Dim text As TextObjectBlock = nonUseTexts(index)
             ' First pass: a text lying on an outline is paired with it directly. The outline is
             ' deleted from the quad tree so no second text can claim it.
-            Dim idList As List(Of Integer) = UnionGraphyClass.graphyQuadTree.GetIdListByMBR(CType(text, GraphicsBlock).DblMbr)
+            Dim idList As List(Of Integer) = UnionGraphyClass.graphyQuadTree.GetIdListByMBR(text.DblMbr)
             If idList Is Nothing OrElse idList.Count = 0 Then
                 index += 1
             Else
@@ -368,7 +368,7 @@ Public Class PoleChangeClass
                     If lineDict.Count < 2 Then Continue For
                     Dim sizeArea As New UnionBlock
                     sizeArea = CType(CADCommGraphyClass.GetAreaObj(sortLines.First(), sortLines.Last()), UnionBlock)
-                    idList = lineQuadTree.GetIdListByMBR(CType(sizeArea, GraphicsBlock).DblMbr)
+                    idList = lineQuadTree.GetIdListByMBR(sizeArea.DblMbr)
                     If idList IsNot Nothing AndAlso idList.Count > 0 Then
                         idList = idList.Distinct().ToList()
                         For Each lineId As Integer In idList

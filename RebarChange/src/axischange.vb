@@ -386,8 +386,8 @@ Public Class Axischange
 
         If TypeOf obj Is ArcBlock Then
             Dim arc As New Arcline
-            arc.OriginPt = ComponentMath.GetOriginPtByMbr(CType(obj, GraphicsBlock).DblMbr)
-            arc.Radius = ComponentMath.GetRadiusByMbr(CType(obj, GraphicsBlock).DblMbr)
+            arc.OriginPt = ComponentMath.GetOriginPtByMbr(obj.DblMbr)
+            arc.Radius = ComponentMath.GetRadiusByMbr(obj.DblMbr)
             arc.StartAngle = 360 - CType(obj, ArcBlock).EndAng
             arc.EndAngle = 360 - CType(obj, ArcBlock).StartAng
             arc.count = 0
