@@ -37,8 +37,7 @@ Public Class CADCommGraphyClass
         objs(3) = ob4
 
 
-        Dim union As GraphicsBlock = LayerObjectClass.ConstructAreaGraphy(objs, Nothing)
-        Return union
+        Return LayerObjectClass.ConstructAreaGraphy(objs, Nothing)
     End Function
     ''' <summary>
     ''' Based on the boundary of the graphic to obtain All graphic MBR.
@@ -194,8 +193,7 @@ Public Class CADCommGraphyClass
         ComponentMath.MoveByCross(pts(2), pts(3), CInt(Len / 2), pts(0))
 
         OrderClass.PtOrder(pts, 2)
-        Dim LineObj As GraphicsBlock = LayerObjectClass.ConstructGraphy(pts(0), pts(3))
-        Return LineObj
+        Return LayerObjectClass.ConstructGraphy(pts(0), pts(3))
     End Function
 
     Public Shared Function GetCenterLine(obj1 As GraphicsBlock, obj2 As GraphicsBlock) As GraphicsBlock
@@ -216,8 +214,7 @@ Public Class CADCommGraphyClass
         ComponentMath.MoveByCross(pts(0), pts(1), CInt(Len / 2), pts(2))
         ComponentMath.MoveByCross(pts(2), pts(3), CInt(Len / 2), pts(0))
         OrderClass.PtOrder(pts, 5)
-        Dim LineObj As GraphicsBlock = LayerObjectClass.ConstructGraphy(pts(0), pts(3))
-        Return LineObj
+        Return LayerObjectClass.ConstructGraphy(pts(0), pts(3))
     End Function
     ''' <summary>
     ''' Obtain the starting(ending) angle based on the direction from the tract.
@@ -228,8 +225,7 @@ Public Class CADCommGraphyClass
         ' Non-polylines give 0, the same value as a line at 0 degrees.
         If TypeOf obj IsNot PolyLineBlock Then Return 0
         obj.GetBegEndPoint(bptcp1, eptcp1)
-        Dim objval As Double = ComponentMath.GetLineAngle(bptcp1, eptcp1)
-        Return objval
+        Return ComponentMath.GetLineAngle(bptcp1, eptcp1)
     End Function
     Public Shared Function GetDirection(pt1 As PointDouble, pt2 As PointDouble, pt As PointDouble) As Integer
         ' Lines within 1 unit of vertical are handled by X alone, which avoids the slope division.
@@ -1708,8 +1704,7 @@ Public Class CADCommGraphyClass
     ''' <param name="obj1">GraphicsBlock对象</param>
     Public Shared Function GetUnionBlockByMbr(ByVal obj1 As GraphicsBlock) As GraphicsBlock
         Dim mbr As MBRDoubleVar = OverlayClass.GetMbrByAreaObj(obj1)
-        Dim uniObj As GraphicsBlock = GetUnionGraphyByMbr(mbr)
-        Return uniObj
+        Return GetUnionGraphyByMbr(mbr)
     End Function
 
 #Region "Arc Data Processing"

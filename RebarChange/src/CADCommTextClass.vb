@@ -248,8 +248,7 @@ Public Class CADCommTextClass
         lObj(2) = LayerObjectClass.ConstructGraphy(ExPt2, ExPt3)
         Dim ExPt4 = ComponentMath.GetExtendPt(ExPt3, 0 - Angle, ptDx)
         lObj(3) = LayerObjectClass.ConstructGraphy(ExPt3, lPt)
-        Dim Graphy = LayerObjectClass.ConstructGraphy(lObj)
-        Return Graphy
+        Return LayerObjectClass.ConstructGraphy(lObj)
     End Function
 
     ''' <summary>

@@ -156,8 +156,7 @@ Public Class CADComponentMath
         lineObj2.GetBegEndPoint(line2Beg, line2Ends)
 
         ' Only the begin and end of each polyline are passed; inner vertices are ignored.
-        Dim rValue As Double = ComponentMath.GetSectToSectMinLen(line1Beg, line1Ends, line2Beg, line2Ends)
-        Return rValue
+        Return ComponentMath.GetSectToSectMinLen(line1Beg, line1Ends, line2Beg, line2Ends)
     End Function
 #End Region
 

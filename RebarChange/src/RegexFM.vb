@@ -50,8 +50,7 @@ Public Class RegexFM
 
     Public Shared Function GetNumber(ByVal str As String) As String
         ' Every non-digit is dropped and the digits are joined, e.g. "4D20(2)" gives "4202".
-        Dim strRe As String = Regex.Replace(str, "[^0-9]", "")
-        Return strRe
+        Return Regex.Replace(str, "[^0-9]", "")
     End Function
     ''' <summary>
     ''' Regex.Split拆分
