@@ -148,9 +148,9 @@ Partial Public Class ComGirderChangeClass
     ''' pairs that line with its closest parallel partner at a beam-like spacing.
     ''' </summary>
     Private Sub GetPosbzGirder(quadTree As QuadTreeClass, ByRef dataCol As List(Of Girder), exLen As Double)
-        If LbzNameList Is Nothing = True Then Exit Sub
+        If LbzNameList Is Nothing Then Exit Sub
         If LbzNameList.Count = 0 Then Exit Sub
-        If quadTree.GetAllGraphy() Is Nothing = True Then
+        If quadTree.GetAllGraphy() Is Nothing Then
             Exit Sub
         End If
         If quadTree.GetAllGraphy().Count = 0 Then

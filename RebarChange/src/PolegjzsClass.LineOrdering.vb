@@ -146,7 +146,7 @@ Partial Public Class PolegjzsClass
         Dim fids() As Integer = Nothing
         Dim i As Integer
         CadObj.GetAllObjs(curfno, fids)
-        If fids Is Nothing = True Then Exit Sub
+        If fids Is Nothing Then Exit Sub
         For Each fid As Integer In fids
             Dim rctemp As GraphyRec = New GraphyRec
             Dim obj As GraphicsBlock = CadObj.GetObjValue(curfno, fid, rctemp)
@@ -259,13 +259,13 @@ Partial Public Class PolegjzsClass
         Dim fids() As Integer = Nothing
         Dim i As Integer
         CadObj.GetAllObjs(curfno, fids)
-        If fids Is Nothing = True Then Exit Sub
+        If fids Is Nothing Then Exit Sub
         For Each fid As Integer In fids
             Dim rctemp As GraphyRec = New GraphyRec
             Dim obj As GraphicsBlock = CadObj.GetObjValue(curfno, fid, rctemp)
             Dim jxObj As GraphicsBlock = Nothing
             jxObj = LayerObjectClass.GetRotateObj(obj, rotate, pt)
-            If jxObj Is Nothing = True Then
+            If jxObj Is Nothing Then
                 Continue For
             End If
             CadObj.EditObject(curfno, rctemp.fid, jxObj, rctemp)
@@ -382,7 +382,7 @@ Partial Public Class PolegjzsClass
         Dim linefno As Integer = fno + 1
         Dim lineids() As Integer = Nothing
         CadObj.GetAllObjs(linefno, lineids)
-        If lineids Is Nothing = True Then Exit Sub
+        If lineids Is Nothing Then Exit Sub
         Dim linesCol As Collection = New Collection
         For i = 0 To lineids.Length - 1
             Dim lineobj As GraphicsBlock = CadObj.GetObjValue(linefno, lineids(i))
@@ -422,7 +422,7 @@ Partial Public Class PolegjzsClass
 
         Dim lineids() As Integer = Nothing
         CadObj.GetAllObjs(fno, lineids)
-        If lineids Is Nothing = True Then Exit Sub
+        If lineids Is Nothing Then Exit Sub
         Dim linesCol As Collection = New Collection
         For i = 0 To lineids.Length - 1
             Dim lineobj As GraphicsBlock = CadObj.GetObjValue(fno, lineids(i))
@@ -465,7 +465,7 @@ Partial Public Class PolegjzsClass
     ''' order until OrderAngle.
     ''' </summary>
     Private Sub fzSameAngleObjs(objcol As Collection, ByRef orderSameLine As Collection)
-        If objcol Is Nothing = True Then Exit Sub
+        If objcol Is Nothing Then Exit Sub
         Dim orderfidarray() As Integer = Nothing
         Dim tmpCol As Collection = New Collection
         For i = 1 To objcol.Count
@@ -525,7 +525,7 @@ Partial Public Class PolegjzsClass
     ''' </summary>
     Private Sub FZSameLine(sameAngleCol As Collection, ByRef sameLineCol As Collection)
         '找到属于同一直线的线段
-        If sameAngleCol Is Nothing = True Then Exit Sub
+        If sameAngleCol Is Nothing Then Exit Sub
         sameLineCol = New Collection
         For i = 1 To sameAngleCol.Count
             Dim pts() As LineShape = Nothing
@@ -538,7 +538,7 @@ Partial Public Class PolegjzsClass
                 begpt = New PointDouble
                 endpt = New PointDouble
                 lineFidObj.obj.GetBegEndPoint(begpt, endpt)
-                If pts Is Nothing = True Then
+                If pts Is Nothing Then
                     ReDim pts(0)
                     Dim mLineShape As New LineShape
 

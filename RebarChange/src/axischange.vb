@@ -212,7 +212,7 @@ Public Class Axischange
         Dim mline1 As line
         For i = 1 To ZLGraphicsCol.Count
             ZLblock = ZLGraphicsCol(i)
-            If ZLblock Is Nothing = True Then
+            If ZLblock Is Nothing Then
                 Continue For
             End If
             changlGraphy(ZLblock)
@@ -300,7 +300,7 @@ Public Class Axischange
         Dim ptZf As PointDouble
         For i = 1 To GraphicsCol.Count
             obj = GraphicsCol(i)
-            If obj Is Nothing = True Then
+            If obj Is Nothing Then
                 Continue For
             End If
             If TypeOf obj Is TextObjectBlock Then
@@ -683,7 +683,7 @@ Public Class Axischange
             For k = 0 To lengthL
                 Dim mline = CType(zlLlines(k), line)
                 Dim Layandline = ConstructAxisLine(mline)
-                If Layandline Is Nothing = True Then
+                If Layandline Is Nothing Then
                     Continue For
                 End If
                 Dim mAxisLineClass As New AxisLineClass
@@ -697,7 +697,7 @@ Public Class Axischange
         For k = 0 To noGroupLeList.Count - 1
             Dim mline = CType(noGroupLeList(k), line)
             Dim Layandline = ConstructAxisLine(mline)
-            If Layandline Is Nothing = True Then
+            If Layandline Is Nothing Then
                 Continue For
             End If
             Dim mAxisLineClass As New AxisLineClass
