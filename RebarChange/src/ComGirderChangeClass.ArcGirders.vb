@@ -244,13 +244,13 @@ Partial Public Class ComGirderChangeClass
                         col.RemoveAt(i)
                     End If
                 End If
-                If ishave = True Then Exit While
+                If ishave Then Exit While
                 ii = ii + 1
             End While
 
             ' After a pair is removed, the next unchecked arc has shifted into index i, so i
             ' is only advanced when no partner was found.
-            If ishave = True Then
+            If ishave Then
             Else
                 i = i + 1
             End If
@@ -484,12 +484,12 @@ Partial Public Class ComGirderChangeClass
                     End If
 
                 End If
-                If ishave = True Then Exit While
+                If ishave Then Exit While
                 ii = ii + 1
             End While
             ' A matched label is removed and i stays put, because the next label has shifted
             ' into index i.
-            If ishave = True Then
+            If ishave Then
                 textcol.RemoveAt(i)
             Else
                 i = i + 1

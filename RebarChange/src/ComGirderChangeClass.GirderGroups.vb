@@ -26,7 +26,7 @@ Partial Public Class ComGirderChangeClass
             Dim GirderLineList0 As List(Of GraphicsBlock) = New List(Of GraphicsBlock)
             Dim GirderLineList1 As List(Of GraphicsBlock) = New List(Of GraphicsBlock)
             '创建第一组梁
-            If line0.mainGirder = True Then
+            If line0.mainGirder Then
                 GirderData.GirderList.Add(line0)
             End If
             GirderData.GirderGroupList.Add(line0)
@@ -78,7 +78,7 @@ Partial Public Class ComGirderChangeClass
                 ' next one.
                 For i As Integer = girders.Count - 1 To 0 Step -1
                     Dim GirderObj As Girder = girders(i)
-                    If GirderObj.isArcGirder = True Then
+                    If GirderObj.isArcGirder Then
                         Continue For
                     End If
                     Dim GirderShape00 As PublicClass.GirderLineShape = GirderObj.llist0(0)
@@ -89,7 +89,7 @@ Partial Public Class ComGirderChangeClass
                     If CADComponentMath.IsOnTheSameLine(girderline00pt0, girderline00pt1, GirderShape00.Pt1, GirderShape00.pt2, 2, 15) = True _
                     AndAlso CADComponentMath.IsOnTheSameLine(girderline01pt0, girderline01pt1, GirderShape01.Pt1, GirderShape01.pt2, 2, 15) = True Then
                         '判断梁是否主梁，是主梁数据添加到第一组，不是主梁添到第二组
-                        If GirderObj.mainGirder = True Then
+                        If GirderObj.mainGirder Then
                             GirderData.GirderList.Add(GirderObj)
                         End If
                         GirderData.GirderGroupList.Add(GirderObj)
@@ -103,7 +103,7 @@ Partial Public Class ComGirderChangeClass
                     ElseIf CADComponentMath.IsOnTheSameLine(girderline01pt0, girderline01pt1, GirderShape00.Pt1, GirderShape00.pt2, 2, 15) = True _
                     AndAlso CADComponentMath.IsOnTheSameLine(girderline00pt0, girderline00pt1, GirderShape01.Pt1, GirderShape01.pt2, 2, 15) = True Then
                         '判断梁是否主梁，是主梁数据添加到第一组，不是主梁添到第二组
-                        If GirderObj.mainGirder = True Then
+                        If GirderObj.mainGirder Then
                             GirderData.GirderList.Add(GirderObj)
                         End If
                         GirderData.GirderGroupList.Add(GirderObj)
@@ -143,7 +143,7 @@ Partial Public Class ComGirderChangeClass
                             '加入一组中
                             If ComponentMath.IsArcParallel(girderline00, GirderArcShape12.arcobj) = True _
                             AndAlso ComponentMath.IsArcParallel(girderline01, GirderArcShape13.arcobj) Then
-                                If GirderObj1.mainGirder = True Then
+                                If GirderObj1.mainGirder Then
                                     GirderData.GirderList.Add(GirderObj1)
                                 End If
                                 GirderData.GirderGroupList.Add(GirderObj1)
@@ -164,7 +164,7 @@ Partial Public Class ComGirderChangeClass
                                 GoTo GOTO20
                             ElseIf ComponentMath.IsArcParallel(girderline01, GirderArcShape12.arcobj) = True _
                             AndAlso ComponentMath.IsArcParallel(girderline00, GirderArcShape13.arcobj) = True Then
-                                If GirderObj1.mainGirder = True Then
+                                If GirderObj1.mainGirder Then
                                     GirderData.GirderList.Add(GirderObj1)
                                 End If
                                 GirderData.GirderGroupList.Add(GirderObj1)

@@ -365,7 +365,7 @@ Partial Public Class ComGirderChangeClass
             Dim Ppbind As Integer = -1
             ' When no free line is near, a line already held by another label may be taken. This
             ' happens only if the text is closer to it than that label's own distanceLen.
-            If tempLen = Double.MaxValue AndAlso findCol = True Then
+            If tempLen = Double.MaxValue AndAlso findCol Then
                 For i = 0 To pbCol.Count - 1
                     Dim lbz = pbCol(i)
                     For j = 0 To lbz.LineList.Count - 1

@@ -214,7 +214,7 @@ ByVal bzLineList As List(Of GraphicsBlock), ByVal bzTextList As List(Of TextObje
                     If tmpHeightData IsNot Nothing Then
                         ' Entries built with ConfirmHeight True are never overwritten by the
                         ' distance rule.
-                        If tmpHeightData.ConfirmHeight = True Then
+                        If tmpHeightData.ConfirmHeight Then
                             '有最准确的判断在,不能覆盖
                             Continue For
                         End If
@@ -245,7 +245,7 @@ ByVal bzLineList As List(Of GraphicsBlock), ByVal bzTextList As List(Of TextObje
                             End If
                             otherPavementData.PointHeightDic.TryGetValue(otherPointTmp, otherTextObjData)
                             If otherTextObjData IsNot Nothing Then
-                                If otherTextObjData.ConfirmHeight = True Then
+                                If otherTextObjData.ConfirmHeight Then
                                     '有最准确的判断在,不能覆盖
                                     Continue For
                                 End If

@@ -426,7 +426,7 @@ Partial Public Class GJBoardChange
                     bzStr = bzStr.Replace("/", "k")
                 End If
                 Dim bzMacth As Boolean = regularBGJ.IsMatch(bzStr)
-                If bzMacth = True Then
+                If bzMacth Then
                     ' The nearest matching label wins, judged on the nearer of its two distances.
                     If intersectDist < bjbzDis AndAlso intersectDist < intersectDist1 Then
                         Dim matchstr As Match = regularBGJ.Match(bzStr)

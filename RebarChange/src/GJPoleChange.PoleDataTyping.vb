@@ -188,7 +188,7 @@ Partial Public Class GJPoleChange
                                 Next
                             End If
                         Next
-                        If isSame = True Then
+                        If isSame Then
                             Continue For
                         Else
                             posColumnDetailsData.ColumnDetailsPosText.NameTexts.Add(nameText)
@@ -239,7 +239,7 @@ Partial Public Class GJPoleChange
                     (groupText.ColumnDetailsText.ZXSteelTexts.Count = 0 AndAlso groupText.ColumnDetailsText.HoopingTexts.Count > 0) Then
                     isSituLine = True
                 End If
-                If isSituLine = True Then
+                If isSituLine Then
                     Dim isInPoint As Boolean = False
 
                     If groupText.ColumnDetailsText.ZXSteelTexts.Count > 0 Then
@@ -282,7 +282,7 @@ Partial Public Class GJPoleChange
                                             Exit For
                                         End If
                                     Next
-                                    If isInPoint = True Then
+                                    If isInPoint Then
                                         Exit For
                                     End If
                                 Next
@@ -317,7 +317,7 @@ Partial Public Class GJPoleChange
                     End If
                 End If
 
-                If isSituLine = True Then
+                If isSituLine Then
                     groupText.type = DataTypeEnum.InSituLine
                     For Each textZxText In groupText.ColumnDetailsText.ZXSteelTexts
                         textZxText.type = DataTypeEnum.InSituInformation

@@ -110,7 +110,7 @@ Public Class Axischange
                     End If
                 End If
             Next
-            If findZfText = True Then
+            If findZfText Then
                 curSign.zftext = zftexts(minDistanceAndInTextPtEllipseI)
                 ' The matched text is removed, so no text is given to two circles.
                 zftexts.Remove(minDistanceAndInTextPtEllipseI)
@@ -162,7 +162,7 @@ Public Class Axischange
                     End If
                 End If
             Next
-            If findZfText = True Then
+            If findZfText Then
                 curSign.zftext = zftexts(minDistanceAndInTextPtEllipseI)
                 zftexts.Remove(minDistanceAndInTextPtEllipseI)
                 GetSignLine(curSign, lines)
@@ -236,7 +236,7 @@ Public Class Axischange
                     Exit For
                 End If
             Next
-            If isMerge = True Then
+            If isMerge Then
             Else
                 i += 1
             End If
@@ -1324,7 +1324,7 @@ Public Class Axischange
                     End If
                 End If
             Next
-            If find21 = True Then
+            If find21 Then
                 arc = zlArcCol(minDistanceI1)
                 If arc.zfsign Is Nothing OrElse arc.zfsign.Length = 0 Then
                     ReDim arc.zfsign(0)
@@ -1372,7 +1372,7 @@ Public Class Axischange
                 End If
             Next
 
-            If find21 = True Then
+            If find21 Then
                 arc = zlArcCol(minDistanceI1)
                 If arc.zfsign Is Nothing OrElse arc.zfsign.Length = 0 Then
                     ReDim arc.zfsign(0)
