@@ -198,9 +198,9 @@ Partial Public Class ComGirderChangeClass
                 Dim arcOriginPt As New PointDouble
                 ' GetArcWidth is tried in both orders. If neither succeeds, arcA_R and arcB_R
                 ' stay 0, the width is 0, and the pair is skipped.
-                If GetArcWidth(arcObjShape, arcshape, arcA_R, arcB_R) = True Then
+                If GetArcWidth(arcObjShape, arcshape, arcA_R, arcB_R) Then
                     arcOriginPt = arcBTmp
-                ElseIf GetArcWidth(arcshape, arcObjShape, arcA_R, arcB_R) = True Then
+                ElseIf GetArcWidth(arcshape, arcObjShape, arcA_R, arcB_R) Then
                     arcOriginPt = arcATmp
                 End If
                 ' Example: measured radii 1000 and 1200 give width 200 and a centre-line

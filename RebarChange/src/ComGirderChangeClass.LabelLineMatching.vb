@@ -35,7 +35,7 @@ Partial Public Class ComGirderChangeClass
                 While ii < list.Count
                     Dim linetemp As GirderLineShape = list(ii)
                     OrderClass.PtOrder(linetemp.Pt1, linetemp.pt2)
-                    If CADComponentMath.LineProjectionline(lineGirder.Pt1, lineGirder.pt2, linetemp.Pt1, linetemp.pt2, 1) = True OrElse CADComponentMath.IsLineOverLine(lineGirder.Pt1, lineGirder.pt2, linetemp.Pt1, linetemp.pt2) Then
+                    If CADComponentMath.LineProjectionline(lineGirder.Pt1, lineGirder.pt2, linetemp.Pt1, linetemp.pt2, 1) OrElse CADComponentMath.IsLineOverLine(lineGirder.Pt1, lineGirder.pt2, linetemp.Pt1, linetemp.pt2) Then
                         llist0.Add(list(ii))
                         GetMaxLenPT(lineGirder, linetemp)
                         list.RemoveAt(ii)
@@ -47,7 +47,7 @@ Partial Public Class ComGirderChangeClass
                 While ii < templist.Count
                     Dim lineTemp1 As GirderLineShape = templist(ii)
 
-                    If CADComponentMath.LineProjectionline(lineGirder.Pt1, lineGirder.pt2, lineTemp1.Pt1, lineTemp1.pt2, 1) = True OrElse CADComponentMath.IsLineOverLine(lineGirder.Pt1, lineGirder.pt2, lineTemp1.Pt1, lineTemp1.pt2) Then
+                    If CADComponentMath.LineProjectionline(lineGirder.Pt1, lineGirder.pt2, lineTemp1.Pt1, lineTemp1.pt2, 1) OrElse CADComponentMath.IsLineOverLine(lineGirder.Pt1, lineGirder.pt2, lineTemp1.Pt1, lineTemp1.pt2) Then
 
                         llist1.Add(templist(ii))
                         GetMaxLenPT(lineGirder, lineTemp1)

@@ -277,7 +277,7 @@ Partial Public Class GJPoleChange
                                     End If
                                     For Each posSteelText In poleDataGroup.ColumnDetailsData.ColumnDetailsRebarGraphy.ZXSteelGraphys
                                         Dim pointPosRebarText As PointDouble = ComponentMath.GetOriginPtByMbr(posSteelText.obj.DblMbr)
-                                        If OverlayClass.IsPointInGraphy(UnionGraphy, pointPosRebarText) = True Then
+                                        If OverlayClass.IsPointInGraphy(UnionGraphy, pointPosRebarText) Then
                                             isInPoint = True
                                             Exit For
                                         End If

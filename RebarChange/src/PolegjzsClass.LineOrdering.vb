@@ -15,7 +15,7 @@ Partial Public Class PolegjzsClass
         If RebarCommClass.regexSize.IsMatch(pName) Then pName = RebarCommClass.regexSize.Replace(pName, "").Trim()
         If RebarCommClass.regexSize.IsMatch(mName) Then mName = RebarCommClass.regexSize.Replace(mName, "").Trim()
         ' An empty pName only matches an empty mName.
-        If (String.IsNullOrEmpty(pName) = False AndAlso pName.Contains(mName) = False) OrElse (String.IsNullOrEmpty(mName) = False AndAlso String.IsNullOrEmpty(pName) = True) Then
+        If (String.IsNullOrEmpty(pName) = False AndAlso pName.Contains(mName) = False) OrElse (String.IsNullOrEmpty(mName) = False AndAlso String.IsNullOrEmpty(pName)) Then
             Return False
         ElseIf pName.Contains(mName) = False Then
             Return False
@@ -294,7 +294,7 @@ Partial Public Class PolegjzsClass
         Dim extendpt As PointDouble = ComponentMath.GetExtendPt(cjpt1, angle1, 1000)
         Dim ptt As PointDouble = cjpt1
         Dim linept As PointDouble = ComponentMath.GetTowLineIntersecPt(pt1, pt2, extendpt, ptt)
-        If ComponentMath.IsBreakLine(pt1, pt2, linept) = True Then
+        If ComponentMath.IsBreakLine(pt1, pt2, linept) Then
             '防止割角方向交换
             angle1 = lineAng - 45
             angle2 = lineAng - 135
@@ -343,7 +343,7 @@ Partial Public Class PolegjzsClass
         Dim extendpt As PointDouble = ComponentMath.GetExtendPt(cjpt2, angle1, 1000)
         Dim ptt As PointDouble = cjpt2
         Dim linept As PointDouble = ComponentMath.GetTowLineIntersecPt(pt1, pt2, extendpt, ptt)
-        If ComponentMath.IsBreakLine(pt1, pt2, linept) = True Then
+        If ComponentMath.IsBreakLine(pt1, pt2, linept) Then
             '防止割角方向交换
             angle1 = lineAng - 45
             angle2 = lineAng - 135
@@ -394,7 +394,7 @@ Partial Public Class PolegjzsClass
                 pt1 = New PointDouble
                 pt2 = New PointDouble
                 lineobj.GetBegEndPoint(pt1, pt2)
-                If ComponentMath.IsSamePoint(pt1, pt2) = True Then
+                If ComponentMath.IsSamePoint(pt1, pt2) Then
                     Continue For
                 End If
             End If
@@ -435,7 +435,7 @@ Partial Public Class PolegjzsClass
                 pt1 = New PointDouble
                 pt2 = New PointDouble
                 lineobj.GetBegEndPoint(pt1, pt2)
-                If ComponentMath.IsSamePoint(pt1, pt2) = True Then
+                If ComponentMath.IsSamePoint(pt1, pt2) Then
                     Continue For
                 End If
             End If
@@ -491,7 +491,7 @@ Partial Public Class PolegjzsClass
                 angle = 400
             End If
             Dim bjcol As Collection = Nothing
-            If tmpCol.Contains(CStr(angle)) = True Then
+            If tmpCol.Contains(CStr(angle)) Then
                 bjcol = tmpCol(CStr(angle))
             Else
                 If Not orderfidarray Is Nothing Then
@@ -555,7 +555,7 @@ Partial Public Class PolegjzsClass
                         Dim pt1, pt2 As PointDouble
                         pt1 = pts(k).pt1
                         pt2 = pts(k).pt2
-                        If ComponentMath.IsOnLine(begpt, pt1, pt2) = True AndAlso ComponentMath.IsOnLine(endpt, pt1, pt2) = True Then
+                        If ComponentMath.IsOnLine(begpt, pt1, pt2) AndAlso ComponentMath.IsOnLine(endpt, pt1, pt2) Then
                             Dim tmpCol As Collection = sameLineColtmp(k.ToString)
                             tmpCol.Add(lineFidObj, Nothing, Nothing, Nothing)
                             Exit While

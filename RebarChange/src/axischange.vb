@@ -262,7 +262,7 @@ Public Class Axischange
             mzfSign = zfsigncol(i)
             ' A sign with no text or an empty string moves to deleteZfsignCol. i advances only
             ' when the sign is kept, since a removal shifts the next sign into slot i.
-            If IsDBNull(mzfSign.zftext) = True Then
+            If IsDBNull(mzfSign.zftext) Then
                 deleteZfsignCol.Add(mzfSign)
                 zfsigncol.Remove(i)
             Else
@@ -1018,7 +1018,7 @@ Public Class Axischange
                     Continue For
                 End If
                 linelist = New List(Of line)
-                If GetZfSign(zfsignList, mline, linelist) = True Then
+                If GetZfSign(zfsignList, mline, linelist) Then
                     ' GetZfSign takes the line ByRef and may add labels to it, so the result is
                     ' written back to its slot.
                     lines(k) = mline
@@ -1070,7 +1070,7 @@ Public Class Axischange
             End If
 
             linelist = New List(Of line)
-            If GetZfSign(zfsignList, mline, linelist) = True Then
+            If GetZfSign(zfsignList, mline, linelist) Then
                 noGroupLeList(j) = mline
 
             Else
@@ -1174,7 +1174,7 @@ Public Class Axischange
             ' Signs whose leader lies on the axis line itself stay in the list for pairing. Other
             ' signs attach to the axis; once one is attached, only signs with the same text join
             ' it.
-            If ComponentMath.IsLineOnLine(le.linept0, le.linept1, linept0, linept1) = True Then
+            If ComponentMath.IsLineOnLine(le.linept0, le.linept1, linept0, linept1) Then
                 i += 1
                 Continue While
             End If
@@ -1247,7 +1247,7 @@ Public Class Axischange
             ' A sign is taken when its circle passes within 100 of either end of the line. It is
             ' removed from the shared collection so no other line takes it. A line keeps at most
             ' two labels.
-            If ComponentMath.IsOnArc(le.linept0, mzfsign.origpt, mzfsign.r, 0, 360, wuchalen) = True Then
+            If ComponentMath.IsOnArc(le.linept0, mzfsign.origpt, mzfsign.r, 0, 360, wuchalen) Then
                 If le.zfsign Is Nothing Then
                     ReDim le.zfsign(0)
                 Else
@@ -1257,7 +1257,7 @@ Public Class Axischange
                 le.zfsign(le.zfsign.Length - 1) = mzfsign
                 nozfLineCol.Remove(i)
                 If le.zfsign.Length = 2 Then Exit While
-            ElseIf ComponentMath.IsOnArc(le.linept1, mzfsign.origpt, mzfsign.r, 0, 360, wuchalen) = True Then
+            ElseIf ComponentMath.IsOnArc(le.linept1, mzfsign.origpt, mzfsign.r, 0, 360, wuchalen) Then
                 If le.zfsign Is Nothing Then
                     ReDim le.zfsign(0)
                 Else
