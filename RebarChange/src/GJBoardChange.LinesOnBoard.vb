@@ -323,8 +323,8 @@ Partial Public Class GJBoardChange
                         End If
                     End If
                     ' Points on the edge line (result 0) add to neither side.
-                    Dim leftRightDic As Integer = GetDirection(LeftPt, RightPt, pt2)
-                    If leftRightDic = 1 Then
+                    Dim leftRightDir As Integer = GetDirection(LeftPt, RightPt, pt2)
+                    If leftRightDir = 1 Then
                         Dim PtDis As Double = CalcDistance(pt2, pt1)
                         ' Zero-length hits are ignored and each side only ever shrinks, so
                         ' bzfwLen1 and bzfwLen2 must start at an upper bound.
@@ -332,7 +332,7 @@ Partial Public Class GJBoardChange
                             a.bzfwLen1 = PtDis
                         End If
                     End If
-                    If leftRightDic = -1 Then
+                    If leftRightDir = -1 Then
                         Dim PtDis As Double = CalcDistance(pt2, pt1)
                         If PtDis > 0.01 AndAlso PtDis < a.bzfwLen2 Then
                             a.bzfwLen2 = PtDis

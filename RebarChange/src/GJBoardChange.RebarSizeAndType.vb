@@ -61,8 +61,8 @@ Partial Public Class GJBoardChange
 
                     Else
                         Dim lstGraphicsBlock As New List(Of GraphicsBlock)
-                        For Each tmpBoardList As BoardProfle In info.BoardList
-                            lstGraphicsBlock.Add(tmpBoardList.Profle)
+                        For Each tmpBoard As BoardProfle In info.BoardList
+                            lstGraphicsBlock.Add(tmpBoard.Profle)
                         Next
                         Dim graghBlocks2() As GraphicsBlock = Nothing
                         GetFragment(info.boardLine, lstGraphicsBlock, graghBlocks2)

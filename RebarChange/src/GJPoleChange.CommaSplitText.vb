@@ -138,7 +138,7 @@ Partial Public Class GJPoleChange
         Dim kernelHoopingObjDic As Dictionary(Of SplitTypeEnum, List(Of GraphyTableClass)) = TextProcessMode(kernelHoopingObjs, 3)
         Dim ColumnDZXSteelObjDic As Dictionary(Of SplitTypeEnum, List(Of GraphyTableClass)) = TextProcessMode(PoleDataGroup.ColumnDetailsData.ColumnDetailsPosText.ZXSteelTexts, 2)
         Dim ColumnHoopingObjDic As Dictionary(Of SplitTypeEnum, List(Of GraphyTableClass)) = TextProcessMode(PoleDataGroup.ColumnDetailsData.ColumnDetailsPosText.HoopingTexts, 3)
-        Dim ColumnConcentTextObjDic As New List(Of Dictionary(Of SplitTypeEnum, ColumnDetailsConcentTextClass))
+        Dim ColumnConcentTextObjDicList As New List(Of Dictionary(Of SplitTypeEnum, ColumnDetailsConcentTextClass))
         For Each Conobj In PoleConcentTextList
             Dim curConcentTextObjDic As New Dictionary(Of SplitTypeEnum, ColumnDetailsConcentTextClass)
             Dim CurColumnDetailsConcentText As New ColumnDetailsConcentTextClass
@@ -200,7 +200,7 @@ Partial Public Class GJPoleChange
                 curConcentTextObjDic(key).GraphyList = Conobj.GraphyList
             Next
             ' One dictionary per concentrated text, in the order of PoleConcentTextList.
-            ColumnConcentTextObjDic.Add(curConcentTextObjDic)
+            ColumnConcentTextObjDicList.Add(curConcentTextObjDic)
         Next
         For Each obj1 In textNameObjDic.Values
             For i = 0 To obj1.Count - 1
@@ -212,7 +212,7 @@ Partial Public Class GJPoleChange
                 newPoleDataGroup.ColumnDetailsData.ColumnDetailsRebarGraphy = PoleDataGroup.ColumnDetailsData.ColumnDetailsRebarGraphy
                 newPoleDataGroup.ColumnDetailsData.ColumnDetailsPosText.NameTexts.Add(obj)
                 newPoleDataGroup.ColumnDetailsData.ColumnDetailsPosText.SizeTexts = PoleDataGroup.ColumnDetailsData.ColumnDetailsPosText.SizeTexts
-                For Each curConcentTextObjDic In ColumnConcentTextObjDic
+                For Each curConcentTextObjDic In ColumnConcentTextObjDicList
                     ' Entries are picked by position only when the count matches the names, so
                     ' entry order must follow name order. Name 0 takes the NonSeparatorSplit
                     ' entry. A later name whose position holds NonSeparatorSplit takes the entry

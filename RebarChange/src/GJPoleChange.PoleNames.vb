@@ -303,9 +303,9 @@ Partial Public Class GJPoleChange
                             Dim tempName = CType(nameTextTable.obj, TextObjectBlock).TextStr
                             Dim minPoleIndex As Integer = -1
                             For ni = nameBzList.Count - 1 To 0 Step -1
-                                Dim poleNameList As TextObjectBlock = nameBzList(ni)
-                                Dim poleNameGraph As UnionBlock = CADCommTextClass.GetGraphyByText(poleNameList)
-                                If Not IsSameName(poleNameList.TextStr, tempName) AndAlso Not IsSameName(poleNameList.TextStr, compareName) Then Continue For
+                                Dim nameBz As TextObjectBlock = nameBzList(ni)
+                                Dim poleNameGraph As UnionBlock = CADCommTextClass.GetGraphyByText(nameBz)
+                                If Not IsSameName(nameBz.TextStr, tempName) AndAlso Not IsSameName(nameBz.TextStr, compareName) Then Continue For
                                 Dim distance As Double = CADCommGraphyClass.GraphyToGraphyMinDistance(polyObj, poleNameGraph)
                                 If distance > 5500 OrElse distance > minDistance Then Continue For
                                 minDistance = distance
