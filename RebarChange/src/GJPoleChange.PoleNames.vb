@@ -246,15 +246,15 @@ Partial Public Class GJPoleChange
                     Dim tempNameType = RebarCommClass.GetnameType(tempText.TextStr)
                     Dim tempGraphyTable = RebarCommClass.AddGraphyTable(tempText)
                     tempGraphyTable.type = DataTypeEnum.ConcentrateInformation
-                    If tempNameType = 5 Then
+                    If tempNameType = NameTypeEnum.截面尺寸 Then
                         tempColumnDetailsConcentTextClass.ColumnDetailsText.SizeTexts.Add(tempGraphyTable)
-                    ElseIf tempNameType = 2 Then
+                    ElseIf tempNameType = NameTypeEnum.內部筋 Then
                         tempColumnDetailsConcentTextClass.ColumnDetailsText.ZXSteelTexts.Add(tempGraphyTable)
-                    ElseIf tempNameType = 3 Then
+                    ElseIf tempNameType = NameTypeEnum.核筋 Then
                         tempColumnDetailsConcentTextClass.ColumnDetailsText.HoopingTexts.Add(tempGraphyTable)
-                    ElseIf tempNameType = 4 Then
+                    ElseIf tempNameType = NameTypeEnum.標高 Then
                         tempColumnDetailsConcentTextClass.ColumnDetailsText.LevelTexts.Add(tempGraphyTable)
-                    ElseIf tempNameType = 1 Then
+                    ElseIf tempNameType = NameTypeEnum.桿名 Then
                         tempColumnDetailsConcentTextClass.ColumnDetailsText.NameTexts.Add(tempGraphyTable)
                     End If
                 Next
@@ -270,7 +270,7 @@ Partial Public Class GJPoleChange
             Dim tempGraphyGroup As UnionGraphyClass.GraphicsGroupClass = NameGroupList(gi)
             For Each txt In tempGraphyGroup.TextList
                 Dim nameType = RebarCommClass.GetnameType(txt.TextStr)
-                If nameType = 1 Then
+                If nameType = NameTypeEnum.桿名 Then
                     nameBzList.Add(txt)
                 Else
                     bzTextList.Add(txt)

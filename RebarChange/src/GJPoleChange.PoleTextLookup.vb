@@ -154,13 +154,13 @@ Partial Public Class GJPoleChange
                         bzTextList.RemoveAt(index)
                         Dim columnDetailTextObj As ColumnDetailsTextClass = PoleDataGroupObj.ColumnDetailsData.ColumnDetailsPosText
                         Dim textType As Integer = RebarCommClass.GetnameType(textObj.TextStr)
-                        If textType = 5 Then
+                        If textType = NameTypeEnum.截面尺寸 Then
                             columnDetailTextObj.SizeTexts.Add(RebarCommClass.AddGraphyTable(textObj))
-                        ElseIf textType = 2 Then
+                        ElseIf textType = NameTypeEnum.內部筋 Then
                             columnDetailTextObj.ZXSteelTexts.Add(RebarCommClass.AddGraphyTable(textObj))
-                        ElseIf textType = 3 Then
+                        ElseIf textType = NameTypeEnum.核筋 Then
                             columnDetailTextObj.HoopingTexts.Add(RebarCommClass.AddGraphyTable(textObj))
-                        ElseIf textType = 4 Then
+                        ElseIf textType = NameTypeEnum.標高 Then
                             columnDetailTextObj.LevelTexts.Add(RebarCommClass.AddGraphyTable(textObj))
                         Else
                             ' Texts of any other type, including names, are not stored on the
@@ -185,7 +185,7 @@ Partial Public Class GJPoleChange
             Dim graphicsGroup As GraphicsGroupClass = graphicsGroupList(i)
             ' Groups that carry a longitudinal bar text (type 2) are not attached to details.
             ' Their texts go back to the loose text list below.
-            Dim textobjs = From textobj In graphicsGroup.TextList Where RebarCommClass.GetnameType(textobj.TextStr) = 2
+            Dim textobjs = From textobj In graphicsGroup.TextList Where RebarCommClass.GetnameType(textobj.TextStr) = NameTypeEnum.內部筋
             If textobjs IsNot Nothing AndAlso textobjs.Count > 0 Then
                 Continue For
             End If
@@ -205,15 +205,15 @@ Partial Public Class GJPoleChange
                     For k As Integer = graphicsGroup.TextList.Count - 1 To 0 Step -1
                         Dim tableTextObj As TextObjectBlock = graphicsGroup.TextList(k)
                         Dim textType As Integer = RebarCommClass.GetnameType(tableTextObj.TextStr)
-                        If textType = 5 Then
+                        If textType = NameTypeEnum.截面尺寸 Then
                             ColumnDetailsConcentTextObj.ColumnDetailsText.SizeTexts.Add(RebarCommClass.AddGraphyTable(tableTextObj))
-                        ElseIf textType = 2 Then
+                        ElseIf textType = NameTypeEnum.內部筋 Then
                             ColumnDetailsConcentTextObj.ColumnDetailsText.ZXSteelTexts.Add(RebarCommClass.AddGraphyTable(tableTextObj))
-                        ElseIf textType = 3 Then
+                        ElseIf textType = NameTypeEnum.核筋 Then
                             ColumnDetailsConcentTextObj.ColumnDetailsText.HoopingTexts.Add(RebarCommClass.AddGraphyTable(tableTextObj))
-                        ElseIf textType = 4 Then
+                        ElseIf textType = NameTypeEnum.標高 Then
                             ColumnDetailsConcentTextObj.ColumnDetailsText.LevelTexts.Add(RebarCommClass.AddGraphyTable(tableTextObj))
-                        ElseIf textType = 1 Then
+                        ElseIf textType = NameTypeEnum.桿名 Then
                             ColumnDetailsConcentTextObj.ColumnDetailsText.NameTexts.Add(RebarCommClass.AddGraphyTable(tableTextObj))
                         End If
                     Next
@@ -248,7 +248,7 @@ Partial Public Class GJPoleChange
                 For j = bzTextList.Count - 1 To 0 Step -1
                     Dim tableTextObj As TextObjectBlock = bzTextList(j)
                     Dim textType As Integer = RebarCommClass.GetnameType(tableTextObj.TextStr)
-                    If Not textType = 3 Then
+                    If Not textType = NameTypeEnum.核筋 Then
                         Continue For
                     End If
                     Dim graphy1 As UnionBlock = CADCommTextClass.GetGraphyByText(tableTextObj)

@@ -174,7 +174,7 @@ Partial Public Class GJPoleChange
             Dim graphyGroup = resultgraphyGroupList(i)
             ' Assumes every group has at least one text. Only name type 3 is handled further.
             Dim nameType = RebarCommClass.GetnameType(graphyGroup.TextList(0).TextStr)
-            If nameType <> 3 Then Continue For
+            If nameType <> NameTypeEnum.核筋 Then Continue For
             '暂时只处理箍筋
             Dim closeGraphyList = New List(Of GraphicsBlock)
             ' Fewer than 4 pieces cannot close a stirrup outline.
