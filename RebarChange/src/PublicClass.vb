@@ -235,9 +235,9 @@ Public Class OrderClass
         Dim temp As PublicClass.GirderLineShape
         For i As Integer = 0 To linelist.Count - 2
             ' The list is typed, so this only skips Nothing entries.
-            If TryCast(linelist(i), PublicClass.GirderLineShape) Is Nothing Then Continue For
+            If linelist(i) Is Nothing Then Continue For
             For j As Integer = i + 1 To linelist.Count - 1
-                If TryCast(linelist(j), PublicClass.GirderLineShape) Is Nothing Then Continue For
+                If linelist(j) Is Nothing Then Continue For
 
                 If ComporGirderline(linelist(i), linelist(j)) = False Then
                     temp = linelist(i)
@@ -259,7 +259,7 @@ Public Class OrderClass
         For i As Integer = 0 To linelist.Count - 2
             For j As Integer = i + 1 To linelist.Count - 1
 
-                If ComporGirderline(CType(linelist(i), GraphicsBlock), CType(linelist(j), GraphicsBlock)) = False Then
+                If ComporGirderline(linelist(i), linelist(j)) = False Then
                     temp = linelist(i)
                     linelist(i) = linelist(j)
                     linelist(j) = temp
