@@ -73,11 +73,11 @@ Public Class DrawingOverlayFrm
     ''' </summary>
     Private Sub RefreshTreeListAimFloor(ByVal isNeedChecked As Boolean)
         Dim listTreeNodeState = New List(Of KeyValuePair(Of Long, Boolean))
-        For Each commandTreeNode As DevExpress.XtraTreeList.Nodes.TreeListNode In TreeList.Nodes
-            listTreeNodeState.Add(New KeyValuePair(Of Long, Boolean)(commandTreeNode.Id, commandTreeNode.Checked))
+        For Each headerNode As DevExpress.XtraTreeList.Nodes.TreeListNode In TreeList.Nodes
+            listTreeNodeState.Add(New KeyValuePair(Of Long, Boolean)(headerNode.Id, headerNode.Checked))
 
-            For Each groupTreeNode As DevExpress.XtraTreeList.Nodes.TreeListNode In commandTreeNode.Nodes
-                listTreeNodeState.Add(New KeyValuePair(Of Long, Boolean)(groupTreeNode.Id, groupTreeNode.Checked))
+            For Each regionNode As DevExpress.XtraTreeList.Nodes.TreeListNode In headerNode.Nodes
+                listTreeNodeState.Add(New KeyValuePair(Of Long, Boolean)(regionNode.Id, regionNode.Checked))
             Next
         Next
 
@@ -87,17 +87,17 @@ Public Class DrawingOverlayFrm
         If isNeedChecked = True Then
             TreeList.CheckAll()
         Else
-            For Each commandTreeNode As DevExpress.XtraTreeList.Nodes.TreeListNode In TreeList.Nodes
+            For Each headerNode As DevExpress.XtraTreeList.Nodes.TreeListNode In TreeList.Nodes
                 For Each keyValue As KeyValuePair(Of Long, Boolean) In listTreeNodeState
-                    If commandTreeNode.Id = keyValue.Key Then
-                        commandTreeNode.Checked = keyValue.Value
+                    If headerNode.Id = keyValue.Key Then
+                        headerNode.Checked = keyValue.Value
                         Exit For
                     End If
                 Next
-                For Each groupTreeNode As DevExpress.XtraTreeList.Nodes.TreeListNode In commandTreeNode.Nodes
+                For Each regionNode As DevExpress.XtraTreeList.Nodes.TreeListNode In headerNode.Nodes
                     For Each keyValue As KeyValuePair(Of Long, Boolean) In listTreeNodeState
-                        If groupTreeNode.Id = keyValue.Key Then
-                            groupTreeNode.Checked = keyValue.Value
+                        If regionNode.Id = keyValue.Key Then
+                            regionNode.Checked = keyValue.Value
                             Exit For
                         End If
                     Next
@@ -113,14 +113,14 @@ Public Class DrawingOverlayFrm
     ''' left out of every list and every count.
     ''' </summary>
     Private Function GetListDrawingOverlayData() As List(Of DrawingOverlayData)
-        Dim listDrawingOverlayData_7_B As New List(Of DrawingOverlayData)
-        Dim listDrawingOverlayData_7_L As New List(Of DrawingOverlayData)
-        Dim listDrawingOverlayData_7_Z As New List(Of DrawingOverlayData)
-        Dim listDrawingOverlayData_7_S As New List(Of DrawingOverlayData)
-        Dim listDrawingOverlayData_7_A As New List(Of DrawingOverlayData)
-        Dim listDrawingOverlayData_7_M As New List(Of DrawingOverlayData)
-        Dim listDrawingOverlayData_7_D As New List(Of DrawingOverlayData)
-        Dim listDrawingOverlayData_7_P As New List(Of DrawingOverlayData)
+        Dim beamRows As New List(Of DrawingOverlayData)
+        Dim dwgRows As New List(Of DrawingOverlayData)
+        Dim wallRows As New List(Of DrawingOverlayData)
+        Dim columnRows As New List(Of DrawingOverlayData)
+        Dim modifiedRows As New List(Of DrawingOverlayData)
+        Dim sectionRows As New List(Of DrawingOverlayData)
+        Dim screenshotRows As New List(Of DrawingOverlayData)
+        Dim planRows As New List(Of DrawingOverlayData)
 
         Dim regionLayerManager As New LayerManager(mDrawingOverlayCadControl.DrawingOverlayCadObj)
         If regionLayerManager IsNot Nothing AndAlso regionLayerManager.DrawingRegionDic.Count > 0 Then
@@ -129,66 +129,66 @@ Public Class DrawingOverlayFrm
                     Continue For
                 End If
                 If kvp.Value.Types.Contains("梁") Then
-                    listDrawingOverlayData_7_B.Add(New DrawingOverlayData(-2, kvp.Value))
+                    beamRows.Add(New DrawingOverlayData(-2, kvp.Value))
                 End If
                 If kvp.Value.Types.Contains("柱") Then
-                    listDrawingOverlayData_7_S.Add(New DrawingOverlayData(-3, kvp.Value))
+                    columnRows.Add(New DrawingOverlayData(-3, kvp.Value))
                 End If
                 If kvp.Value.Types.Contains("墙") Then
-                    listDrawingOverlayData_7_Z.Add(New DrawingOverlayData(-4, kvp.Value))
+                    wallRows.Add(New DrawingOverlayData(-4, kvp.Value))
                 End If
                 If kvp.Value.Types.Contains("渲染") OrElse kvp.Value.Types.Contains("DWG") Then
-                    listDrawingOverlayData_7_L.Add(New DrawingOverlayData(-5, kvp.Value))
+                    dwgRows.Add(New DrawingOverlayData(-5, kvp.Value))
                 End If
                 If kvp.Value.Types.Contains("Modified") Then
-                    listDrawingOverlayData_7_A.Add(New DrawingOverlayData(-6, kvp.Value))
+                    modifiedRows.Add(New DrawingOverlayData(-6, kvp.Value))
                 End If
                 If kvp.Value.Types.Contains("截面") Then
-                    listDrawingOverlayData_7_M.Add(New DrawingOverlayData(-7, kvp.Value))
+                    sectionRows.Add(New DrawingOverlayData(-7, kvp.Value))
                 End If
                 If kvp.Value.Types.Contains("截图") Then
-                    listDrawingOverlayData_7_D.Add(New DrawingOverlayData(-8, kvp.Value))
+                    screenshotRows.Add(New DrawingOverlayData(-8, kvp.Value))
                 End If
                 If kvp.Value.Types.Contains("図面") Then
-                    listDrawingOverlayData_7_P.Add(New DrawingOverlayData(-9, kvp.Value))
+                    planRows.Add(New DrawingOverlayData(-9, kvp.Value))
                 End If
             Next
         End If
 
         ' Each category is sorted on its own before concatenation. The AddRange order below sets
         ' the order in which the categories' rows are bound.
-        Dim comparer As New Test
-        listDrawingOverlayData_7_B.Sort(comparer)
-        listDrawingOverlayData_7_S.Sort(comparer)
-        listDrawingOverlayData_7_Z.Sort(comparer)
-        listDrawingOverlayData_7_L.Sort(comparer)
-        listDrawingOverlayData_7_A.Sort(comparer)
-        listDrawingOverlayData_7_M.Sort(comparer)
-        listDrawingOverlayData_7_D.Sort(comparer)
-        listDrawingOverlayData_7_P.Sort(comparer)
-        Dim listDrawingOverlayData_7 As New List(Of DrawingOverlayData)
-        listDrawingOverlayData_7.AddRange(listDrawingOverlayData_7_B)
-        listDrawingOverlayData_7.AddRange(listDrawingOverlayData_7_S)
-        listDrawingOverlayData_7.AddRange(listDrawingOverlayData_7_Z)
-        listDrawingOverlayData_7.AddRange(listDrawingOverlayData_7_L)
-        listDrawingOverlayData_7.AddRange(listDrawingOverlayData_7_A)
-        listDrawingOverlayData_7.AddRange(listDrawingOverlayData_7_M)
-        listDrawingOverlayData_7.AddRange(listDrawingOverlayData_7_D)
-        listDrawingOverlayData_7.AddRange(listDrawingOverlayData_7_P)
+        Dim comparer As New MinFloorComparer
+        beamRows.Sort(comparer)
+        columnRows.Sort(comparer)
+        wallRows.Sort(comparer)
+        dwgRows.Sort(comparer)
+        modifiedRows.Sort(comparer)
+        sectionRows.Sort(comparer)
+        screenshotRows.Sort(comparer)
+        planRows.Sort(comparer)
+        Dim rows As New List(Of DrawingOverlayData)
+        rows.AddRange(beamRows)
+        rows.AddRange(columnRows)
+        rows.AddRange(wallRows)
+        rows.AddRange(dwgRows)
+        rows.AddRange(modifiedRows)
+        rows.AddRange(sectionRows)
+        rows.AddRange(screenshotRows)
+        rows.AddRange(planRows)
         ' Header rows carry the count of their category, e.g. 3 regions give "…3个图纸区域". They hold
         ' no region, which TreeList_NodeChanged relies on.
-        listDrawingOverlayData_7.Add(New DrawingOverlayData(-2, -1, "梁" & listDrawingOverlayData_7_B.Count & "个图纸区域"))
-        listDrawingOverlayData_7.Add(New DrawingOverlayData(-3, -1, "柱" & listDrawingOverlayData_7_S.Count & "个图纸区域"))
-        listDrawingOverlayData_7.Add(New DrawingOverlayData(-4, -1, "墙" & listDrawingOverlayData_7_Z.Count & "个图纸区域"))
-        listDrawingOverlayData_7.Add(New DrawingOverlayData(-5, -1, "DWG" & listDrawingOverlayData_7_L.Count & "个图纸区域"))
-        listDrawingOverlayData_7.Add(New DrawingOverlayData(-6, -1, "渲染" & listDrawingOverlayData_7_A.Count & "个图纸区域"))
-        listDrawingOverlayData_7.Add(New DrawingOverlayData(-7, -1, "截面" & listDrawingOverlayData_7_M.Count & "个图纸区域"))
-        listDrawingOverlayData_7.Add(New DrawingOverlayData(-8, -1, "截图" & listDrawingOverlayData_7_D.Count & "个图纸区域"))
-        listDrawingOverlayData_7.Add(New DrawingOverlayData(-9, -1, "図面" & listDrawingOverlayData_7_P.Count & "个图纸区域"))
-        Return listDrawingOverlayData_7
+        rows.Add(New DrawingOverlayData(-2, -1, "梁" & beamRows.Count & "个图纸区域"))
+        rows.Add(New DrawingOverlayData(-3, -1, "柱" & columnRows.Count & "个图纸区域"))
+        rows.Add(New DrawingOverlayData(-4, -1, "墙" & wallRows.Count & "个图纸区域"))
+        rows.Add(New DrawingOverlayData(-5, -1, "DWG" & dwgRows.Count & "个图纸区域"))
+        rows.Add(New DrawingOverlayData(-6, -1, "渲染" & modifiedRows.Count & "个图纸区域"))
+        rows.Add(New DrawingOverlayData(-7, -1, "截面" & sectionRows.Count & "个图纸区域"))
+        rows.Add(New DrawingOverlayData(-8, -1, "截图" & screenshotRows.Count & "个图纸区域"))
+        rows.Add(New DrawingOverlayData(-9, -1, "図面" & planRows.Count & "个图纸区域"))
+        Return rows
     End Function
 
-    Private Class Test
+    Private Class MinFloorComparer
         Implements IComparer(Of DrawingOverlayData)
 
         ''' <summary>
@@ -318,11 +318,11 @@ Public Class DrawingOverlayFrm
     Public Function GetListNeedDrawingRegion() As List(Of DrawingRegion)
         Dim isHasElementVisible As Boolean = False
         Dim listDrawingRegion As New List(Of DrawingRegion)
-        For Each commandTreeNode As DevExpress.XtraTreeList.Nodes.TreeListNode In TreeList.Nodes
-            For Each groupTreeNode As DevExpress.XtraTreeList.Nodes.TreeListNode In commandTreeNode.Nodes
+        For Each headerNode As DevExpress.XtraTreeList.Nodes.TreeListNode In TreeList.Nodes
+            For Each regionNode As DevExpress.XtraTreeList.Nodes.TreeListNode In headerNode.Nodes
                 isHasElementVisible = True
-                If groupTreeNode.Checked Then
-                    Dim overlayData As DrawingOverlayData = TreeList.GetDataRecordByNode(groupTreeNode)
+                If regionNode.Checked Then
+                    Dim overlayData As DrawingOverlayData = TreeList.GetDataRecordByNode(regionNode)
                     Dim isExist As Boolean = False
                     For Each existingRegion As DrawingRegion In listDrawingRegion
                         If existingRegion.Id = overlayData.mDrawingRegion.Id Then
@@ -390,27 +390,27 @@ Public Class DrawingOverlayFrm
     ''' on, on], which is indeterminate. A header with no children flips itself.
     ''' </summary>
     Private Sub BtnBackSelect_Click(sender As Object, e As EventArgs) Handles BtnBackSelect.Click
-        For Each commandTreeNode As DevExpress.XtraTreeList.Nodes.TreeListNode In TreeList.Nodes
-            If commandTreeNode.Nodes.Count > 0 Then
+        For Each headerNode As DevExpress.XtraTreeList.Nodes.TreeListNode In TreeList.Nodes
+            If headerNode.Nodes.Count > 0 Then
                 Dim isAllTrue As Boolean = True
                 Dim isAllFalse As Boolean = True
-                For Each groupTreeNode As DevExpress.XtraTreeList.Nodes.TreeListNode In commandTreeNode.Nodes
-                    groupTreeNode.Checked = Not groupTreeNode.Checked
-                    If Not groupTreeNode.Checked Then
+                For Each regionNode As DevExpress.XtraTreeList.Nodes.TreeListNode In headerNode.Nodes
+                    regionNode.Checked = Not regionNode.Checked
+                    If Not regionNode.Checked Then
                         isAllTrue = False
                     Else
                         isAllFalse = False
                     End If
                 Next
                 If isAllTrue Then
-                    commandTreeNode.Checked = True
+                    headerNode.Checked = True
                 ElseIf isAllFalse Then
-                    commandTreeNode.Checked = False
+                    headerNode.Checked = False
                 Else
-                    commandTreeNode.CheckState = CheckState.Indeterminate
+                    headerNode.CheckState = CheckState.Indeterminate
                 End If
             Else
-                commandTreeNode.Checked = Not commandTreeNode.Checked
+                headerNode.Checked = Not headerNode.Checked
             End If
         Next
     End Sub
