@@ -42,7 +42,7 @@ Partial Public Class frmFmMain
                     End If
                 Next
 
-                If isHave = False Then
+                If Not isHave Then
                     borderlistNew.Add(oldBorder)
                 End If
             Next
@@ -58,7 +58,7 @@ Partial Public Class frmFmMain
                 savepath = savepath + MxCad.MxFunLang.FmFuncLs(68) + m_App.UiM.ActivityDwgNode.GetCurrentDrawingName + MxCad.MxFunLang.FmFuncLs(41026)
                 ' If the target folder already exists, a new numbered folder is created next to it
                 ' and used instead, so earlier exports are not overwritten.
-                If Directory.Exists(savepath + MxCad.MxFunLang.FmFuncLs(68)) = False Then
+                If Not Directory.Exists(savepath + MxCad.MxFunLang.FmFuncLs(68)) Then
                     Directory.CreateDirectory(savepath)
                 Else
                     NewDirectory(1, savepath)
@@ -83,7 +83,7 @@ Partial Public Class frmFmMain
                     For Each compo In listCompoType
                         Dim savepath2 = savepath + compo + MxCad.MxFunLang.FmFuncLs(68)  '资源替换
 
-                        If Directory.Exists(savepath2) = False Then
+                        If Not Directory.Exists(savepath2) Then
                             Directory.CreateDirectory(savepath2)
                         End If
 
@@ -160,7 +160,7 @@ Partial Public Class frmFmMain
                                 ' the saved part.
                                 Dim isOk = MxGraphic.GraphicFilter.SavePartToDwg(m_App.DrawingCadObj, listEnti2, savepath3, pPointMin)
                                 ' Only frames that saved successfully are passed to destForm.
-                                If isOk = True Then
+                                If isOk Then
                                     Dim index = 0
                                     destForm.SetDwg(New Tuple(Of Double, Double, Double, Double, String)(pPointMin.x, pPointMin.y, pPointMax.x, pPointMax.y, savepath3))
                                 End If
@@ -212,7 +212,7 @@ Partial Public Class frmFmMain
             Dim ShowDialog = New FolderBrowserDialog
             Dim savepath = m_App.DbM.ProjectSrcPath
             Dim isCreate As Boolean = False
-            If Directory.Exists(savepath) = False Then
+            If Not Directory.Exists(savepath) Then
                 Directory.CreateDirectory(savepath)
                 isCreate = True
             End If
@@ -220,12 +220,12 @@ Partial Public Class frmFmMain
 
             If ShowDialog.ShowDialog() = DialogResult.OK Then
                 Dim path As String = ShowDialog.SelectedPath
-                If isCreate = True AndAlso path <> savepath AndAlso Directory.GetFileSystemEntries(savepath).Length = 0 Then
+                If isCreate AndAlso path <> savepath AndAlso Directory.GetFileSystemEntries(savepath).Length = 0 Then
                     Directory.Delete(savepath)
                 End If
                 Return path
             Else
-                If isCreate = True AndAlso Directory.GetFileSystemEntries(savepath).Length = 0 Then
+                If isCreate AndAlso Directory.GetFileSystemEntries(savepath).Length = 0 Then
                     Directory.Delete(savepath)
                 End If
                 Return Nothing
