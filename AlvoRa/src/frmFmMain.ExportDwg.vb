@@ -161,7 +161,6 @@ Partial Public Class frmFmMain
                                 Dim isOk = MxGraphic.GraphicFilter.SavePartToDwg(m_App.DrawingCadObj, listEnti2, savepath3, pPointMin)
                                 ' Only frames that saved successfully are passed to destForm.
                                 If isOk Then
-                                    Dim index = 0
                                     destForm.SetDwg(New Tuple(Of Double, Double, Double, Double, String)(pPointMin.x, pPointMin.y, pPointMax.x, pPointMax.y, savepath3))
                                 End If
 
