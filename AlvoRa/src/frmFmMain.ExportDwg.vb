@@ -208,17 +208,17 @@ Partial Public Class frmFmMain
         ''' </summary>
         Private Function GetShowDialogPath() As String
 
-            Dim ShowDialog = New FolderBrowserDialog
+            Dim dialog = New FolderBrowserDialog
             Dim savepath = m_App.DbM.ProjectSrcPath
             Dim isCreate As Boolean = False
             If Not Directory.Exists(savepath) Then
                 Directory.CreateDirectory(savepath)
                 isCreate = True
             End If
-            ShowDialog.SelectedPath = savepath
+            dialog.SelectedPath = savepath
 
-            If ShowDialog.ShowDialog() = DialogResult.OK Then
-                Dim path As String = ShowDialog.SelectedPath
+            If dialog.ShowDialog() = DialogResult.OK Then
+                Dim path As String = dialog.SelectedPath
                 If isCreate AndAlso path <> savepath AndAlso Directory.GetFileSystemEntries(savepath).Length = 0 Then
                     Directory.Delete(savepath)
                 End If

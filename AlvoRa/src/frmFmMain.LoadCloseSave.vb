@@ -326,14 +326,14 @@ Partial Public Class frmFmMain
 
     End Sub
 
-    Private Sub BtnEngineerSet_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BtnFloorSet.ItemClick
-        Dim frm As New OpenFileDialog()
-        frm.Title = DicKey("")
-        frm.Filter = DicKey("")
-        If frm.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            Dim fiPath = Path.GetDirectoryName(frm.FileName) & DicKey("")
+    Private Sub BtnFloorSet_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BtnFloorSet.ItemClick
+        Dim dialog As New OpenFileDialog()
+        dialog.Title = DicKey("")
+        dialog.Filter = DicKey("")
+        If dialog.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+            Dim fiPath = Path.GetDirectoryName(dialog.FileName) & DicKey("")
             Dim tPath = Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly.Location) & DicKey("")
-            Dim proName As String = Path.GetFileNameWithoutExtension(frm.FileName)
+            Dim proName As String = Path.GetFileNameWithoutExtension(dialog.FileName)
             LoadingProgress.SetDescription(DicKey(""))
             ' This replaces the whole application object with the chosen project.
             m_App = AIApplicationCreate.Create(tPath, fiPath, proName)
@@ -344,9 +344,9 @@ Partial Public Class frmFmMain
 
             Dim FloorList As New List(Of FloorLevel)
             m_App.DbM.FloorManager = New FloorManager(FloorList)
-            Dim m_cadObject As MXCadDrawClass.InitClass
-            m_cadObject = New MXCadDrawClass.InitClass()
-            m_cadObject.InitAiFm(tPath & DicKey(""))
+            Dim cadInit As MXCadDrawClass.InitClass
+            cadInit = New MXCadDrawClass.InitClass()
+            cadInit.InitAiFm(tPath & DicKey(""))
 
             m_FrmMain = Me
             ' The old user panel is disposed and a fresh one created before Load adds it to

@@ -17,24 +17,24 @@ Partial Public Class frmFmMain
             ' recorded on that form so the restore button can find them.
             Dim frmMain As frmFmMain = inObjs(0)
             m_App.DrawingCadObj.ClearCurrentSelect()
-            Dim set1 As MxDrawSelectionSet = New MxDrawSelectionSet
-            set1.Select(MCAD_McSelect.mcSelectionSetUserSelect, Nothing, Nothing, Nothing)
+            Dim selection As MxDrawSelectionSet = New MxDrawSelectionSet
+            selection.Select(MCAD_McSelect.mcSelectionSetUserSelect, Nothing, Nothing, Nothing)
             ' An empty selection hides nothing and skips the redraw.
-            If set1.Count = 0 Then Return
-            Dim setdl As MxDrawEntity
+            If selection.Count = 0 Then Return
+            Dim entity As MxDrawEntity
             Dim index As Integer
-            For index = 0 To set1.Count - 1
-                setdl = set1.Item(index)
+            For index = 0 To selection.Count - 1
+                entity = selection.Item(index)
                 ' Custom entities are neither hidden nor recorded, so a later restore never
                 ' touches them.
-                If TypeOf setdl Is MxDrawCustomEntity Then '不加入自定义实体
+                If TypeOf entity Is MxDrawCustomEntity Then '不加入自定义实体
                     Continue For
                 End If
                 ' A layer that is already recorded is skipped. Picking several entities on the
                 ' same layer stores it once, and restore turns it on once.
-                If frmMain.listLayer.Contains(setdl.Layer) Then Continue For
-                LayerOperate.SetLayerVisible(m_App.DrawingCadObj, setdl.Layer, False)
-                frmMain.listLayer.Add(setdl.Layer)
+                If frmMain.listLayer.Contains(entity.Layer) Then Continue For
+                LayerOperate.SetLayerVisible(m_App.DrawingCadObj, entity.Layer, False)
+                frmMain.listLayer.Add(entity.Layer)
             Next
             ' Refreshing once after the loop redraws the view a single time for the whole
             ' selection.
@@ -56,24 +56,24 @@ Partial Public Class frmFmMain
 
             Dim frmMain As frmFmMain = inObjs(0)
             m_App.DrawingCadObj.ClearCurrentSelect()
-            Dim set1 As MxDrawSelectionSet = New MxDrawSelectionSet
-            set1.Select(MCAD_McSelect.mcSelectionSetUserSelect, Nothing, Nothing, Nothing)
+            Dim selection As MxDrawSelectionSet = New MxDrawSelectionSet
+            selection.Select(MCAD_McSelect.mcSelectionSetUserSelect, Nothing, Nothing, Nothing)
             '判断所选是否有实体
-            If set1.Count = 0 Then Return
-            Dim setdl As MxDrawEntity
+            If selection.Count = 0 Then Return
+            Dim entity As MxDrawEntity
             Dim index As Integer
-            For index = 0 To set1.Count - 1
-                setdl = set1.Item(index)
-                If TypeOf setdl Is MxDrawCustomEntity Then '不加入自定义实体
+            For index = 0 To selection.Count - 1
+                entity = selection.Item(index)
+                If TypeOf entity Is MxDrawCustomEntity Then '不加入自定义实体
                     Continue For
                 End If
                 ' Entities already recorded are skipped, so each appears in listEntity at most
                 ' once.
-                If frmMain.listEntity.Contains(setdl) Then Continue For
+                If frmMain.listEntity.Contains(entity) Then Continue For
                 ' Only this entity's own visibility changes; its layer keeps its current
                 ' state.
-                setdl.Visible = False
-                frmMain.listEntity.Add(setdl)
+                entity.Visible = False
+                frmMain.listEntity.Add(entity)
             Next
             m_App.DrawingCadObj.Refresh()
         End Sub
@@ -188,11 +188,11 @@ Partial Public Class frmFmMain
         Try
             ' The document path is built from the folder of the running assembly, not the
             ' working directory.
-            Dim isf As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\"
-            isf += "通用文印.docx"
+            Dim docPath As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\"
+            docPath += "通用文印.docx"
             ' Process.Start opens the document with its associated application. A missing file
             ' or missing handler raises an exception, which is shown as a message box.
-            Process.Start(isf)
+            Process.Start(docPath)
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "提示")
         End Try
