@@ -24,24 +24,24 @@ Public Class InitClass
         ' Recreated on each call, so a second read replaces the list instead of appending to it.
         ' The list stays empty when no document is loaded.
         JZElem = New List(Of Integer)
-        Dim ist As New docConfigLib
+        Dim configLib As New docConfigLib
         ' The config file is read from the add-in assembly's folder, not from SysPath.
         Dim filename As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) + "\collabPbAndCons.pbcnf"
-        Dim doc2 As XmlDocument = ist.loadXml(filename)
-        If doc2 IsNot Nothing Then
-            Dim xmlnode = doc2.DocumentElement
+        Dim doc As XmlDocument = configLib.loadXml(filename)
+        If doc IsNot Nothing Then
+            Dim root = doc.DocumentElement
             ' Every child of the root must be an element, because a comment or text node fails the
             ' XmlElement cast.
-            For Each XElement As XmlElement In xmlnode.ChildNodes
-                Dim sajd As String = XElement.GetAttribute("CategoryName")
+            For Each element As XmlElement In root.ChildNodes
+                Dim categoryName As String = element.GetAttribute("CategoryName")
                 ' Enum.Parse throws on an unknown name or a missing attribute (GetAttribute then
                 ' gives an empty string), which stops the whole read. It also accepts numeric
                 ' strings.
-                Dim eam1 = CType([Enum].Parse(GetType(Autodesk.Revit.DB.BuiltInCategory), sajd), Autodesk.Revit.DB.BuiltInCategory)
+                Dim category = CType([Enum].Parse(GetType(Autodesk.Revit.DB.BuiltInCategory), categoryName), Autodesk.Revit.DB.BuiltInCategory)
                 ' A numeric string parses to any integer, so IsDefined drops values that are not
                 ' real BuiltInCategory members.
-                If [Enum].IsDefined(GetType(Autodesk.Revit.DB.BuiltInCategory), eam1) Then
-                    JZElem.Add(CType(eam1, Integer))
+                If [Enum].IsDefined(GetType(Autodesk.Revit.DB.BuiltInCategory), category) Then
+                    JZElem.Add(CType(category, Integer))
                 End If
             Next
         End If
@@ -49,16 +49,16 @@ Public Class InitClass
     Public Sub ReadTjOstXml()
         ' Same rules as ReadJzOstXml, filling TJElem from batchRefElement.pbcnf.
         TJElem = New List(Of Integer)
-        Dim ist As New docConfigLib
+        Dim configLib As New docConfigLib
         Dim filename As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) + "\batchRefElement.pbcnf"
-        Dim doc2 As XmlDocument = ist.loadXml(filename)
-        If doc2 IsNot Nothing Then
-            Dim xmlnode = doc2.DocumentElement
-            For Each XElement As XmlElement In xmlnode.ChildNodes
-                Dim sajd As String = XElement.GetAttribute("CategoryName")
-                Dim eam1 = CType([Enum].Parse(GetType(Autodesk.Revit.DB.BuiltInCategory), sajd), Autodesk.Revit.DB.BuiltInCategory)
-                If [Enum].IsDefined(GetType(Autodesk.Revit.DB.BuiltInCategory), eam1) Then
-                    TJElem.Add(CType(eam1, Integer))
+        Dim doc As XmlDocument = configLib.loadXml(filename)
+        If doc IsNot Nothing Then
+            Dim root = doc.DocumentElement
+            For Each element As XmlElement In root.ChildNodes
+                Dim categoryName As String = element.GetAttribute("CategoryName")
+                Dim category = CType([Enum].Parse(GetType(Autodesk.Revit.DB.BuiltInCategory), categoryName), Autodesk.Revit.DB.BuiltInCategory)
+                If [Enum].IsDefined(GetType(Autodesk.Revit.DB.BuiltInCategory), category) Then
+                    TJElem.Add(CType(category, Integer))
                 End If
             Next
         End If
