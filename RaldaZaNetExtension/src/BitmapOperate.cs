@@ -41,7 +41,7 @@ namespace RaldaZa.NetExtension
             }
             // This is the fraction of matching bits, so 240 equal of 256 gives 0.9375. Hashes
             // always have 256 characters, so the lengths match.
-            return (double)(hashCode1.Length - temp) / hashCode1.Length;
+            return (hashCode1.Length - temp) / hashCode1.Length;
         }
 
         [MethodImpl(MethodImplOptions.NoInlining)]
@@ -62,7 +62,7 @@ namespace RaldaZa.NetExtension
             }
             // Dividing by width squared equals the pixel count only while the grid is square;
             // 16x16 gives 256.
-            double aver = System.Convert.ToDouble(total / System.Math.Pow(width, 2.0));//计算出基准像素点,其实就是计算出来整张图片的灰度平均值
+            double aver = total / System.Math.Pow(width, 2.0);//计算出基准像素点,其实就是计算出来整张图片的灰度平均值
             StringBuilder sb = new StringBuilder();
             // A two-dimensional array enumerates with the last index fastest, so bit i*16+j holds
             // pixel (i, j).
