@@ -31,17 +31,17 @@ namespace RaldaZa.NetExtension
         {
             string hashCode1 = CalcAverageHash(bitmap1);
             string hashCode2 = CalcAverageHash(bitmap2);
-            double temp = 0;
+            double differentBits = 0;
             for (int i = 0; i < hashCode1.Length; i++)
             {
                 if (hashCode1[i] != hashCode2[i])
                 {
-                    temp++;
+                    differentBits++;
                 }
             }
             // This is the fraction of matching bits, so 240 equal of 256 gives 0.9375. Hashes
             // always have 256 characters, so the lengths match.
-            return (hashCode1.Length - temp) / hashCode1.Length;
+            return (hashCode1.Length - differentBits) / hashCode1.Length;
         }
 
         [MethodImpl(MethodImplOptions.NoInlining)]

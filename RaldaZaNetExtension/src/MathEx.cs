@@ -95,7 +95,7 @@ namespace RaldaZa.NetExtension
         /// Turns each operator type back into display text. Types that are not listed, such as
         /// None, have no entry here.
         /// </summary>
-        private static readonly Dictionary<LogicOperatorType, string> dicLogicOperator1 =
+        private static readonly Dictionary<LogicOperatorType, string> dicLogicOperatorText =
             new Dictionary<LogicOperatorType, string>()
             {
                 {LogicOperatorType.Equal, "=="},
@@ -112,7 +112,7 @@ namespace RaldaZa.NetExtension
         /// Lookup uses the default case-sensitive comparer, so only the spellings listed here
         /// match. For example, "LESS" finds nothing. Empty text maps to None.
         /// </summary>
-        private static readonly Dictionary<string, LogicOperatorType> dicLogicOperator2 =
+        private static readonly Dictionary<string, LogicOperatorType> dicLogicOperatorByText =
             new Dictionary<string, LogicOperatorType>()
             {
                 {"Equal", LogicOperatorType.Equal},
@@ -149,16 +149,16 @@ namespace RaldaZa.NetExtension
         {
             LogicOperatorType type = LogicOperatorType.None;
             // Unknown text gives None. Null text makes TryGetValue throw ArgumentNullException.
-            return dicLogicOperator2.TryGetValue(logicOperator, out type) ? type : LogicOperatorType.None;
+            return dicLogicOperatorByText.TryGetValue(logicOperator, out type) ? type : LogicOperatorType.None;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
         public static string GetLogicOperatorDisplayText(LogicOperatorType operatorType)
         {
             string text;
-            if (dicLogicOperator1.TryGetValue(operatorType, out text))
+            if (dicLogicOperatorText.TryGetValue(operatorType, out text))
                 return text;
-            // Types with no entry in dicLogicOperator1 get empty text.
+            // Types with no entry in dicLogicOperatorText get empty text.
             return "";
         }
 

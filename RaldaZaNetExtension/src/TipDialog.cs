@@ -286,12 +286,12 @@ namespace RaldaZa.NetExtension
             // A null class name matches any top-level window with this exact title, and only the
             // first match is returned. If the user already closed the box, no window is found and
             // nothing is posted.
-            IntPtr i = FindWindow(null, windowCaption);
-            if (i != IntPtr.Zero)
+            IntPtr window = FindWindow(null, windowCaption);
+            if (window != IntPtr.Zero)
             {
                 // PostMessage queues the message and returns at once. The box then closes as if
                 // dismissed, and the blocked Show call returns on this thread.
-                PostMessage(i, 0x0010, IntPtr.Zero, IntPtr.Zero);
+                PostMessage(window, 0x0010, IntPtr.Zero, IntPtr.Zero);
             }
         }
 

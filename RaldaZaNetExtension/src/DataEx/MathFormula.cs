@@ -41,14 +41,14 @@ namespace RaldaZa.NetExtension.DataEx
                     // Each symbol name is replaced by "1" and the result must evaluate. With
                     // symbols L and W, "L*W" is checked as "1*1". Names that contain one another
                     // are replaced in list order.
-                    string calCount = value;
+                    string trialFormula = value;
                     foreach (MathSymbol symbol in SymbolItem)
                     {
-                        calCount = calCount.Replace(symbol.Name, "1");
+                        trialFormula = trialFormula.Replace(symbol.Name, "1");
                     }
                     double dummy = 0d;
                     // Only evaluability is tested, and the computed value is discarded.
-                    if (StringOperate.CalcSimpleStrValue3(calCount, ref dummy))
+                    if (StringOperate.CalcSimpleStrValue3(trialFormula, ref dummy))
                     {
                         _formula = value;
                     }

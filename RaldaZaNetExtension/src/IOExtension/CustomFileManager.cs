@@ -248,9 +248,9 @@ namespace RaldaZa.NetExtension.IOExtension
                 }
 
                 //触发事件，请求输入密码
-                VerifyingPasswordEventArgs ecpt = new VerifyingPasswordEventArgs();
-                if (VerifingPassword != null) VerifingPassword(this, ecpt);
-                if (ecpt.Cancel)
+                VerifyingPasswordEventArgs verifyArgs = new VerifyingPasswordEventArgs();
+                if (VerifingPassword != null) VerifingPassword(this, verifyArgs);
+                if (verifyArgs.Cancel)
                 {
                     password.Clear();
                     foreach (Char passwordChar in oldPassword.ToCharArray())
@@ -259,7 +259,7 @@ namespace RaldaZa.NetExtension.IOExtension
                     }
                     return FileOperateResult.VerifyCancel;
                 }
-                if (ecpt.Password != fileHeader.Password)
+                if (verifyArgs.Password != fileHeader.Password)
                 {
                     password.Clear();
                     foreach (Char passwordChar in oldPassword.ToCharArray())

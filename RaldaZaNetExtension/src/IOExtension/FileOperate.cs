@@ -319,13 +319,13 @@ namespace RaldaZa.NetExtension.IOExtension {
         /// <param name="fileStream">文件流</param>
         /// <returns>是否为压缩文件</returns>
         public static bool IsZipFile(Stream fileStream) {
-            long pVol = fileStream.Position;
+            long savedPosition = fileStream.Position;
             fileStream.Position = 0;
             byte[] buff = new byte[10];
             fileStream.Read(buff, 0, 10);
 
             // 重置接文位置
-            fileStream.Position = pVol;
+            fileStream.Position = savedPosition;
 
             string str = null;
             foreach (byte btTmp in buff) {
