@@ -36,8 +36,7 @@ namespace RaldaZa.NetExtension.IOExtension {
                 for (int i = 0; i < hashKey.Length; i++) {
                     strBuilder.Append(hashKey[i].ToString("x2"));
                 }
-                string FileHashKey = strBuilder.ToString();
-                return FileHashKey;
+                return strBuilder.ToString();
             }
         }
 
