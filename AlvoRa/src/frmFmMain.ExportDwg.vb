@@ -76,11 +76,9 @@ Partial Public Class frmFmMain
                     SingleProgress.SetProgress(MxCad.MxFunLang.FmFuncLs(41038) + border.Name, progressValue)
                     progressValue += (100 / borderlistNew.Count)
 
-                    Dim listCompoType = border.ComponentTypes
-
                     ' A frame is saved once for each of its component types. A frame with no types
                     ' produces no file but still counts in the final message.
-                    For Each compo In listCompoType
+                    For Each compo In border.ComponentTypes
                         Dim savepath2 = savepath + compo + MxCad.MxFunLang.FmFuncLs(68)  '资源替换
 
                         If Not Directory.Exists(savepath2) Then

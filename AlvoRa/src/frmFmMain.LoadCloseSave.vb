@@ -53,8 +53,7 @@ Partial Public Class frmFmMain
         AddHandler m_App.DbM.AutoSaveTimeChanged, AddressOf AutoSaveTimeChanged
         m_App.DrawingCadObj.ShowToolBars = False
         m_App.DrawingCadObj.ShowCommandWindow = False
-        Dim HookKey = New KeyBoardManager(m_App.UiM)
-        HookManager.AddHook(HookKey)
+        HookManager.AddHook(New KeyBoardManager(m_App.UiM))
         ChangeButtonVisitable()
         If sender Is Nothing Then
             Dim UserInfo = New LockClass.UserInfo()
@@ -153,8 +152,7 @@ Partial Public Class frmFmMain
                     MsgBox(ex.Message & ex.StackTrace)
                 End Try
                 ' Commands still running are disposed before the CAD data is closed.
-                Dim ListCmd = BelneVia.Command.ExcuteCmdManager.GetRuningExcutes
-                For Each cmd In ListCmd
+                For Each cmd In BelneVia.Command.ExcuteCmdManager.GetRuningExcutes
                     cmd.Dispose()
                 Next
                 m_App.UiM.RemoveBoundingData()
