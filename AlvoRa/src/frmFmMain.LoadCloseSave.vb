@@ -195,7 +195,7 @@ Partial Public Class frmFmMain
     End Function
 
 
-    Private Sub RibbonControl1_SelectedPageChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MainRibbonControl.SelectedPageChanged
+    Private Sub MainRibbonControl_SelectedPageChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MainRibbonControl.SelectedPageChanged
         If m_App Is Nothing Then Exit Sub
         ' Page changes during initial loading are ignored.
         If m_App.UiM.IsInitLoading Then Exit Sub
@@ -214,7 +214,7 @@ Partial Public Class frmFmMain
 
     End Sub
 
-    Private Sub RibbonControl1_ShowCustomizationMenu(ByVal sender As Object, ByVal e As DevExpress.XtraBars.Ribbon.RibbonCustomizationMenuEventArgs) Handles MainRibbonControl.ShowCustomizationMenu
+    Private Sub MainRibbonControl_ShowCustomizationMenu(ByVal sender As Object, ByVal e As DevExpress.XtraBars.Ribbon.RibbonCustomizationMenuEventArgs) Handles MainRibbonControl.ShowCustomizationMenu
         e.ShowCustomizationMenu = False
     End Sub
     ''' <summary>
@@ -276,7 +276,7 @@ Partial Public Class frmFmMain
         m_App.DbM.ActivityCadObj.SendStringToExecute(DicKey(""))
     End Sub
 
-    Private Sub barBtnGraphTopmost_ItemClick_1(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles barBtnGraphTopmost.ItemClick
+    Private Sub barBtnGraphTopmost_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles barBtnGraphTopmost.ItemClick
         m_App.DbM.ActivityCadObj.SendStringToExecute(DicKey(""))
     End Sub
 
