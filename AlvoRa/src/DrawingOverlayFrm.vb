@@ -49,7 +49,7 @@ Public Class DrawingOverlayFrm
     Private Sub DrawingOverlayFrm_Load(sender As Object, e As EventArgs) Handles Me.Load
         ' This subscription is removed in FormClosing. Without that, the database manager keeps
         ' calling into a closed form.
-        AddHandler m_App.DbM.RequestUpdateDrawingOverlayFrm, AddressOf RaiseRequestUpdateDrawingOverlayFrm
+        AddHandler m_App.DbM.RequestUpdateDrawingOverlayFrm, AddressOf DbM_RequestUpdateDrawingOverlayFrm
         mDrawingOverlayCadControl = New DrawingOverlayCadControl
         mDrawingOverlayCadControl.Dock = DockStyle.Fill
 
@@ -59,7 +59,7 @@ Public Class DrawingOverlayFrm
         RefreshTreeListAimFloor(True)
     End Sub
 
-    Public Sub RaiseRequestUpdateDrawingOverlayFrm(obj As Object, e As UpdateDrawingOverlayFrmEventArgs, isNeedChecked As Boolean)
+    Public Sub DbM_RequestUpdateDrawingOverlayFrm(obj As Object, e As UpdateDrawingOverlayFrmEventArgs, isNeedChecked As Boolean)
 
         RefreshTreeListAimFloor(isNeedChecked)
 
@@ -358,7 +358,7 @@ Public Class DrawingOverlayFrm
         BelneVia.MxDbOperation.SetDatabaseRemark(mDrawingOverlayCadControl.DrawingOverlayCadObj, "DrawingOverlay")
         m_App.DbM.FileManager.SaveMxg(mDrawingOverlayCadControl.DrawingOverlayCadObj)
 
-        RemoveHandler m_App.DbM.RequestUpdateDrawingOverlayFrm, AddressOf RaiseRequestUpdateDrawingOverlayFrm
+        RemoveHandler m_App.DbM.RequestUpdateDrawingOverlayFrm, AddressOf DbM_RequestUpdateDrawingOverlayFrm
     End Sub
 
     ''' <summary>
