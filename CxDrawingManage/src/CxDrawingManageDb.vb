@@ -83,7 +83,7 @@ Public Class CxDrawingManageDb
         ' give maxID 100 and the next gets 101.
         Dim tempMaxBorderId As Long = 100
         For Each drawingItem As Drawing In dList.DrawingDrawings
-            tempid = CInt(drawingItem.GetHashCode())
+            tempid = drawingItem.GetHashCode()
             newDicDrawingNode.Add(tempid, drawingItem)
 
             Dim tvwChildNodeName As TreeNode = tvwNode.Nodes.Add(tempid.ToString(), drawingItem.Name)
@@ -104,7 +104,7 @@ Public Class CxDrawingManageDb
                 pCxDrawingManageDb.AddNewBorder(drawingItem.Name, keyValue.Key)
             Next
             For Each borderItem As Border In drawingItem.DrawingBorders
-                tempid = CInt(borderItem.GetHashCode())
+                tempid = borderItem.GetHashCode()
                 newDicDrawingNode.Add(tempid, borderItem)
 
                 If borderItem.ID > tempMaxBorderId Then
@@ -321,9 +321,9 @@ Public Class CxDrawingManageDb
         tvwChildNodeName.ImageIndex = 1
         tvwChildNodeName.SelectedImageIndex = 1
         projDBManage.ProjectDb.DrawingDrawingList(0).Add(newDrawing)
-        newDicDrawingNode.Add(CInt(newDrawing.GetHashCode()), newDrawing)
+        newDicDrawingNode.Add(newDrawing.GetHashCode(), newDrawing)
 
-        Return CInt(newDrawing.GetHashCode())
+        Return newDrawing.GetHashCode()
     End Function
 
     ' 新建绘图区域节点
@@ -402,8 +402,8 @@ Public Class CxDrawingManageDb
             tDrawing.Add(drawingBorder)
         End If
 
-        newDicDrawingNode.Add(CInt(drawingBorder.GetHashCode()), drawingBorder)
-        Return CInt(drawingBorder.GetHashCode())
+        newDicDrawingNode.Add(drawingBorder.GetHashCode(), drawingBorder)
+        Return drawingBorder.GetHashCode()
     End Function
 
     ' 新建绘图区域节点 复制时候调用
@@ -464,10 +464,10 @@ Public Class CxDrawingManageDb
             Else
                 tDrawing.Add(drawingBorder)
             End If
-            newDicDrawingNode.Add(CInt(drawingBorder.GetHashCode()), drawingBorder)
+            newDicDrawingNode.Add(drawingBorder.GetHashCode(), drawingBorder)
         End If
 
-        Return CInt(drawingBorder.GetHashCode())
+        Return drawingBorder.GetHashCode()
     End Function
 
 
@@ -564,14 +564,14 @@ Public Class CxDrawingManageDb
             If level = 0 Then
                 Dim tDrawingList As DrawingList = tempObject
                 For Each drawingItem As Drawing In tDrawingList.DrawingDrawings
-                    newDicDrawingNode.Remove(CInt(drawingItem.GetHashCode()))
+                    newDicDrawingNode.Remove(drawingItem.GetHashCode())
                 Next
                 tDrawingList.DrawingDrawings.Clear()
                 Return True
             ElseIf level = 1 Then
                 Dim tDrawing As Drawing = tempObject
                 For Each tBorder As Border In tDrawing.DrawingBorders
-                    newDicDrawingNode.Remove(CInt(tBorder.GetHashCode()))
+                    newDicDrawingNode.Remove(tBorder.GetHashCode())
                 Next
                 tDrawing.DrawingBorders.Clear()
                 Return True
@@ -660,10 +660,10 @@ Public Class CxDrawingManageDb
             ' Nothing.
             If tempBorder.XMin <> 0 AndAlso tempBorder.YMin <> 0 AndAlso IsNumeric(tempBorder.XMin) Then
                 Dim tempCoor As Double() = New Double(3) {}
-                tempCoor(0) = CDbl(tempBorder.XMin)
-                tempCoor(1) = CDbl(tempBorder.YMin)
-                tempCoor(2) = CDbl(tempBorder.XMax)
-                tempCoor(3) = CDbl(tempBorder.YMax)
+                tempCoor(0) = tempBorder.XMin
+                tempCoor(1) = tempBorder.YMin
+                tempCoor(2) = tempBorder.XMax
+                tempCoor(3) = tempBorder.YMax
                 Return tempCoor
             Else
                 Return Nothing
@@ -680,10 +680,10 @@ Public Class CxDrawingManageDb
             ' Same zero rule as the id overload, applied to the Border behind the tree row.
             If nnb.myBorder.XMin <> 0 AndAlso nnb.myBorder.YMin <> 0 AndAlso IsNumeric(nnb.myBorder.XMin) Then
                 Dim tempCoor As Double() = New Double(3) {}
-                tempCoor(0) = CDbl(nnb.myBorder.XMin)
-                tempCoor(1) = CDbl(nnb.myBorder.YMin)
-                tempCoor(2) = CDbl(nnb.myBorder.XMax)
-                tempCoor(3) = CDbl(nnb.myBorder.YMax)
+                tempCoor(0) = nnb.myBorder.XMin
+                tempCoor(1) = nnb.myBorder.YMin
+                tempCoor(2) = nnb.myBorder.XMax
+                tempCoor(3) = nnb.myBorder.YMax
                 Return tempCoor
             Else
                 Return Nothing
@@ -906,7 +906,7 @@ Public Class CxDrawingManageDb
             For Each tBorder As Border In drawingItem.DrawingBorders
                 ' Rows are keyed by the Border's hash code, the same key newDicDrawingNode uses,
                 ' so the id overload of newUpdateDrawingPlanInfo can find the Border again.
-                Dim tps As DrawingListData = listTable.AddData(CInt(tBorder.GetHashCode()), tBorder.Name)
+                Dim tps As DrawingListData = listTable.AddData(tBorder.GetHashCode(), tBorder.Name)
                 Dim FloorStr As String = ""
                 ' Floors and types are joined with commas. For example, FloorNums {3,4,5} gives
                 ' "3,4,5", and an empty list gives "".
