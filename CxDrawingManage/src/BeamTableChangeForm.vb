@@ -1313,8 +1313,8 @@ Public Class BeamTableChangeForm
     ''' Row headers show 1-based row numbers. Handles below 0 show "*".
     ''' </summary>
     Private Sub GridDestView_CustomDrawRowIndicator(sender As Object, e As DevExpress.XtraGrid.Views.Grid.RowIndicatorCustomDrawEventArgs) Handles GridDestView.CustomDrawRowIndicator
-        If CType(e, DevExpress.XtraGrid.Views.Base.RowObjectCustomDrawEventArgs).RowHandle >= 0 AndAlso e.Info.IsRowIndicator Then
-            e.Info.DisplayText = (CType(e, DevExpress.XtraGrid.Views.Base.RowObjectCustomDrawEventArgs).RowHandle + 1).ToString()
+        If e.RowHandle >= 0 AndAlso e.Info.IsRowIndicator Then
+            e.Info.DisplayText = (e.RowHandle + 1).ToString()
         Else
             e.Info.DisplayText = "*"
         End If

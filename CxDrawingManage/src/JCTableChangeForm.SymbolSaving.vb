@@ -74,7 +74,7 @@ Partial Public Class JCTableChangeForm
                         End If
                     End If
                 ElseIf j = 4 Then
-                    lrSymbleDB.SectionSizeS1 = CType(sss, String)
+                    lrSymbleDB.SectionSizeS1 = sss
                     isFirst = True
                 ElseIf j = 5 Then
                     ' Takes the trailing run of digits, which may contain 、，,- separators. For
@@ -97,7 +97,7 @@ Partial Public Class JCTableChangeForm
                         lrSymbleDB.ThicknessH1 = CInt(Regex.Match(variable, "\d+").Value)
                     End If
                 ElseIf j = 8 Then
-                    lrSymbleDB.SectionSizeS2 = CType(sss, String)
+                    lrSymbleDB.SectionSizeS2 = sss
                     isSecond = True
                 ElseIf j = 9 Then
                     Dim variable As String = Regex.Match(sss, "\d+([、，,-]?\d+?)*$").Value
@@ -117,7 +117,7 @@ Partial Public Class JCTableChangeForm
                         lrSymbleDB.ThicknessH2 = CInt(Regex.Match(variable, "\d+").Value)
                     End If
                 ElseIf j = 12 Then
-                    lrSymbleDB.SectionSizeS3 = CType(sss, String)
+                    lrSymbleDB.SectionSizeS3 = sss
                     isThird = True
                 ElseIf j = 13 Then
                     Dim variable As String = Regex.Match(sss, "\d+([、，,-]?\d+?)*$").Value
@@ -137,13 +137,13 @@ Partial Public Class JCTableChangeForm
                         lrSymbleDB.ThicknessH3 = CInt(Regex.Match(variable, "\d+").Value)
                     End If
                 ElseIf j = 16 Then
-                    lrSymbleDB.hxdj = CType(sss, String)
+                    lrSymbleDB.hxdj = sss
                 ElseIf j = 17 Then
-                    lrSymbleDB.zxdj = CType(sss, String)
+                    lrSymbleDB.zxdj = sss
                 ElseIf j = 18 Then
-                    lrSymbleDB.jdhxmj = CType(sss, String)
+                    lrSymbleDB.jdhxmj = sss
                 ElseIf j = 19 Then
-                    lrSymbleDB.jdzxmj = CType(sss, String)
+                    lrSymbleDB.jdzxmj = sss
                 End If
             Next
 

@@ -384,7 +384,7 @@ Partial Public Class JCTableChangeForm
                     For ii = 1 To nColIndex.Count Step 1
                         Dim columnIndex As Integer = nColIndex.Item(ii)
 
-                        Dim columnName = CType(Me.grdSrcData.Columns.Item(columnIndex), DataGridViewColumn).HeaderText
+                        Dim columnName = Me.grdSrcData.Columns.Item(columnIndex).HeaderText
                         ' Columns whose header is not a known name are skipped. If two columns
                         ' carry the same header, the later column's value wins.
                         If Not nColName.Contains(columnName) Then Continue For

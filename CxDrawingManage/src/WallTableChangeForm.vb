@@ -530,7 +530,7 @@ Public Class WallTableChangeForm : Inherits ExcuteFormCmdBase
         grdSrcData.Columns.Add(col)
 
         For i = 0 To ColumnCount - 1
-            Dim dropListColumn As DataGridViewDropList.DataGridViewDropListTextBoxColumn = CType(New DataGridViewDropList.DataGridViewDropListTextBoxColumn, DataGridViewDropList.DataGridViewDropListTextBoxColumn)
+            Dim dropListColumn As DataGridViewDropList.DataGridViewDropListTextBoxColumn = New DataGridViewDropList.DataGridViewDropListTextBoxColumn
             If (TypeOf dropListColumn.HeaderCell Is DataGridViewDropList.DataGridViewDropListColumnHeader) Then
                 Dim ath As DataGridViewDropList.DataGridViewDropListColumnHeader = CType(dropListColumn.HeaderCell, DataGridViewDropList.DataGridViewDropListColumnHeader)
                 For k = 0 To (columnNames.Length - 1)
