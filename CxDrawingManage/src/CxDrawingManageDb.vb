@@ -717,8 +717,7 @@ Public Class CxDrawingManageDb
         End If
         If newDicTreeListNode.ContainsKey(selctNewBorder.ID) Then
             Dim nnb As NewBorder = newDicTreeListNode(selctNewBorder.ID)
-            Dim borderName As Long = CType(nnb.myBorder.Parent, Drawing).ID
-            Return borderName
+            Return CType(nnb.myBorder.Parent, Drawing).ID
         End If
         Return 0
     End Function

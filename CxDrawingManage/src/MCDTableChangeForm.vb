@@ -207,8 +207,7 @@ Public Class MCDTableChangeForm
             End If
         Next
         Dim comTableServer As New ComTableServer(lisPolyLineBlock, lisTextObjectBlock)
-        Dim listCell As List(Of Cell) = comTableServer.GetAllTextCells()
-        Return listCell
+        Return comTableServer.GetAllTextCells()
     End Function
 
     ''' <summary>

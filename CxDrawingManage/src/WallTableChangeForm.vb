@@ -442,8 +442,7 @@ Public Class WallTableChangeForm : Inherits ExcuteFormCmdBase
 
 
         Dim comTa = New ComTableServer(GraphArrypl, GraphArryText)
-        Dim comRes As List(Of Cell) = comTa.GetAllTextCells()
-        Return comRes
+        Return comTa.GetAllTextCells()
     End Function
 
     Private Sub Loadgrdsrc(maxColumn As Integer)
