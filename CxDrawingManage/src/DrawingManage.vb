@@ -432,15 +432,15 @@ Public Class DrawingManage
             Return
         End If
 
-        Dim dd As RenraRio.DB.Drawing = ManageDeclare.projDBManage.ProjectDb.GetDrawingByName(newNode.Text)
-        If dd Is Nothing Then
+        Dim nextDrawing As RenraRio.DB.Drawing = ManageDeclare.projDBManage.ProjectDb.GetDrawingByName(newNode.Text)
+        If nextDrawing Is Nothing Then
             Return
         End If
 
-        If ManageDeclare.projDBManage.FileManager.ContainsCustomFile(dd.ID) Then
+        If ManageDeclare.projDBManage.FileManager.ContainsCustomFile(nextDrawing.ID) Then
 
             dwgFileName = newNode.Text
-            ManageDeclare.projDBManage.FileManager.OpenCustomMxg(ManageDeclare.projDBManage.DrawingCadObj, dd.ID)
+            ManageDeclare.projDBManage.FileManager.OpenCustomMxg(ManageDeclare.projDBManage.DrawingCadObj, nextDrawing.ID)
             '获取图纸边界
             Dim planBorderCmd As New GetPlanBorder(ManageDeclare.projDBManage.DrawingCadObj, tvwDrawingList, "图纸边界")
             Dim _Limit(3) As Double
@@ -687,11 +687,11 @@ Public Class DrawingManage
 
         dwgFileName = eFileName
 
-        Dim ddd As RenraRio.DB.Drawing = ManageDeclare.projDBManage.ProjectDb.GetDrawingByName(lastNode.Text)
+        Dim lastDrawing As RenraRio.DB.Drawing = ManageDeclare.projDBManage.ProjectDb.GetDrawingByName(lastNode.Text)
         ' The import name is built from the drawing ID, for example ID 7 gives "CxDwgDrawing_7", so
         ' each drawing gets its own layers, found by "_" and its ID as LayerManager shows and
         ' deletes a drawing's layers.
-        BelneVia.MxDbOperation.ImportDwgToMxCadObj(ManageDeclare.projDBManage.DrawingCadObj, pFileNames, "CxDwgDrawing_" + CStr(ddd.ID))
+        BelneVia.MxDbOperation.ImportDwgToMxCadObj(ManageDeclare.projDBManage.DrawingCadObj, pFileNames, "CxDwgDrawing_" + CStr(lastDrawing.ID))
 
         ManageDeclare.projDBManage.DrawingCadObj.SetCurrentLayout("Model")
 
@@ -719,7 +719,7 @@ Public Class DrawingManage
         ' The flag is cleared after the conversions so they do not count as unsaved user edits.
         MxCadSystemVar.SetBlnSysVar(ManageDeclare.projDBManage.DrawingCadObj, MxCadSystemVar.MxblnSysVarName.IsModified, False)
 
-        BelneVia.MxDbOperation.SetDatabaseRemark(ManageDeclare.projDBManage.DrawingCadObj, ddd.ID.ToString)
+        BelneVia.MxDbOperation.SetDatabaseRemark(ManageDeclare.projDBManage.DrawingCadObj, lastDrawing.ID.ToString)
 
         If (Not (ManageDeclare.projDBManage.FileManager.SaveMxg(ManageDeclare.projDBManage.DrawingCadObj))) Then
             MsgBox("图纸保存失败！")

@@ -41,109 +41,109 @@ Partial Public Class JCTableChangeForm
                 If GridDestView.GetRowCellValue(i, GridDestView.Columns(j)) Is Nothing Then
                     Continue For
                 End If
-                Dim sss As String = CType(GridDestView.GetRowCellValue(i, GridDestView.Columns(j)), String)
+                Dim cellText As String = CType(GridDestView.GetRowCellValue(i, GridDestView.Columns(j)), String)
                 If j = 0 Then
-                    lrSymbleDB.Type = sss
+                    lrSymbleDB.Type = cellText
                 ElseIf j = 1 Then
-                    lrSymbleDB.Name = sss
+                    lrSymbleDB.Name = cellText
                 ElseIf j = 2 Then
                     ' Takes the trailing number with an optional dot decimal, e.g. "标高-1.50" gives
                     ' "-1.50". If that fails, a comma decimal is tried. If neither matches,
                     ' Double.MaxValue marks the elevation as not given.
-                    Dim aa As String = Regex.Match(sss, "\-?\d+([.]\d+?)?$").Value
-                    If aa <> "" Then
-                        lrSymbleDB.BaseElevation = CType(aa, Double)
+                    Dim baseElevationText As String = Regex.Match(cellText, "\-?\d+([.]\d+?)?$").Value
+                    If baseElevationText <> "" Then
+                        lrSymbleDB.BaseElevation = CType(baseElevationText, Double)
                     Else
-                        aa = Regex.Match(sss, "\-?\d+([，,]\d+?)?$").Value
-                        If aa <> "" Then
-                            lrSymbleDB.BaseElevation = CType(aa, Double)
+                        baseElevationText = Regex.Match(cellText, "\-?\d+([，,]\d+?)?$").Value
+                        If baseElevationText <> "" Then
+                            lrSymbleDB.BaseElevation = CType(baseElevationText, Double)
                         Else
                             lrSymbleDB.BaseElevation = Double.MaxValue
                         End If
                     End If
                 ElseIf j = 3 Then
-                    Dim bb As String = Regex.Match(sss, "\-?\d+([.]\d+?)?$").Value
-                    If bb <> "" Then
-                        lrSymbleDB.TopElevation = CType(bb, Double)
+                    Dim topElevationText As String = Regex.Match(cellText, "\-?\d+([.]\d+?)?$").Value
+                    If topElevationText <> "" Then
+                        lrSymbleDB.TopElevation = CType(topElevationText, Double)
                     Else
-                        bb = Regex.Match(sss, "\-?\d+([，,]\d+?)?$").Value
-                        If bb <> "" Then
-                            lrSymbleDB.TopElevation = CType(bb, Double)
+                        topElevationText = Regex.Match(cellText, "\-?\d+([，,]\d+?)?$").Value
+                        If topElevationText <> "" Then
+                            lrSymbleDB.TopElevation = CType(topElevationText, Double)
                         Else
                             lrSymbleDB.TopElevation = Double.MaxValue
                         End If
                     End If
                 ElseIf j = 4 Then
-                    lrSymbleDB.SectionSizeS1 = sss
+                    lrSymbleDB.SectionSizeS1 = cellText
                     isFirst = True
                 ElseIf j = 5 Then
                     ' Takes the trailing run of digits, which may contain 、，,- separators. For
                     ' example, "600" gives 600. Only the first number of the match goes to
                     ' CInt.
-                    Dim variable As String = Regex.Match(sss, "\d+([、，,-]?\d+?)*$").Value
+                    Dim variable As String = Regex.Match(cellText, "\d+([、，,-]?\d+?)*$").Value
                     If variable <> "" Then
                         lrSymbleDB.WidthA1 = CInt(Regex.Match(variable, "\d+").Value)
                         isW1 = True
                     End If
                 ElseIf j = 6 Then
-                    Dim variable As String = Regex.Match(sss, "\d+([、，,-]?\d+?)*$").Value
+                    Dim variable As String = Regex.Match(cellText, "\d+([、，,-]?\d+?)*$").Value
                     If variable <> "" Then
                         lrSymbleDB.HeightB1 = CInt(Regex.Match(variable, "\d+").Value)
                         isH1 = True
                     End If
                 ElseIf j = 7 Then
-                    Dim variable As String = Regex.Match(sss, "\d+([、，,-]?\d+?)*$").Value
+                    Dim variable As String = Regex.Match(cellText, "\d+([、，,-]?\d+?)*$").Value
                     If variable <> "" Then
                         lrSymbleDB.ThicknessH1 = CInt(Regex.Match(variable, "\d+").Value)
                     End If
                 ElseIf j = 8 Then
-                    lrSymbleDB.SectionSizeS2 = sss
+                    lrSymbleDB.SectionSizeS2 = cellText
                     isSecond = True
                 ElseIf j = 9 Then
-                    Dim variable As String = Regex.Match(sss, "\d+([、，,-]?\d+?)*$").Value
+                    Dim variable As String = Regex.Match(cellText, "\d+([、，,-]?\d+?)*$").Value
                     If variable <> "" Then
                         lrSymbleDB.WidthA2 = CInt(Regex.Match(variable, "\d+").Value)
                         isW2 = True
                     End If
                 ElseIf j = 10 Then
-                    Dim variable As String = Regex.Match(sss, "\d+([、，,-]?\d+?)*$").Value
+                    Dim variable As String = Regex.Match(cellText, "\d+([、，,-]?\d+?)*$").Value
                     If variable <> "" Then
                         lrSymbleDB.HeightB2 = CInt(Regex.Match(variable, "\d+").Value)
                         isH2 = True
                     End If
                 ElseIf j = 11 Then
-                    Dim variable As String = Regex.Match(sss, "\d+([、，,-]?\d+?)*$").Value
+                    Dim variable As String = Regex.Match(cellText, "\d+([、，,-]?\d+?)*$").Value
                     If variable <> "" Then
                         lrSymbleDB.ThicknessH2 = CInt(Regex.Match(variable, "\d+").Value)
                     End If
                 ElseIf j = 12 Then
-                    lrSymbleDB.SectionSizeS3 = sss
+                    lrSymbleDB.SectionSizeS3 = cellText
                     isThird = True
                 ElseIf j = 13 Then
-                    Dim variable As String = Regex.Match(sss, "\d+([、，,-]?\d+?)*$").Value
+                    Dim variable As String = Regex.Match(cellText, "\d+([、，,-]?\d+?)*$").Value
                     If variable <> "" Then
                         lrSymbleDB.WidthA3 = CInt(Regex.Match(variable, "\d+").Value)
                         isW3 = True
                     End If
                 ElseIf j = 14 Then
-                    Dim variable As String = Regex.Match(sss, "\d+([、，,-]?\d+?)*$").Value
+                    Dim variable As String = Regex.Match(cellText, "\d+([、，,-]?\d+?)*$").Value
                     If variable <> "" Then
                         lrSymbleDB.HeightB3 = CInt(Regex.Match(variable, "\d+").Value)
                         isH3 = True
                     End If
                 ElseIf j = 15 Then
-                    Dim variable As String = Regex.Match(sss, "\d+([、，,-]?\d+?)*$").Value
+                    Dim variable As String = Regex.Match(cellText, "\d+([、，,-]?\d+?)*$").Value
                     If variable <> "" Then
                         lrSymbleDB.ThicknessH3 = CInt(Regex.Match(variable, "\d+").Value)
                     End If
                 ElseIf j = 16 Then
-                    lrSymbleDB.hxdj = sss
+                    lrSymbleDB.hxdj = cellText
                 ElseIf j = 17 Then
-                    lrSymbleDB.zxdj = sss
+                    lrSymbleDB.zxdj = cellText
                 ElseIf j = 18 Then
-                    lrSymbleDB.jdhxmj = sss
+                    lrSymbleDB.jdhxmj = cellText
                 ElseIf j = 19 Then
-                    lrSymbleDB.jdzxmj = sss
+                    lrSymbleDB.jdzxmj = cellText
                 End If
             Next
 

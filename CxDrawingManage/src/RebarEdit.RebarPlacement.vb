@@ -375,9 +375,9 @@ Partial Public Class RebarEdit
                         If lineX = 0 Then
                             '平行两根线
                             If bFindLinexh1 = False Then
-                                Dim xx = PedalPoint.y - pline.StartPoint.y
+                                Dim yy = PedalPoint.y - pline.StartPoint.y
                                 linexh1 = pBhc.Id + 1
-                                dfb1 = xx / lineY
+                                dfb1 = yy / lineY
                                 bFindLinexh1 = True
                                 Exit For
                             End If

@@ -772,16 +772,16 @@ Public Class WallTableChangeForm : Inherits ExcuteFormCmdBase
             ' lisNoSuccessId holds 1-based row numbers and RowHandle is 0-based, hence the "- 1".
             ' Selected cells are left uncoloured so the selection stays visible.
             If e.RowHandle = sucessItem - 1 Then
-                Dim ii = False
+                Dim isSelected = False
                 If gridCells IsNot Nothing Then
                     For Each item In gridCells
                         If item.RowHandle = e.RowHandle AndAlso item.Column.ColumnHandle = e.Column.ColumnHandle Then
-                            ii = True
+                            isSelected = True
                             Exit For
                         End If
                     Next
                 End If
-                If ii = False Then
+                If isSelected = False Then
                     e.Appearance.BackColor = Drawing.Color.Yellow
                 End If
             End If
@@ -832,23 +832,23 @@ Public Class WallTableChangeForm : Inherits ExcuteFormCmdBase
     Private Sub HookKeyDown(e As KeyBoardEventArgs)
         If e.KeyCode = Keys.Delete Then
 
-            Dim aaa As String = ""
+            Dim emptyText As String = ""
             Dim gridCells() As DevExpress.XtraGrid.Views.Base.GridCell = Me.GridDestView.GetSelectedCells
 
             For Each item In gridCells
                 Dim w = DirectCast(Me.GridDestView.GetRow(item.RowHandle), WallData)
                 If item.Column.ColumnHandle = 0 Then
-                    w.WallName = aaa
+                    w.WallName = emptyText
                 ElseIf item.Column.ColumnHandle = 1 Then
-                    w.FloorNum = aaa
+                    w.FloorNum = emptyText
                 ElseIf item.Column.ColumnHandle = 2 Then
-                    w.Width = aaa
+                    w.Width = emptyText
                 ElseIf item.Column.ColumnHandle = 3 Then
-                    w.HGJ = aaa
+                    w.HGJ = emptyText
                 ElseIf item.Column.ColumnHandle = 4 Then
-                    w.VGJ = aaa
+                    w.VGJ = emptyText
                 ElseIf item.Column.ColumnHandle = 5 Then
-                    w.Brace = aaa
+                    w.Brace = emptyText
                 End If
             Next
             Me.GridDestView.RefreshData()
