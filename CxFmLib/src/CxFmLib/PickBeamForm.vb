@@ -325,22 +325,22 @@ Public Class PickBeamForm
         ' Layer names built for the active floor: column fills here, fills of existing beams in
         ' the next one.
         Dim vLinetypPole As String = "AI_PolyXDF" & PubModule.m_UiM.ActivityFloor & "_" & DBLayerHelper.PoleColumnLayer
-        Dim vLinetypCOLUMN As String = "AI_PolyXDF" & PubModule.m_UiM.ActivityFloor & DBLayerHelper.PROP_BEAM
-        Dim sellistd5d As List(Of MxDrawXLib.MxDrawEntity) = RaldaZa.MxBase.MxGraphic.GraphicFilter.GetAllEntity1(vLayer, vLinetyp, Nothing)
-        Dim sellistd5r As List(Of MxDrawXLib.MxDrawEntity) = RaldaZa.MxBase.MxGraphic.GraphicFilter.GetAllEntity1(vLinetypPole, PoleFillName, Nothing)
-        Dim sellisty As List(Of MxDrawXLib.MxDrawEntity) = RaldaZa.MxBase.MxGraphic.GraphicFilter.GetAllEntity1(vLinetypCOLUMN, PoleFillName, Nothing)
-        If sellistd5r IsNot Nothing Then
-            For Each pole As MxDrawXLib.MxDrawEntity In sellistd5r
+        Dim vLinetypBeam As String = "AI_PolyXDF" & PubModule.m_UiM.ActivityFloor & DBLayerHelper.PROP_BEAM
+        Dim lineEntities As List(Of MxDrawXLib.MxDrawEntity) = RaldaZa.MxBase.MxGraphic.GraphicFilter.GetAllEntity1(vLayer, vLinetyp, Nothing)
+        Dim poleFillEntities As List(Of MxDrawXLib.MxDrawEntity) = RaldaZa.MxBase.MxGraphic.GraphicFilter.GetAllEntity1(vLinetypPole, PoleFillName, Nothing)
+        Dim beamFillEntities As List(Of MxDrawXLib.MxDrawEntity) = RaldaZa.MxBase.MxGraphic.GraphicFilter.GetAllEntity1(vLinetypBeam, PoleFillName, Nothing)
+        If poleFillEntities IsNot Nothing Then
+            For Each pole As MxDrawXLib.MxDrawEntity In poleFillEntities
                 DeletePoleData(pole, selObj)
             Next
         End If
-        If sellisty IsNot Nothing Then
-            For Each dels As MxDrawXLib.MxDrawEntity In sellisty
+        If beamFillEntities IsNot Nothing Then
+            For Each dels As MxDrawXLib.MxDrawEntity In beamFillEntities
                 DeleteBeamData(dels, selObj)
             Next
         End If
-        If sellistd5d IsNot Nothing Then
-            For Each dels As MxDrawXLib.MxDrawEntity In sellistd5d
+        If lineEntities IsNot Nothing Then
+            For Each dels As MxDrawXLib.MxDrawEntity In lineEntities
                 DeleteAxisData(dels, selObj)
             Next
         End If
