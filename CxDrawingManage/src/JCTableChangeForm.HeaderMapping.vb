@@ -68,7 +68,7 @@ Partial Public Class JCTableChangeForm
         CxDrawingManage.JCTableChangeForm.isNoEditAdding = True
         filterLisJCData.Clear()
         For Each header As JCData In LisJCData
-            If header.Visible = True Then
+            If header.Visible Then
                 filterLisJCData.Add(header)
             End If
         Next

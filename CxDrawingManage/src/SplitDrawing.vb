@@ -84,7 +84,7 @@ Public Class SplitDrawing
             listPt.Clear()
             ' Replace mode updates once and leaves. Create mode loops so that several areas
             ' can be split in one run.
-            If isKeepName = True Then
+            If isKeepName Then
                 UpdataCoor(minPt, maxPt)
                 projUiManage.GuidanceTool.SetInfo("退出模块" + GetName())
                 Exit Sub

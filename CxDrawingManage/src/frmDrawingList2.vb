@@ -380,7 +380,7 @@ Public Class frmDrawingList2
             End If
             Return path
         Else
-            If isexists = True Then
+            If isexists Then
                 System.IO.Directory.Delete(origialPath)
             End If
             Return Nothing
