@@ -527,17 +527,17 @@ Public Class BulkSampleCustom
     ''' 绘制箍筋
     ''' </summary>
     Public Sub DrawGj(ByVal pCadObj As AxMxDrawXLib.AxMxDrawX, ByVal listPoint As List(Of MxDrawXLib.MxDrawPoint), ByVal pColumnRebar As RenraRio.DB.ColumnRebar, ByRef gj As Rebar.HoopingRebar)
-        Dim isBIBI As Boolean = False
+        Dim isClosed As Boolean = False
         ' First and last points within 0.1 are passed to ApendPolyGJ1 as a closed tie.
         If listPoint(0).IsEqualTo(listPoint(listPoint.Count - 1), 0.1) Then
-            isBIBI = True
+            isClosed = True
         End If
         Dim pPoleGjzs As RebarChange.PolegjzsClass = New RebarChange.PolegjzsClass
         Dim pts(listPoint.Count - 1) As CadLib.PointDouble
         For i = 0 To listPoint.Count - 1
             pts(i) = New CadLib.PointDouble(listPoint(i).x, listPoint(i).y)
         Next
-        Dim BlockObj As CadLib.GraphicsBlock = pPoleGjzs.ApendPolyGJ1(pts, isBIBI)
+        Dim BlockObj As CadLib.GraphicsBlock = pPoleGjzs.ApendPolyGJ1(pts, isClosed)
 
         ' Only a UnionBlock result is drawn. For any other result gj.gjHandle keeps its previous
         ' value.

@@ -176,7 +176,7 @@ Public Class GetDrawingFrameBorder
                             If (endPoint.x - startPoint.x = 0) OrElse (endPoint.y - startPoint.y = 0) Then
                                 Continue For
                             End If
-                            Dim gut As Boolean = False
+                            Dim frameAdded As Boolean = False
                             For Each ite In GetSizeList
                                 If ite.IsMate(endPoint.x - startPoint.x, endPoint.y - startPoint.y) Then
                                     Dim isContince As Boolean = True
@@ -197,13 +197,13 @@ Public Class GetDrawingFrameBorder
                                     ' this line, so each line adds at most one frame.
                                     If isContince Then
                                         DrawingPtDic.Add(startPoint, endPoint)
-                                        gut = True
+                                        frameAdded = True
                                         Exit For
                                     End If
                                 End If
                             Next
                             ' Stops checking other partners once this line has produced a frame.
-                            If gut Then
+                            If frameAdded Then
                                 Exit For
                             End If
                         End If

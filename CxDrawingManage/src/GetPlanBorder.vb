@@ -142,7 +142,7 @@ Partial Public Class GetPlanBorder
         Dim lstDrawingType As New List(Of DrawingType)
         For Each item As DorroVio.GetBorder.OutPutData In selbo
             Dim MyDrawingType As New DrawingType
-            Dim sdf As KeyValuePair(Of String, String) = projDBManage.SystemDb.GetFloorAndTypeByName(item.StrTuming)
+            Dim floorAndType As KeyValuePair(Of String, String) = projDBManage.SystemDb.GetFloorAndTypeByName(item.StrTuming)
             Dim lpt As New MxDrawXLib.MxDrawPoint
             Dim rpt As New MxDrawXLib.MxDrawPoint
             ' Builds the other two corners from the opposite corners Key and Value, e.g. (0,0) and
@@ -161,8 +161,8 @@ Partial Public Class GetPlanBorder
             polyjig.ConstantWidth = 300
             polyjig.Layer = CxDrawingManageDb.GetDrawingBoundLayer()
             MyDrawingType.DrawingName = item.StrTuming
-            MyDrawingType.FloorNum = sdf.Key
-            MyDrawingType.GouJian = sdf.Value
+            MyDrawingType.FloorNum = floorAndType.Key
+            MyDrawingType.GouJian = floorAndType.Value
             MyDrawingType.Keyvalue = item.Keyvalue
             ' A preset node takes precedence over the tree selection. Either node's Name must hold
             ' an integer id.

@@ -446,17 +446,17 @@ Partial Public Class JCTableChangeForm
         ' The result message is shown only when the save succeeds.
         If projDBManage.Save() Then
             If lisNoSuccessId IsNot Nothing AndAlso lisNoSuccessId.Count <> 0 Then
-                Dim lonorr = ""
+                Dim failedRows = ""
                 Dim num = New TableCurrency.SortRowNum
                 lisNoSuccessId.Sort(num)
                 For Each vNum In lisNoSuccessId
                     ' Sorted row numbers are joined with a leading separator, and Mid drops the
                     ' first character. For example, 3 and 5 give "、3行、5行", which becomes "3行、5行".
-                    lonorr = lonorr & "、"&vNum & "行"
+                    failedRows = failedRows & "、"&vNum & "行"
                 Next
-                lonorr = Mid(lonorr, 2)
+                failedRows = Mid(failedRows, 2)
 
-                MsgBox("成功修改" & changeNum+diffdyjc & "行" & "，第" & lonorr & "没有成功!", MsgBoxStyle.OkOnly, "提示")
+                MsgBox("成功修改" & changeNum+diffdyjc & "行" & "，第" & failedRows & "没有成功!", MsgBoxStyle.OkOnly, "提示")
             Else
                 ' When nothing changed and nothing failed, no message is shown.
                 If  changeNum + diffdyjc <> 0

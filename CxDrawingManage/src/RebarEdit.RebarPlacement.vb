@@ -191,17 +191,17 @@ Partial Public Class RebarEdit
 
             Dim pline = pBhc.GetLine
             Dim putPoint = New MxDrawPoint '插入点
-            Dim iisJJ As Boolean = False
+            Dim isCornerBar As Boolean = False
             ' Only an exact 0 or 1 counts as an end point, and an end point is recorded as a
             ' corner bar (isjj = 1).
             If dfb = 0 Then '起点
                 putPoint.x = pline.StartPoint.x
                 putPoint.y = pline.StartPoint.y
-                iisJJ = True
+                isCornerBar = True
             ElseIf dfb = 1 Then ' 终点
                 putPoint.x = pline.EndPoint.x
                 putPoint.y = pline.EndPoint.y
-                iisJJ = True
+                isCornerBar = True
             Else
                 '非0/1
                 Dim dis = MxMath.GeometryMath.CalcDistance(pline.StartPoint, pline.EndPoint, False) * dfb
@@ -220,7 +220,7 @@ Partial Public Class RebarEdit
             pLongitudinalRebar.info = info
             pLongitudinalRebar.id = currColumnRebar.pRebarManage.ListLongitudinalRebar.Count + 1
             pLongitudinalRebar.isEdit = 1
-            If iisJJ Then
+            If isCornerBar Then
                 pLongitudinalRebar.isjj = 1
             Else
                 pLongitudinalRebar.isjj = 0

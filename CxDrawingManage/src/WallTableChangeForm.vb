@@ -753,9 +753,9 @@ Public Class WallTableChangeForm : Inherits ExcuteFormCmdBase
         ' normalises them.
         Dim rows() As Integer = Me.GridDestView.GetSelectedRows()
 
-        Dim XYFWF As New frmFloorSet
+        Dim floorSetForm As New frmFloorSet
         Dim resxml As String = Nothing
-        If XYFWF.ShowFrom(ManageDeclare.projDBManage.FloorManager.FloorList, Nothing, resxml) = False Then Exit Sub
+        If floorSetForm.ShowFrom(ManageDeclare.projDBManage.FloorManager.FloorList, Nothing, resxml) = False Then Exit Sub
 
         For Each row In rows
             Dim w As WallData = DirectCast(Me.GridDestView.GetRow(row), WallData)
