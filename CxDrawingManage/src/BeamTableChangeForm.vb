@@ -1366,8 +1366,8 @@ Public Class BeamTableChangeForm
     ''' </summary>
     Private Sub GridDestView_CustomDrawCell(sender As Object, e As DevExpress.XtraGrid.Views.Base.RowCellCustomDrawEventArgs) Handles GridDestView.CustomDrawCell
         Dim objs = GridDestView.GetSelectedCells()
-        For Each itemHandle In lisNoSuccessId
-            If e.RowHandle = itemHandle - 1 Then
+        For Each failedRow In lisNoSuccessId
+            If e.RowHandle = failedRow - 1 Then
                 Dim bl As Boolean = False
                 If Not (objs Is Nothing) Then
                     For Each Obj In objs

@@ -768,10 +768,10 @@ Public Class WallTableChangeForm : Inherits ExcuteFormCmdBase
 
     Private Sub GridDestView_CustomDrawCell(sender As Object, e As DevExpress.XtraGrid.Views.Base.RowCellCustomDrawEventArgs) Handles GridDestView.CustomDrawCell
         Dim gridCells() As DevExpress.XtraGrid.Views.Base.GridCell = Me.GridDestView.GetSelectedCells
-        For Each sucessItem In lisNoSuccessId
+        For Each failedRow In lisNoSuccessId
             ' lisNoSuccessId holds 1-based row numbers and RowHandle is 0-based, hence the "- 1".
             ' Selected cells are left uncoloured so the selection stays visible.
-            If e.RowHandle = sucessItem - 1 Then
+            If e.RowHandle = failedRow - 1 Then
                 Dim isSelected = False
                 If gridCells IsNot Nothing Then
                     For Each item In gridCells
