@@ -132,8 +132,7 @@ Partial Public Class GetPlanBorder
         progress.StartProgress("图纸划分")
 
         Dim GetDrawingBorder As New DorroVio.GetBorder
-        Dim AxisToBz As Double = projDBManage.ProjectDefaultDb.Parameter(BuildParameter.Axis_AxisToDim_MaxDist).AsDouble
-        GetDrawingBorder.DisAxisToBz = AxisToBz
+        GetDrawingBorder.DisAxisToBz = projDBManage.ProjectDefaultDb.Parameter(BuildParameter.Axis_AxisToDim_MaxDist).AsDouble
         Dim selbo As List(Of DorroVio.GetBorder.OutPutData) = GetDrawingBorder.GetPlaneSegmentation(mxCadObj, regionMinpt, regionMaxpt, matchSureKeyWordItem.Regex, matchSureKeyWordItem.UnRegex,
                                                                                matchSureKeyWordItem.Sure, True)
         progress.SetProgress("图纸划分", selbo.Count)

@@ -214,9 +214,7 @@ Partial Public Class JCTableChangeForm
 
 
         Dim serTable = New ComTableServer(listObject, listText)
-        Dim listCells As List(Of Cell) = serTable.GetAllTextCells
-
-        Return listCells
+        Return serTable.GetAllTextCells
     End Function
 
     Private Sub Loadgrdsrc(maxColumn As Integer)

@@ -1010,8 +1010,7 @@ Public Class TableCurrency
                             Dim tmpGRebar As New HoopingRebar
                             tmpGRebar.isEdit = 1
                             tmpGRebar.info = stirrup
-                            Dim tmps As String = GetHcjxy(s, dfg)
-                            tmpGRebar.cjxy = tmps
+                            tmpGRebar.cjxy = GetHcjxy(s, dfg)
                             newColumnRebar.pRebarManage.ListHoopingRebar.Add(tmpGRebar)
                         Next
 
@@ -1114,8 +1113,7 @@ Public Class TableCurrency
                             Dim tmpGRebar As New HoopingRebar
                             tmpGRebar.isEdit = 1
                             tmpGRebar.info = stirrup
-                            Dim tmps As String = GetHcjxy(s, dfg)
-                            tmpGRebar.cjxy = tmps
+                            tmpGRebar.cjxy = GetHcjxy(s, dfg)
                             newColumnRebar.pRebarManage.ListHoopingRebar.Add(tmpGRebar)
                         Next
 
