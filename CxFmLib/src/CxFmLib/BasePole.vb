@@ -1773,8 +1773,7 @@ Namespace CxFmLib
 
             Dim newProfile As MxDrawPolyline = PolylineUtil.NewPolyline(newPoints, True)
             ' The new edge keeps the old layer and colour, and way 51 records the rescale.
-            Dim newEage As PoleEage = New PoleEage(newProfile, pPole.PoleEage.Layer, pPole.PoleEage.Color)
-            pPole.PoleEage = newEage
+            pPole.PoleEage = New PoleEage(newProfile, pPole.PoleEage.Layer, pPole.PoleEage.Color)
             pPole.PoleRecoWay.Add(51)
             Return True
         End Function

@@ -475,8 +475,7 @@ Partial Public Class GeneralFunction
                                 noSelectionEntities(i) = m_ListEntity(i)
                             Next
 
-                            Dim resutlBlock As MxDrawXLib.MxDrawBlockReference = GraphicConstruct.ConstructBlockReference(pCadObj, noSelectionEntities, Me.basePt, "", False, False)
-                            Me.ConstructBlock = resutlBlock
+                            Me.ConstructBlock = GraphicConstruct.ConstructBlockReference(pCadObj, noSelectionEntities, Me.basePt, "", False, False)
 
                         Else
                             Dim basePt1 As MxDrawXLib.MxDrawPoint = basePt.value()
