@@ -198,9 +198,9 @@ Public Class MxDbOperation
             Return True
         ElseIf TypeOf pEntity Is MxDrawCircle Then
 
-            Dim pText As MxDrawCircle = TryCast(pEntity, MxDrawCircle)
+            Dim pCircle As MxDrawCircle = TryCast(pEntity, MxDrawCircle)
 
-            Dim circleNews As MxDrawCircle = MxGraphic.GraphicConstruct.ConstructCircle(pText.Center, pText.Radius)
+            Dim circleNews As MxDrawCircle = MxGraphic.GraphicConstruct.ConstructCircle(pCircle.Center, pCircle.Radius)
 
             listCircle.Add(circleNews)
 
@@ -428,58 +428,58 @@ Public Class MxDbOperation
 
         iter.Start(True, True)
 
-        Dim dicText As New Dictionary(Of String, List(Of MBHatch))
+        Dim dicHatch As New Dictionary(Of String, List(Of MBHatch))
 
         While Not iter.Done()
             Dim pEnt As MxDrawEntity = iter.GetEntity
 
-            GetHATCH(pEnt, Nothing, dicText)
+            GetHATCH(pEnt, Nothing, dicHatch)
 
             iter.Step(True, True)
         End While
 
-        Return dicText
+        Return dicHatch
     End Function
 
     ''' <summary>
     ''' 获取实体包含的填充
     ''' </summary>
     ''' <param name="pEnt"></param>
-    Private Shared Sub GetHATCH(pEnt As MxDrawEntity, pLayer As String, dicListText As Dictionary(Of String, List(Of MBHatch)))
+    Private Shared Sub GetHATCH(pEnt As MxDrawEntity, pLayer As String, dicListHatch As Dictionary(Of String, List(Of MBHatch)))
 
-        Dim pText As MBHatch = Nothing
+        Dim pHatch As MBHatch = Nothing
         Select Case pEnt.Dxf0
             Case DxfNameEnum.HATCH
                 '图廊图限 
-                Dim DxfText As MxDrawHatch = pEnt
-                pText = NewHatch(DxfText)
+                Dim mxHatch As MxDrawHatch = pEnt
+                pHatch = NewHatch(mxHatch)
             Case Else
         End Select
 
         ' Hatches with no line or arc boundary pieces are not recorded.
-        If pText IsNot Nothing AndAlso pText.Curves.Count > 0 Then
+        If pHatch IsNot Nothing AndAlso pHatch.Curves.Count > 0 Then
             If pLayer Is Nothing Then
                 pLayer = pEnt.Layer
             End If
-            Dim kjuhlist As List(Of MBHatch) = Nothing
-            If dicListText.TryGetValue(pLayer, kjuhlist) Then
-                kjuhlist.Add(pText)
+            Dim hatchList As List(Of MBHatch) = Nothing
+            If dicListHatch.TryGetValue(pLayer, hatchList) Then
+                hatchList.Add(pHatch)
             Else
-                kjuhlist = New List(Of MBHatch)
-                kjuhlist.Add(pText)
-                dicListText.Add(pLayer, kjuhlist)
+                hatchList = New List(Of MBHatch)
+                hatchList.Add(pHatch)
+                dicListHatch.Add(pLayer, hatchList)
             End If
         End If
 
     End Sub
 
-    Private Shared Function NewHatch(pText As MxDrawHatch) As MBHatch
+    Private Shared Function NewHatch(pHatch As MxDrawHatch) As MBHatch
         Dim MBHatch As New MBHatch
-        MBHatch.Layer = pText.Layer
-        MBHatch.HatchStyle = pText.HatchStyle
+        MBHatch.Layer = pHatch.Layer
+        MBHatch.HatchStyle = pHatch.HatchStyle
 
-        MBHatch.PatternName = pText.PatternName
-        Dim ress As MxDrawResbuf = pText.GetPolylines()
+        MBHatch.PatternName = pHatch.PatternName
+        Dim ress As MxDrawResbuf = pHatch.GetPolylines()
         For i As Integer = 0 To ress.Count - 1
             Dim ent As MxDrawEntity = ress.AtObject(i)
             Dim explodeEent() As MxDrawEntity = MxGraphic.GraphicParameter.ExplodeEntity(ent, False)
@@ -495,8 +495,8 @@ Public Class MxDbOperation
                     Dim pLnew As CxCurve = New CxLine(pLine.StartPoint, pLine.EndPoint)
                     MBHatch.Curves.Add(pLnew)
                 ElseIf TypeOf csEnt Is MxDrawArc Then
-                    Dim pLine As MxDrawArc = TryCast(csEnt, MxDrawArc)
-                    Dim pLnew As CxCurve = New CxArc(pLine.StartAngle, pLine.EndAngle, pLine.Center, pLine.Radius)
+                    Dim pArc As MxDrawArc = TryCast(csEnt, MxDrawArc)
+                    Dim pLnew As CxCurve = New CxArc(pArc.StartAngle, pArc.EndAngle, pArc.Center, pArc.Radius)
                     MBHatch.Curves.Add(pLnew)
                 End If
             Next
@@ -531,11 +531,11 @@ Public Class MxDbOperation
             Dim pLine As MxDrawLine = TryCast(arr, MxDrawLine)
             allLine.Add(MxGraphic.GraphicConstruct.ConstructLine(pLine.StartPoint, pLine.EndPoint))
         ElseIf TypeOf arr Is MxDrawArc Then
-            Dim pLine As MxDrawArc = TryCast(arr, MxDrawArc)
-            allArc.Add(MxGraphic.GraphicConstruct.ConstructArc(pLine.StartAngle, pLine.EndAngle, pLine.Center, pLine.Radius))
+            Dim pArc As MxDrawArc = TryCast(arr, MxDrawArc)
+            allArc.Add(MxGraphic.GraphicConstruct.ConstructArc(pArc.StartAngle, pArc.EndAngle, pArc.Center, pArc.Radius))
         ElseIf TypeOf arr Is MxDrawCircle Then
-            Dim pLine As MxDrawCircle = TryCast(arr, MxDrawCircle)
-            allCircle.Add(MxGraphic.GraphicConstruct.ConstructCircle(pLine.Center, pLine.Radius))
+            Dim pCircle As MxDrawCircle = TryCast(arr, MxDrawCircle)
+            allCircle.Add(MxGraphic.GraphicConstruct.ConstructCircle(pCircle.Center, pCircle.Radius))
         End If
     End Sub
 
@@ -630,13 +630,13 @@ Public Class MxDbOperation
             If pLayer Is Nothing Then
                 pLayer = pEnt.Layer
             End If
-            Dim kjuhlist As List(Of MBText) = Nothing
-            If dicListText.TryGetValue(pLayer, kjuhlist) Then
-                kjuhlist.Add(pText)
+            Dim textList As List(Of MBText) = Nothing
+            If dicListText.TryGetValue(pLayer, textList) Then
+                textList.Add(pText)
             Else
-                kjuhlist = New List(Of MBText)
-                kjuhlist.Add(pText)
-                dicListText.Add(pLayer, kjuhlist)
+                textList = New List(Of MBText)
+                textList.Add(pText)
+                dicListText.Add(pLayer, textList)
             End If
         End If
 
@@ -799,11 +799,11 @@ Public Class MxDbOperation
                 Dim pLine As MxDrawLine = TryCast(pCurve, MxDrawLine)
                 allLine.Add(MxGraphic.GraphicConstruct.ConstructLine(pLine.StartPoint, pLine.EndPoint))
             ElseIf TypeOf pCurve Is MxDrawArc Then
-                Dim pLine As MxDrawArc = TryCast(pCurve, MxDrawArc)
-                allArc.Add(MxGraphic.GraphicConstruct.ConstructArc(pLine.StartAngle, pLine.EndAngle, pLine.Center, pLine.Radius))
+                Dim pArc As MxDrawArc = TryCast(pCurve, MxDrawArc)
+                allArc.Add(MxGraphic.GraphicConstruct.ConstructArc(pArc.StartAngle, pArc.EndAngle, pArc.Center, pArc.Radius))
             ElseIf TypeOf pCurve Is MxDrawCircle Then
-                Dim pLine As MxDrawCircle = TryCast(pCurve, MxDrawCircle)
-                allCircle.Add(MxGraphic.GraphicConstruct.ConstructCircle(pLine.Center, pLine.Radius))
+                Dim pCircle As MxDrawCircle = TryCast(pCurve, MxDrawCircle)
+                allCircle.Add(MxGraphic.GraphicConstruct.ConstructCircle(pCircle.Center, pCircle.Radius))
             End If
         Next
 
@@ -1065,15 +1065,15 @@ Public Class MxDbOperation
         If pArc Is Nothing Then
             Return COMMON_POINT_IN_LINE
         End If
-        Dim dddssd As String = ""
+        Dim orientation As String = ""
         Dim cir As MxDrawCircle = MxGraphic.GraphicConstruct.ConstructCircle(pArc.Center, pArc.Radius)
         Dim poly As MxDrawPolyline = MxMath.PolylineUtil.NewPolyline(cir)
         If MxMath.PolylineUtil.IsPointInPolygon2(pt, poly, 1) Then
-            dddssd = COMMON_POINT_RIGHT
+            orientation = COMMON_POINT_RIGHT
         Else
-            dddssd = COMMON_POINT_LEFT
+            orientation = COMMON_POINT_LEFT
         End If
-        Return dddssd
+        Return orientation
 
     End Function
 
@@ -1451,8 +1451,8 @@ Public Class MxDbOperation
         ' The turn direction of the first three vertices decides which way the edges run, so the
         ' polyline needs at least three vertices. If those three are collinear, neither branch
         ' runs, no edges are built, and the function returns 0.
-        Dim tmep1 = JudgePtOrientation(pPolyline.GetPointAt(0), pPolyline.GetPointAt(1), pPolyline.GetPointAt(2))
-        If tmep1 = COMMON_POINT_LEFT Then
+        Dim orientation = JudgePtOrientation(pPolyline.GetPointAt(0), pPolyline.GetPointAt(1), pPolyline.GetPointAt(2))
+        If orientation = COMMON_POINT_LEFT Then
             ' The edges are built end to start (i+1 to i) here and start to end in the other
             ' branch, so the boundary is walked with the same turning direction either way. The
             ' last vertex is joined back to vertex 0, which closes the boundary.
@@ -1469,7 +1469,7 @@ Public Class MxDbOperation
                 Dim line = MxGraphic.GraphicConstruct.ConstructLine(pt2, pt3)
                 lineList.Add(line)
             Next
-        ElseIf tmep1 = COMMON_POINT_RIGHT Then
+        ElseIf orientation = COMMON_POINT_RIGHT Then
             For i = 0 To pPolyline.NumVerts - 1
                 Dim pt2 As MxDrawPoint = New MxDrawPoint()
                 Dim pt3 As MxDrawPoint = New MxDrawPoint()
