@@ -58,11 +58,11 @@ Namespace Execute
         Public Shared Function ChangeGjShape(ByVal listPoint As List(Of MxDrawPoint)) As List(Of MxDrawEntity)
 
             Dim cadType As Type = System.Reflection.Assembly.Load(My.Resources.DmCommandModul).GetType(My.Resources.GjShapeTool)
-            Dim dctLcx = Activator.CreateInstance(cadType)
+            Dim shapeTool = Activator.CreateInstance(cadType)
             Dim methods = cadType.GetMethods()
             ' If the method name is not found, GetMethod returns Nothing and Invoke then throws.
             ' Exceptions raised inside the target arrive wrapped in TargetInvocationException.
-            Dim obj = cadType.GetMethod(My.Resources.GetGjMxDrawEntitys).Invoke(dctLcx, New Object() {listPoint})
+            Dim obj = cadType.GetMethod(My.Resources.GetGjMxDrawEntitys).Invoke(shapeTool, New Object() {listPoint})
             ' A Nothing result becomes an empty list, so callers never receive Nothing. Any other
             ' return type makes CType throw InvalidCastException.
             If (obj Is Nothing) Then
