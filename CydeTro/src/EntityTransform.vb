@@ -62,13 +62,13 @@ Public Class EntityTransform
         bankInclusiveArea.Add2(startLineEndPt)
         bankInclusiveArea.Add2(endLineEndPt)
         bankInclusiveArea.Add2(endLinestartPt)
-        Dim ants As List(Of MxDrawEntity) = GetEntitiesByBoundPts(levelNum, entityType, bankInclusiveArea)
+        Dim ents As List(Of MxDrawEntity) = GetEntitiesByBoundPts(levelNum, entityType, bankInclusiveArea)
         ' An empty selection shows a message and nothing is copied.
-        If ants.Count = 0 Then
+        If ents.Count = 0 Then
             MessageBox.Show("所选轴线范围内没有需要复制的图元！")
             Exit Sub
         End If
-        CopyTo(ants, targetLineRefrencePoint, targetLineStartPt)
+        CopyTo(ents, targetLineRefrencePoint, targetLineStartPt)
     End Sub
 
     ''' <summary>
@@ -78,7 +78,7 @@ Public Class EntityTransform
     ''' <param name="entityType">图元类型</param>
     ''' <param name="mirrorAxis">镜像轴线范围</param>
     Public Shared Function MirrorByAxis(ByVal levelNum As Integer, ByVal entityType As String, ByVal mirrorAxis As MxDrawLine) As List(Of MxDrawEntity)
-        Dim ants As New List(Of MxDrawEntity)
+        Dim ents As New List(Of MxDrawEntity)
         CurrentLevelNum = levelNum
         If m_DicAxis Is Nothing Then
             GetAxisDic()
@@ -88,16 +88,16 @@ Public Class EntityTransform
         Dim drawPoint1 As MxDrawPoint = New MxDrawPointClass()
         Dim drawPoint2 As MxDrawPoint = New MxDrawPointClass()
         If Not GetBoundPtsForMirror(mirrorAxis, leftBoundPts, rightBoundPts, drawPoint1, drawPoint2) Then
-            Return ants
+            Return ents
         End If
 
         Dim leftEnts As List(Of MxDrawEntity) = GetEntitiesByBoundPts(levelNum, entityType, leftBoundPts)
         Dim rightEnts As List(Of MxDrawEntity) = GetEntitiesByBoundPts(levelNum, entityType, rightBoundPts)
         ' Each side is checked as a separate batch. Copies already made from the left side are not
         ' excluded as batch copies when the right side is checked.
-        ants.AddRange(MirrorTo(leftEnts, drawPoint1, drawPoint2))
-        ants.AddRange(MirrorTo(rightEnts, drawPoint1, drawPoint2))
-        Return ants
+        ents.AddRange(MirrorTo(leftEnts, drawPoint1, drawPoint2))
+        ents.AddRange(MirrorTo(rightEnts, drawPoint1, drawPoint2))
+        Return ents
     End Function
 
     ''' <summary>
@@ -153,8 +153,8 @@ Public Class EntityTransform
         ' Components are selected by layer only: "LV", then the floor number, then the type text,
         ' e.g. floor 3 gives "LV3" followed by entityType.
         Dim layerName As String = "LV" & levelNum & entityType
-        Dim ants As List(Of MxDrawEntity) = GraphicFilter.GetEntityOfPs(boundPts, layerName, Nothing, True, False)
-        Return ants
+        Dim ents As List(Of MxDrawEntity) = GraphicFilter.GetEntityOfPs(boundPts, layerName, Nothing, True, False)
+        Return ents
     End Function
 
 
