@@ -439,7 +439,7 @@ Public Class MXCadDrawClass
                 Return ConstructGraphy(tTextStr, ttextOrigpt, tMaxPt, tMinPt, 100, titemAngle)
             End If
         ElseIf TypeOf entity Is MxDrawPolyline Then
-            Dim tResbuf As MxDrawResbuf = (CType(entity, MxDrawEntity)).GetProp(enumProperty.UNIONBLOCKDATA)
+            Dim tResbuf As MxDrawResbuf = entity.GetProp(enumProperty.UNIONBLOCKDATA)
             If tResbuf Is Nothing Then
                 Return Nothing
             End If
