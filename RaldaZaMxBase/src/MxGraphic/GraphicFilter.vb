@@ -78,8 +78,7 @@ Namespace MxGraphic
          ' The empty check must stay ahead of the visible branch, which reads Item(0) to reach the
          ' layer table.
          If selSet.Count = 0 Then
-            Dim emptyEntities = New MxDrawEntity(-1) {}
-            Return emptyEntities
+            Return New MxDrawEntity(-1) {}
          Else
             ' Hidden layers are read from the database of the first selected entity, so all the
             ' entities are taken to come from one drawing. An entity is kept only if it is
@@ -133,8 +132,7 @@ Namespace MxGraphic
          Marshal.ReleaseComObject(filter)
 
          If selSet.Count = 0 Then
-            Dim emptyBlocks = New MxDrawBlockReference(-1) {}
-            Return emptyBlocks
+            Return New MxDrawBlockReference(-1) {}
          Else
             Dim blocks = New MxDrawBlockReference(selSet.Count - 1) {}
             For i As Integer = 0 To selSet.Count - 1
@@ -159,8 +157,7 @@ Namespace MxGraphic
          Marshal.ReleaseComObject(filter)
 
          If selSet.Count = 0 Then
-            Dim emptyDimensions = New MxDrawDimension(-1) {}
-            Return emptyDimensions
+            Return New MxDrawDimension(-1) {}
          Else
             Dim dimensions = New MxDrawDimension(selSet.Count - 1) {}
             For i As Integer = 0 To selSet.Count - 1
@@ -186,8 +183,7 @@ Namespace MxGraphic
          If exitState <> MxExitState.Blank AndAlso exitState <> MxExitState.Enter Then Return Nothing
 
          If selSet.Count = 0 Then
-            Dim emptyEntities = New MxDrawEntity(-1) {}
-            Return emptyEntities
+            Return New MxDrawEntity(-1) {}
          Else
             Dim entities = New MxDrawEntity(selSet.Count - 1) {}
             For i As Integer = 0 To selSet.Count - 1
@@ -209,8 +205,7 @@ Namespace MxGraphic
          Marshal.ReleaseComObject(filter)
 
          If selSet.Count = 0 Then
-            Dim emptyEntities = New MxDrawEntity(-1) {}
-            Return emptyEntities
+            Return New MxDrawEntity(-1) {}
          Else
             Dim entities = New MxDrawEntity(selSet.Count - 1) {}
             For i As Integer = 0 To selSet.Count - 1
@@ -322,8 +317,7 @@ Namespace MxGraphic
          If rbfFilterParam IsNot Nothing Then Marshal.ReleaseComObject(rbfFilterParam)
 
          If selectEntitys.Count = 0 Then
-            Dim result = New MxDrawEntity(-1) {}
-            Return result
+            Return New MxDrawEntity(-1) {}
          Else
             Dim entitys = New MxDrawEntity(selectEntitys.Count - 1) {}
             For i As Integer = 0 To selectEntitys.Count - 1
@@ -351,8 +345,7 @@ Namespace MxGraphic
          End If
 
          If selectEntitys.Count = 0 Then
-            Dim resultEntity = New MxDrawEntity(-1) {}
-            Return resultEntity
+            Return New MxDrawEntity(-1) {}
          Else
             Dim result = New MxDrawEntity(selectEntitys.Count - 1) {}
             For i As Integer = 0 To selectEntitys.Count - 1
@@ -371,7 +364,7 @@ Namespace MxGraphic
          End If
          If Not String.IsNullOrWhiteSpace(entityType) Then
             If rbfFilter Is Nothing Then rbfFilter = New MxDrawResbuf()
-            rbfFilter.AddStringEx(CStr(entityType), 5020)
+            rbfFilter.AddStringEx(entityType, 5020)
          End If
 
          Dim entityObjs As MxDrawEntity() = GetEntityByRect(minPoint, maxPoint, rbfFilter)
@@ -391,8 +384,7 @@ Namespace MxGraphic
          selSet.Select(MCAD_McSelect.mcSelectionSetCrossing, minPoint, maxPoint, rbfFilter)
 
          If selSet.Count = 0 Then
-            Dim resultEntity = New MxDrawEntity(-1) {}
-            Return resultEntity
+            Return New MxDrawEntity(-1) {}
          Else
             Dim arrayEntity = New MxDrawEntity(selSet.Count - 1) {}
             For i As Integer = 0 To selSet.Count - 1
@@ -412,8 +404,7 @@ Namespace MxGraphic
          End If
 
          If selSet.Count = 0 Then
-            Dim resultEntity = New MxDrawEntity(-1) {}
-            Return resultEntity
+            Return New MxDrawEntity(-1) {}
          Else
             If sortByHandle Then
                Dim lstEntity = New List(Of MxDrawEntity)(selSet.Count)
@@ -445,11 +436,11 @@ Namespace MxGraphic
          Dim rbfFilter As MxDrawResbuf = Nothing
          If Not String.IsNullOrWhiteSpace(layerName) Then
             rbfFilter = New MxDrawResbuf()
-            rbfFilter.AddStringEx(CStr(layerName), 8)
+            rbfFilter.AddStringEx(layerName, 8)
          End If
          If Not String.IsNullOrWhiteSpace(entityType) Then
             If rbfFilter Is Nothing Then rbfFilter = New MxDrawResbuf()
-            rbfFilter.AddStringEx(CStr(entityType), 5020)
+            rbfFilter.AddStringEx(entityType, 5020)
          End If
 
          Dim entityObjs As MxDrawEntity() = GetEntityByPolygon(boundPts, getHideEntity, rbfFilter, False)
@@ -474,8 +465,7 @@ Namespace MxGraphic
          End If
 
          If selSet.Count = 0 Then
-            Dim resultEntity = New MxDrawEntity(-1) {}
-            Return resultEntity
+            Return New MxDrawEntity(-1) {}
          Else
             If sortByHandle Then
                Dim lstEntity = New List(Of MxDrawEntity)(selSet.Count)
@@ -503,8 +493,7 @@ Namespace MxGraphic
          Dim result As MxDrawResbuf = CType(cadObj.GetGroup(groupName), MxDrawResbuf)
 
          If result Is Nothing Then
-            Dim noEntity = New MxDrawEntity(-1) {}
-            Return noEntity
+            Return New MxDrawEntity(-1) {}
          Else
             If result.Count > 0 Then
                Dim groupEntitys = New MxDrawEntity(result.Count - 1) {}
@@ -911,8 +900,7 @@ Namespace MxGraphic
          Dim selSet = New MxDrawSelectionSet()
          selSet.Select(CType(9, MCAD_McSelect), Nothing, Nothing, rbfFilter)
          If selSet.Count = 0 Then
-            Dim noEntity = New MxDrawEntity(-1) {}
-            Return noEntity
+            Return New MxDrawEntity(-1) {}
          Else
             Dim allEntities = New MxDrawEntity(selSet.Count - 1) {}
             For i As Integer = 0 To selSet.Count - 1
