@@ -216,18 +216,18 @@ Public Class PickObject
     ''' </summary>
     Public Shared Function GetArrayCurve(cusEntity As MxDrawCustomEntity) As List(Of MxDrawCurve)
         Dim num As Integer = cusEntity.GetLong("CurveCount")
-        Dim arrar As List(Of MxDrawCurve) = New List(Of MxDrawCurve)()
+        Dim curves As List(Of MxDrawCurve) = New List(Of MxDrawCurve)()
 
         For i As Integer = 1 To num
             Dim startPt As MxDrawPoint = cusEntity.GetPoint("CurveStartPt" & i)
-            Dim blug As Double = cusEntity.GetDouble("CurveStartBulge" & i)
+            Dim bulge As Double = cusEntity.GetDouble("CurveStartBulge" & i)
             Dim endPt As MxDrawPoint = cusEntity.GetPoint("CurveEndPt" & i)
             Dim pline As MxDrawPolyline = New MxDrawPolyline()
-            pline.AddVertexAt(startPt, blug, -1, -1)
+            pline.AddVertexAt(startPt, bulge, -1, -1)
             pline.AddVertexAt(endPt, 0, -1, -1)
-            arrar.Add(pline)
+            curves.Add(pline)
         Next
 
-        Return arrar
+        Return curves
     End Function
 End Class

@@ -22,8 +22,8 @@ Friend Class ShowGraphyForm
             If TypeOf obj Is MxDrawXLib.MxDrawEntity Then
                 CadObj.DrawEntity(obj)
             ElseIf TypeOf obj Is MxDrawXLib.MxDrawPoint Then
-                Dim Pxf = CType(obj, MxDrawXLib.MxDrawPoint)
-                CadObj.DrawCircle(Pxf, 3)
+                Dim pt = CType(obj, MxDrawXLib.MxDrawPoint)
+                CadObj.DrawCircle(pt, 3)
             End If
         Next
     End Sub
