@@ -249,7 +249,7 @@ Public Class LayerOperate
         layerIterato = layerTabPtr.NewIterator
 
 
-        If isVisible = True Then
+        If isVisible Then
 
             ' Every record in the table is switched, including the current layer.
             Do While layerIterato.Done = False
