@@ -595,8 +595,8 @@ Public Class MxDbOperation
                     Dim DxfText As MxDrawText = pEnt
                     pText = NewMBText(DxfText)
                 Case DxfNameEnum.INSERT
-                    Dim DxfText As MxDrawBlockReference = pEnt
-                    Dim ress As MxDrawResbuf = DxfText.Explode()
+                    Dim blockRef As MxDrawBlockReference = pEnt
+                    Dim ress As MxDrawResbuf = blockRef.Explode()
                     For i As Integer = 0 To ress.Count - 1
                         Dim ent As MxDrawEntity
                         ent = ress.AtObject(i)
@@ -604,7 +604,7 @@ Public Class MxDbOperation
                     Next
                     ' The block reference is erased from the database being scanned once its
                     ' pieces have been read.
-                    DxfText.Erase()
+                    blockRef.Erase()
                 Case DxfNameEnum.LWPOLYLINE
                     Dim explodeEent() As MxDrawEntity = MxGraphic.GraphicParameter.ExplodeEntity(pEnt, False)
                     If explodeEent IsNot Nothing Then
