@@ -22,11 +22,11 @@ Public Class ControlManage
     ''' Only Bar and DockPanel are switched; other registered components stay unchanged.
     ''' </summary>
     Sub SetVisible(pEControlName As EControlName, bn As Boolean)
-        Dim pVisible As Component = mDic(pEControlName)
-        If TypeOf pVisible Is Bar Then
-            DirectCast(pVisible, Bar).Visible = bn
-        ElseIf TypeOf pVisible Is DockPanel Then
-            DirectCast(pVisible, DockPanel).Visible = bn
+        Dim pComponent As Component = mDic(pEControlName)
+        If TypeOf pComponent Is Bar Then
+            DirectCast(pComponent, Bar).Visible = bn
+        ElseIf TypeOf pComponent Is DockPanel Then
+            DirectCast(pComponent, DockPanel).Visible = bn
         End If
     End Sub
     ''' <summary>
@@ -35,11 +35,11 @@ Public Class ControlManage
     ''' <param name="pEControlName"></param>
     ''' <returns></returns>
     Function GetVisible(pEControlName As EControlName) As Boolean
-        Dim pVisible As Component = mDic(pEControlName)
-        If TypeOf pVisible Is Bar Then
-            Return DirectCast(pVisible, Bar).Visible
-        ElseIf TypeOf pVisible Is Control Then
-            Return DirectCast(pVisible, Control).Visible
+        Dim pComponent As Component = mDic(pEControlName)
+        If TypeOf pComponent Is Bar Then
+            Return DirectCast(pComponent, Bar).Visible
+        ElseIf TypeOf pComponent Is Control Then
+            Return DirectCast(pComponent, Control).Visible
         End If
         ' Components that are neither Bar nor Control report False.
         Return False
