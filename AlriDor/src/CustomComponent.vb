@@ -24,7 +24,6 @@ Public Class CustomComponent
     ''' </summary>
     Public Sub SetVisible(ByVal value As Boolean)
         If mCpt Is Nothing Then Return
-        If mCpt Is Nothing Then Return
         Dim propertyInfo = mCpt.GetType().GetProperty("Visible")
 
         If propertyInfo Is Nothing Then Return
