@@ -727,14 +727,14 @@ Public Class CadCore
         End If
         ' Holds the trace point count from before the engine handles the click. It decides
         ' below whether the last trace point is dropped.
-        Dim Step1Num As Integer
+        Dim traceNumBeforeClick As Integer
         If CoreObj.Tool = ToolInfo.ObjectCut Then ' 截断打断图形时禁止移动窗体
             If PanelForm IsNot Nothing Then
                 PanelForm.Enabled = False
             End If
         End If
         If CoreObj.Tool = ToolInfo.ObjectSplit Then
-            Step1Num = GetTracePS(True)
+            traceNumBeforeClick = GetTracePS(True)
         End If
         Try
             CoreObj.MouseClick(e.Button, e.X, e.Y)
@@ -768,7 +768,7 @@ Public Class CadCore
                 ' After the trace is refreshed, the last point is dropped for ObjectBreak. For
                 ' ObjectSplit it is dropped only when one trace point existed before the
                 ' click. For example, 5 points become 4.
-                If ((CoreObj.Tool = ToolInfo.ObjectSplit AndAlso Step1Num = 1) OrElse CoreObj.Tool = ToolInfo.ObjectBreak) AndAlso TraceSrc.Length > 0 Then
+                If ((CoreObj.Tool = ToolInfo.ObjectSplit AndAlso traceNumBeforeClick = 1) OrElse CoreObj.Tool = ToolInfo.ObjectBreak) AndAlso TraceSrc.Length > 0 Then
                     ReDim Preserve TraceSrc(TraceSrc.Length - 2)
                     ReDim Preserve TraceOri(TraceOri.Length - 2)
                     ReDim Preserve TraceReal(TraceReal.Length - 2)
