@@ -1018,10 +1018,10 @@ Public Class CadCore
     End Sub
 
     Private Sub SetFormCursor()
-        ' Tool 1 always gets the hand cursor, whatever thisCursor holds. Cursor(Type, String)
+        ' The pan tool always gets the hand cursor, whatever thisCursor holds. Cursor(Type, String)
         ' loads an embedded resource from this type's assembly, scoped to its namespace, so
         ' the .cur files must stay embedded under these names.
-        If CoreObj.Tool = 1 Then
+        If CoreObj.Tool = ToolInfo.PanTool Then
             PanelDraw.Cursor = System.Windows.Forms.Cursors.Hand
         Else
             Select Case thisCursor
