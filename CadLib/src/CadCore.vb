@@ -1059,7 +1059,6 @@ Public Class CadCore
             ' Overwrite is on, so existing files with the new name are replaced.
             IO.File.Copy(DataPath + "\默认数据.emp", DataPath + Name + ".emp", True)
             IO.File.Copy(DataPath + "\默认数据.eml", DataPath + Name + ".eml", True)
-            IO.File.Copy(DataPath + "\默认数据.eml", DataPath + Name + ".eml", True)
             IO.File.Copy(DataPath + "\默认数据.DAT", DataPath + Name + ".dat", True)
         Finally
             System.Threading.Monitor.Exit(lockObj)
