@@ -22,7 +22,7 @@ Public NotInheritable Class ArcBlock
     '-----------------------------------------------------------------------------
     Public Sub New()
         MyBase.New()
-        ObjCode = 61
+        ObjCode = GraphyType.MultiArc
     End Sub
     '-----------------------------------------------------------------------------
     '機能：データの読み込み

@@ -16,7 +16,7 @@ Public NotInheritable Class ArcExBlock
     ''' <remarks></remarks>
     Public EndAng As Double
     Public Sub New()
-        ObjCode = 11
+        ObjCode = GraphyType.Arc
     End Sub
     Public Overrides Function Read(ByRef CoreObj As MapFileCoreLib.MIGraphy, ByVal fno As Integer, ByVal fid As Integer, ByRef rec As GraphyRec) As Boolean
         Dim Param() As Double = Nothing

@@ -13,7 +13,7 @@ Public NotInheritable Class EllipseBlock
     Public Sub New()
         ' ObjCode is the record kind passed to GetObj in Read.
         MyBase.New()
-        ObjCode = 26
+        ObjCode = GraphyType.Circle
     End Sub
 
     '-----------------------------------------------------------------------------

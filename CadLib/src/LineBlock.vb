@@ -12,7 +12,7 @@ Public NotInheritable Class LineBlock
     '-----------------------------------------------------------------------------
     Public Sub New()
         MyBase.New()
-        ObjCode = 5
+        ObjCode = GraphyType.Line
     End Sub
 
 	''' <summary>

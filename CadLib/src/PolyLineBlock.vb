@@ -20,7 +20,7 @@ Public NotInheritable Class PolyLineBlock
     '-----------------------------------------------------------------------------
     Public Sub New()
         MyBase.New()
-        ObjCode = 60
+        ObjCode = GraphyType.MultiLine
     End Sub
 
     ''' <summary>

@@ -11,7 +11,7 @@ Public NotInheritable Class PolyLineExBlock
     Public ps() As Drawing.Point
 
     Public Sub New()
-        ObjCode = 8
+        ObjCode = GraphyType.PolyLine
     End Sub
 
     Public Overrides Function Read(ByRef CoreObj As MapFileCoreLib.MIGraphy, ByVal fno As Integer, ByVal fid As Integer, ByRef rec As GraphyRec) As Boolean

@@ -14,7 +14,7 @@ Public NotInheritable Class RectBlock
         ' ObjCode is the record kind passed to GetObj in Read. Changing it changes which records
         ' this block accepts.
         MyBase.New()
-        ObjCode = 20
+        ObjCode = GraphyType.Rect
     End Sub
 
     '-----------------------------------------------------------------------------

@@ -16,7 +16,7 @@ Public NotInheritable Class TextObjectBlock
     '-----------------------------------------------------------------------------
     Public Sub New()
         MyBase.New()
-        ObjCode = 17
+        ObjCode = GraphyType.Point
     End Sub
 
     '-----------------------------------------------------------------------------

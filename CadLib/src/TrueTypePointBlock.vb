@@ -17,7 +17,7 @@ Public NotInheritable Class TrueTypePointBlock
     '-----------------------------------------------------------------------------
     Public Sub New()
         MyBase.New()
-        ObjCode = 41
+        ObjCode = GraphyType.TTFPoint
     End Sub
 
 	''' <summary>

@@ -12,7 +12,7 @@ Public NotInheritable Class UnionBlock
     Private isSort As Boolean = False
     Sub New()
         ' Read passes this code to GetObj when fetching the record.
-        ObjCode = 63
+        ObjCode = GraphyType.Area
     End Sub
 
     ''' <summary>
