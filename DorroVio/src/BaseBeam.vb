@@ -57,7 +57,7 @@ Public Class BaseBeam
             Return Nothing
         End If
         Dim listT As New List(Of CxText)
-        Dim TECh = RaldaZa.MxBase.MxMath.GeometryMath.RadianToAngle(pEnt.Rotation)
+        Dim entAngle = RaldaZa.MxBase.MxMath.GeometryMath.RadianToAngle(pEnt.Rotation)
         For Each pText As MxDrawText In reList
             ' Claimed texts are skipped, and only texts parallel or anti-parallel within 1 degree
             ' are kept. Nothing is returned instead of an empty list, and callers test for
@@ -65,7 +65,7 @@ Public Class BaseBeam
             If mIdSet.Contains(pText.ObjectID) Then
                 Continue For
             End If
-            If RaldaZa.MxBase.MxMath.GeometryMath.IsSameOrInverseAngle(TECh, RaldaZa.MxBase.MxMath.GeometryMath.RadianToAngle(pText.Rotation), 1) = False Then
+            If RaldaZa.MxBase.MxMath.GeometryMath.IsSameOrInverseAngle(entAngle, RaldaZa.MxBase.MxMath.GeometryMath.RadianToAngle(pText.Rotation), 1) = False Then
                 Continue For
             End If
             Dim textblock = BelneVia.Geometry.CxText.Create(pText)
@@ -173,9 +173,9 @@ Public Class BaseBeam
         ' of perpendicular to the text and not yet claimed.
         Dim textBox As New CxBox(boundPs)
         Dim pline = RaldaZa.MxBase.MxMath.PolylineUtil.NewPolyline(boundPs, True)
-        Dim TCh = RaldaZa.MxBase.MxMath.GeometryMath.RadianToAngle(pText.Rotation)
+        Dim textAngle = RaldaZa.MxBase.MxMath.GeometryMath.RadianToAngle(pText.Rotation)
         For Each Ent As BelneVia.Geometry.CxLine In LineList
-            If RaldaZa.MxBase.MxMath.GeometryMath.IsTwoAngleVerticle(Ent.Angle, TCh, 2) = False Then
+            If RaldaZa.MxBase.MxMath.GeometryMath.IsTwoAngleVerticle(Ent.Angle, textAngle, 2) = False Then
                 Continue For
             End If
             If textBox.InsertctBox(Ent.GetCxBox) = False Then
