@@ -49,9 +49,9 @@ Partial Public Class BoardClass
         Next
 
         Dim allclose() As Collection = Nothing
-        Dim colose As New CloseClassNew
-        colose.SetData(mGridBreak.Tkeylist, mGridBreak.BlockInfoDic)
-        colose.GetAllClose(allclose)
+        Dim closeFinder As New CloseClassNew
+        closeFinder.SetData(mGridBreak.Tkeylist, mGridBreak.BlockInfoDic)
+        closeFinder.GetAllClose(allclose)
 
 
         ' With no closed loop the block data is cleared and Nothing is returned, not an empty
