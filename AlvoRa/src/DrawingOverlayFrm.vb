@@ -84,7 +84,7 @@ Public Class DrawingOverlayFrm
         TreeList.DataSource = GetListDrawingOverlayData()
         TreeList.ExpandAll()
 
-        If isNeedChecked Then
+        If isNeedChecked = True Then
             TreeList.CheckAll()
         Else
             For Each headerNode As DevExpress.XtraTreeList.Nodes.TreeListNode In TreeList.Nodes
@@ -125,7 +125,7 @@ Public Class DrawingOverlayFrm
         Dim regionLayerManager As New LayerManager(mDrawingOverlayCadControl.DrawingOverlayCadObj)
         If regionLayerManager IsNot Nothing AndAlso regionLayerManager.DrawingRegionDic.Count > 0 Then
             For Each kvp As KeyValuePair(Of String, DrawingRegion) In regionLayerManager.DrawingRegionDic
-                If Not kvp.Value.HasData Then
+                If kvp.Value.HasData = False Then
                     Continue For
                 End If
                 If kvp.Value.Types.Contains("梁") Then
@@ -330,14 +330,14 @@ Public Class DrawingOverlayFrm
                             Exit For
                         End If
                     Next
-                    If Not isExist Then
+                    If isExist = False Then
                         listDrawingRegion.Add(overlayData.mDrawingRegion)
                     End If
 
                 End If
             Next
         Next
-        If Not isHasElementVisible Then
+        If isHasElementVisible = False Then
             Dim uiTip As New Tip
             uiTip.Init("没有构件可显示", True)
             uiTip.Show()

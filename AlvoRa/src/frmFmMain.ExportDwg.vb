@@ -42,7 +42,7 @@ Partial Public Class frmFmMain
                     End If
                 Next
 
-                If Not isHave Then
+                If isHave = False Then
                     borderlistNew.Add(oldBorder)
                 End If
             Next
@@ -58,7 +58,7 @@ Partial Public Class frmFmMain
                 savepath = savepath + MxCad.MxFunLang.FmFuncLs(68) + m_App.UiM.ActivityDwgNode.GetCurrentDrawingName + MxCad.MxFunLang.FmFuncLs(41026)
                 ' If the target folder already exists, a new numbered folder is created next to it
                 ' and used instead, so earlier exports are not overwritten.
-                If Not Directory.Exists(savepath + MxCad.MxFunLang.FmFuncLs(68)) Then
+                If Directory.Exists(savepath + MxCad.MxFunLang.FmFuncLs(68)) = False Then
                     Directory.CreateDirectory(savepath)
                 Else
                     NewDirectory(1, savepath)
@@ -81,7 +81,7 @@ Partial Public Class frmFmMain
                     For Each compo In border.ComponentTypes
                         Dim savepath2 = savepath + compo + MxCad.MxFunLang.FmFuncLs(68)  '资源替换
 
-                        If Not Directory.Exists(savepath2) Then
+                        If Directory.Exists(savepath2) = False Then
                             Directory.CreateDirectory(savepath2)
                         End If
 
@@ -158,7 +158,7 @@ Partial Public Class frmFmMain
                                 ' the saved part.
                                 Dim isOk = MxGraphic.GraphicFilter.SavePartToDwg(m_App.DrawingCadObj, listEnti2, savepath3, pPointMin)
                                 ' Only frames that saved successfully are passed to destForm.
-                                If isOk Then
+                                If isOk = True Then
                                     destForm.SetDwg(New Tuple(Of Double, Double, Double, Double, String)(pPointMin.x, pPointMin.y, pPointMax.x, pPointMax.y, savepath3))
                                 End If
 
@@ -209,7 +209,7 @@ Partial Public Class frmFmMain
             Dim dialog = New FolderBrowserDialog
             Dim savepath = m_App.DbM.ProjectSrcPath
             Dim isCreate As Boolean = False
-            If Not Directory.Exists(savepath) Then
+            If Directory.Exists(savepath) = False Then
                 Directory.CreateDirectory(savepath)
                 isCreate = True
             End If
@@ -217,12 +217,12 @@ Partial Public Class frmFmMain
 
             If dialog.ShowDialog() = DialogResult.OK Then
                 Dim path As String = dialog.SelectedPath
-                If isCreate AndAlso path <> savepath AndAlso Directory.GetFileSystemEntries(savepath).Length = 0 Then
+                If isCreate = True AndAlso path <> savepath AndAlso Directory.GetFileSystemEntries(savepath).Length = 0 Then
                     Directory.Delete(savepath)
                 End If
                 Return path
             Else
-                If isCreate AndAlso Directory.GetFileSystemEntries(savepath).Length = 0 Then
+                If isCreate = True AndAlso Directory.GetFileSystemEntries(savepath).Length = 0 Then
                     Directory.Delete(savepath)
                 End If
                 Return Nothing

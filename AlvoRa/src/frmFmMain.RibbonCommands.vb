@@ -203,11 +203,11 @@ Partial Public Class frmFmMain
         ' The line coordinates are removed before saving and drawn again at the end of this
         ' method.
         CxDrawingManage.CxDrawingManageDb.GetCxDrawingManageDb.deleteLineCoor()
-        If CxFmRevitLib.ProjectSave.Save Then
-            If CxFmRevitLib.Init.IsNewWork Then
+        If CxFmRevitLib.ProjectSave.Save = True Then
+            If CxFmRevitLib.Init.IsNewWork = True Then
                 ' If SaveWork returns False, the line coordinates are drawn again and the method
                 ' exits here, so BakHistoryProject below does not run.
-                If Not SaveWork() Then
+                If SaveWork() = False Then
                     CxDrawingManage.CxDrawingManageDb.GetCxDrawingManageDb.drawingLineCoor()
                     Exit Sub
                 End If

@@ -189,7 +189,7 @@ Public Class BulkSampleCustom
         ' mirrored, and then its lines are rebuilt and re-sorted. The new indexes refer to that
         ' new order.
         newPolyline.Rotate(centerPt, MxMath.GeometryMath.AngleToRadian(rotateAng))
-        If isMirror Then
+        If isMirror = True Then
             newPolyline = MxMath.PolylineUtil.GetMirrorPolyline(newPolyline, 90)
         End If
 
@@ -203,7 +203,7 @@ Public Class BulkSampleCustom
                 Dim curLine As MxDrawXLib.MxDrawLine = listRotateLine(i)
                 ' A point within 1 of a rotated line becomes a single-line bar. dfb is its
                 ' distance from StartPoint over the length, and the second line is cleared.
-                If MxMath.GeometryMath.IsPointOnLine(zjItem.zjPoint, curLine.StartPoint, curLine.EndPoint, False, 1) Then
+                If MxMath.GeometryMath.IsPointOnLine(zjItem.zjPoint, curLine.StartPoint, curLine.EndPoint, False, 1) = True Then
                     Dim cl1 As Double = curLine.StartPoint.DistanceTo(zjItem.zjPoint)
                     Dim cl2 As Double = curLine.StartPoint.DistanceTo(curLine.EndPoint)
                     zjItem.zj.dfb = cl1 / cl2
@@ -220,7 +220,7 @@ Public Class BulkSampleCustom
                 For i = 0 To listRotateLine.Count - 1
                     Dim curLine As MxDrawXLib.MxDrawLine = listRotateLine(i)
                     Dim pt As MxDrawXLib.MxDrawPoint = MxMath.GeometryMath.GetPedalPoint(zjItem.zjPoint, curLine.StartPoint, curLine.EndPoint)
-                    If MxMath.GeometryMath.IsPointOnLine(pt, curLine.StartPoint, curLine.EndPoint, False, 1) Then
+                    If MxMath.GeometryMath.IsPointOnLine(pt, curLine.StartPoint, curLine.EndPoint, False, 1) = True Then
                         Dim cl1 As Double = curLine.StartPoint.DistanceTo(pt)
                         Dim cl2 As Double = curLine.StartPoint.DistanceTo(curLine.EndPoint)
                         If num = 0 Then
@@ -887,7 +887,7 @@ Public Class BulkSampleCustom
                     If itemline.GetHashCode = listLine(errorNum).GetHashCode Then
                         Continue For
                     End If
-                    If MxMath.GeometryMath.IsTwoLineIntersect(itemline.StartPoint, itemline.EndPoint, extendStartLine.StartPoint, extendStartLine.EndPoint, False, False, 1) Then
+                    If MxMath.GeometryMath.IsTwoLineIntersect(itemline.StartPoint, itemline.EndPoint, extendStartLine.StartPoint, extendStartLine.EndPoint, False, False, 1) = True Then
                         Dim inerPt As MxDrawXLib.MxDrawPoint = MxMath.GeometryMath.GetTwoLineIntersectPoint(itemline.StartPoint, itemline.EndPoint, extendStartLine.StartPoint, extendStartLine.EndPoint)
                         If Not inerPt Is Nothing Then '延长线交点到当前的线的起点的距离 取最小的
                             Dim distanceStart1 As Double = MxMath.GeometryMath.CalcDistance(extendStartLine.StartPoint, inerPt, False)
@@ -910,7 +910,7 @@ Public Class BulkSampleCustom
                     Dim centerStartPt As MxDrawXLib.MxDrawPoint = MxMath.GeometryMath.GetCenterPoint(startInterPt, listLine(errorNum).EndPoint)
                     ' The new segment is kept only if its midpoint lies inside the boundary, so
                     ' extensions never run outside the section.
-                    If MxMath.PolylineUtil.IsPointInPolygon(centerStartPt, bhcPolyline) Then
+                    If MxMath.PolylineUtil.IsPointInPolygon(centerStartPt, bhcPolyline) = True Then
                         ' Keep the extension up to the hit point and split the hit line there. The
                         ' hit line keeps start to hit point, and the rest becomes a new line. Both
                         ' pieces keep the left-to-right or bottom-to-top direction that
@@ -952,7 +952,7 @@ Public Class BulkSampleCustom
                     If itemline1.GetHashCode = listLine(errorNum).GetHashCode Then
                         Continue For
                     End If
-                    If MxMath.GeometryMath.IsTwoLineIntersect(itemline1.StartPoint, itemline1.EndPoint, extendEndLine.StartPoint, extendEndLine.EndPoint, False, False, 1) Then
+                    If MxMath.GeometryMath.IsTwoLineIntersect(itemline1.StartPoint, itemline1.EndPoint, extendEndLine.StartPoint, extendEndLine.EndPoint, False, False, 1) = True Then
                         Dim inerPt As MxDrawXLib.MxDrawPoint = MxMath.GeometryMath.GetTwoLineIntersectPoint(itemline1.StartPoint, itemline1.EndPoint, extendEndLine.StartPoint, extendEndLine.EndPoint)
                         If Not inerPt Is Nothing Then '延长线交点到当前的线的起点的距离 取最小的
                             Dim distanceEnd1 As Double = MxMath.GeometryMath.CalcDistance(extendEndLine.EndPoint, inerPt, False)
@@ -970,7 +970,7 @@ Public Class BulkSampleCustom
 
                 Else
                     Dim centerEndPt As MxDrawXLib.MxDrawPoint = MxMath.GeometryMath.GetCenterPoint(endInterPt, listLine(errorNum).StartPoint)
-                    If MxMath.PolylineUtil.IsPointInPolygon(centerEndPt, bhcPolyline) Then
+                    If MxMath.PolylineUtil.IsPointInPolygon(centerEndPt, bhcPolyline) = True Then
                         extendEndLine.StartPoint = endInterPt
                         Dim newEndLine As MxDrawXLib.MxDrawLine = New MxDrawXLib.MxDrawLineClass
                         newEndLine.StartPoint = endInterPt
@@ -1004,7 +1004,7 @@ Public Class BulkSampleCustom
         While listLine.Count <> 0
             Dim isSame As Boolean = False
             For Each listLine2 As List(Of MxDrawXLib.MxDrawLine) In listLine1
-                If MxMath.GeometryMath.IsTwoLineColinear(listLine2(0).StartPoint, listLine2(0).EndPoint, listLine(0).StartPoint, listLine(0).EndPoint, 5) Then
+                If MxMath.GeometryMath.IsTwoLineColinear(listLine2(0).StartPoint, listLine2(0).EndPoint, listLine(0).StartPoint, listLine(0).EndPoint, 5) = True Then
                     listLine2.Add(listLine(0))
                     isSame = True
                     Exit For
@@ -1053,11 +1053,11 @@ Public Class BulkSampleCustom
         For Each item As MxDrawXLib.MxDrawLine In listLine
             If MxMath.GeometryMath.IsSegmentCoverSegment(pl.StartPoint, pl.EndPoint, item.StartPoint, item.EndPoint, False) Then
                 If isEnd = False Then
-                    If MxMath.GeometryMath.IsSamePoint(pl.StartPoint, item.StartPoint, 1) OrElse MxMath.GeometryMath.IsSamePoint(pl.StartPoint, item.EndPoint, 1) Then
+                    If MxMath.GeometryMath.IsSamePoint(pl.StartPoint, item.StartPoint, 1) = True OrElse MxMath.GeometryMath.IsSamePoint(pl.StartPoint, item.EndPoint, 1) = True Then
                         Return True
                     End If
                 Else
-                    If MxMath.GeometryMath.IsSamePoint(pl.EndPoint, item.StartPoint, 1) OrElse MxMath.GeometryMath.IsSamePoint(pl.EndPoint, item.EndPoint, 1) Then
+                    If MxMath.GeometryMath.IsSamePoint(pl.EndPoint, item.StartPoint, 1) = True OrElse MxMath.GeometryMath.IsSamePoint(pl.EndPoint, item.EndPoint, 1) = True Then
                         Return True
                     End If
                 End If
@@ -1073,7 +1073,7 @@ Public Class BulkSampleCustom
         Dim maxPt As MxDrawXLib.MxDrawPoint = New MxDrawXLib.MxDrawPointClass
         pPolyline.GetBoundingBox(minPt, maxPt)
         ' A circle gets one dimension across the top from min x to max x, which is its diameter.
-        If MxMath.PolylineUtil.IsCircle(pPolyline) Then
+        If MxMath.PolylineUtil.IsCircle(pPolyline) = True Then
             '上面的
             Dim listtoppt As List(Of MxDrawXLib.MxDrawPoint) = New List(Of MxDrawXLib.MxDrawPoint)
             Dim circleTopPt1 As MxDrawXLib.MxDrawPoint = New MxDrawXLib.MxDrawPointClass
@@ -1173,7 +1173,7 @@ Public Class BulkSampleCustom
             If startPt Is Nothing = False Then
                 Dim centerPt As MxDrawXLib.MxDrawPoint = MxMath.GeometryMath.GetCenterPoint(startPt, listPt(0))
                 Dim sid As Long = 0
-                If isTop Then
+                If isTop = True Then
                     sid = cadObj.DrawDimAligned(startPt.x, startPt.y, listPt(0).x, listPt(0).y, centerPt.x, centerPt.y + 100)
                 Else
                     sid = cadObj.DrawDimAligned(startPt.x, startPt.y, listPt(0).x, listPt(0).y, centerPt.x + 100, centerPt.y)
@@ -1203,7 +1203,7 @@ Public Class BulkSampleCustom
                     Exit For
                 End If
             Next
-            If isSame Then
+            If isSame = True Then
                 listPt.Remove(listPt(num))
             Else
                 num = num + 1

@@ -19,7 +19,7 @@ Public Class CoverPrompt
 	End Sub
 
 	Private Sub SimpleButton1_Click(sender As Object, e As EventArgs) Handles SimpleButton1.Click
-		If CheckBox1.Checked Then
+		If CheckBox1.Checked = True Then
 			Dim Num As Integer = 0
 			' Num stays 0, so each pass handles and removes the head entry until the list is
 			' empty.
@@ -95,7 +95,7 @@ Public Class CoverPrompt
 	''' Adds the new nodes without deleting any existing border.
 	''' </summary>
 	Private Sub SimpleButton2_Click(sender As Object, e As EventArgs) Handles SimpleButton2.Click
-		If CheckBox1.Checked Then
+		If CheckBox1.Checked = True Then
 			Dim Num As Integer = 0
 			While drawingTypes.Count <> 0
 				Dim FBid As Integer = 0

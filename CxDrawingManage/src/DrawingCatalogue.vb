@@ -36,7 +36,7 @@ Public Class DrawingCatalogue
     '选中同步框线
     Private Sub mxCadObj_SelectModified(ByVal sender As Object, ByVal e As AxMxDrawXLib._DMxDrawXEvents_SelectModifiedEvent)
         ' While ExplosionBlock is open, CAD selections do not move the tree focus.
-        If ExplosionBlock.isOpen Then
+        If ExplosionBlock.isOpen = True Then
             Exit Sub
         End If
         ' Only additions to the CAD selection move the tree focus; deselection leaves it
@@ -344,7 +344,7 @@ Public Class DrawingCatalogue
                     End If
                 End If
             Next
-            If bFalg Then
+            If bFalg = True Then
                 Exit For
             End If
         Next

@@ -440,7 +440,7 @@ Public Class GetDrawingBorder
             ' Endpoint searches on the start side and the end side are separate selections.
             ' Both share dicCurveObj, so an entity found by either side is collected once.
             tempCurve = connectSs.Item(i)
-            If CurveIsOrthogonal(tempCurve) Then
+            If CurveIsOrthogonal(tempCurve) = True Then
                 dicCurveObj.Add(tempCurve.ObjectID, connectSs.Item(i))
                 GetConnectCurve(tempCurve, rbfFilter, dicCurveObj, offsetValue)
             End If
@@ -460,7 +460,7 @@ Public Class GetDrawingBorder
             End If
             tempCurve = connectEndSs.Item(i)
             If tempCurve Is Nothing Then Continue For
-            If CurveIsOrthogonal(tempCurve) Then
+            If CurveIsOrthogonal(tempCurve) = True Then
                 dicCurveObj.Add(tempCurve.ObjectID, connectEndSs.Item(i))
                 GetConnectCurve(tempCurve, rbfFilter, dicCurveObj, offsetValue)
             End If
@@ -590,19 +590,19 @@ Public Class GetDrawingBorder
         For i As Integer = 0 To sset.Count - 1
             If TypeOf sset.Item(i) Is MxDrawBlockReference Then
                 sset.Item(i).GetBoundingBox(bouderMinPt, bouderMaxPt)
-                If BlockIsDrawingBound(sset.Item(i)) Then
-                    If DrawingNameLocationIsMatch(textEntity, bouderMinPt, bouderMaxPt) Then
+                If BlockIsDrawingBound(sset.Item(i)) = True Then
+                    If DrawingNameLocationIsMatch(textEntity, bouderMinPt, bouderMaxPt) = True Then
                         Marshal.ReleaseComObject(resbuf)
                         Return GetBlockExtendBouder(sset.Item(i), offsetValue)
                     Else
                         Dim blockorderExtend As KeyValuePair(Of MxDrawPoint, MxDrawPoint) = GetBlockExtendBouder(sset.Item(i), offsetValue)
-                        If DrawingNameLocationIsMatch(textEntity, blockorderExtend.Key, blockorderExtend.Value) Then
+                        If DrawingNameLocationIsMatch(textEntity, blockorderExtend.Key, blockorderExtend.Value) = True Then
                             Marshal.ReleaseComObject(resbuf)
                             Return blockorderExtend
                         End If
                     End If
                 Else
-                    If DrawingNameLocationIsMatch(textEntity, bouderMinPt, bouderMaxPt) Then
+                    If DrawingNameLocationIsMatch(textEntity, bouderMinPt, bouderMaxPt) = True Then
                         Marshal.ReleaseComObject(resbuf)
                         Return New KeyValuePair(Of MxDrawPoint, MxDrawPoint)(bouderMinPt, bouderMaxPt)
                     End If

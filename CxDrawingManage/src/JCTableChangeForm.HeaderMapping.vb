@@ -68,7 +68,7 @@ Partial Public Class JCTableChangeForm
         CxDrawingManage.JCTableChangeForm.isNoEditAdding = True
         filterLisJCData.Clear()
         For Each header As JCData In LisJCData
-            If header.Visible Then
+            If header.Visible = True Then
                 filterLisJCData.Add(header)
             End If
         Next

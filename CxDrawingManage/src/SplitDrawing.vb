@@ -84,7 +84,7 @@ Public Class SplitDrawing
             listPt.Clear()
             ' Replace mode updates once and leaves. Create mode loops so that several areas
             ' can be split in one run.
-            If isKeepName Then
+            If isKeepName = True Then
                 UpdataCoor(minPt, maxPt)
                 projUiManage.GuidanceTool.SetInfo("退出模块" + GetName())
                 Exit Sub

@@ -118,7 +118,7 @@ Public Class TableCoverProgress
     ''' and all after it.
     ''' </summary>
     Private Sub SureDLJC()
-        If CheckBox1.Checked Then
+        If CheckBox1.Checked = True Then
             Dim I As Integer = 0
             While lisHaveSameNameDLJC.Count <> 0
                 Dim jcs As RenraRio.DB.JCSymbol = lisHaveSameNameDLJC(I)
@@ -285,7 +285,7 @@ Public Class TableCoverProgress
         End If
     End Sub
     Private Sub CancleDLJC()
-        If CheckBox1.Checked Then
+        If CheckBox1.Checked = True Then
             Dim I As Integer = 0
             While lisHaveSameNameDLJC.Count <> 0
                 ' With the box checked, every remaining foundation is dropped without creating
@@ -310,12 +310,12 @@ Public Class TableCoverProgress
     End Sub
 
     Private Sub SurePole()
-        If CheckBox1.Checked Then
+        If CheckBox1.Checked = True Then
             Dim I As Integer = 0
             While lisHaveSameNamePole.Count <> 0
                 Dim jcs As KeyValuePair(Of RenraRio.DB.PoleSymbol, Integer) = lisHaveSameNamePole(I)
                 '判断是否异形柱并创建
-                If jcs.Key.IsCirclePole Then
+                If jcs.Key.IsCirclePole = True Then
                     Dim CC As RenraRio.XDbSymble.XSymbleColunmCircle = CxDrawingManage.ManageDeclare.projDBManage.MxDraw.CreateXSymbleCircleColunm(jcs.Key.Name, jcs.Value, jcs.Key.SectionSize, True)
                     ' The rebar is built from the imported column and dicType right after the
                     ' symbol is created, for circular and rectangular columns alike.
@@ -333,7 +333,7 @@ Public Class TableCoverProgress
             For Each jcs In lisHaveSameNamePole
 
                 '判断是否异形柱并创建
-                If jcs.Key.IsCirclePole Then
+                If jcs.Key.IsCirclePole = True Then
                     Dim CC As RenraRio.XDbSymble.XSymbleColunmCircle = CxDrawingManage.ManageDeclare.projDBManage.MxDraw.CreateXSymbleCircleColunm(jcs.Key.Name, jcs.Value, jcs.Key.SectionSize, True)
                     TableCurrency.CreateCircleRebar(jcs.Key, dicType, CC)
                 Else
@@ -356,7 +356,7 @@ Public Class TableCoverProgress
     End Sub
 
     Private Sub CanclePole()
-        If CheckBox1.Checked Then
+        If CheckBox1.Checked = True Then
             Dim I As Integer = 0
             While lisHaveSameNamePole.Count <> 0
                 lisHaveSameNamePole.Remove(lisHaveSameNamePole.Item(I))
@@ -377,7 +377,7 @@ Public Class TableCoverProgress
     End Sub
 
     Private Sub SureBeam()
-        If CheckBox1.Checked Then
+        If CheckBox1.Checked = True Then
             Dim I As Integer = 0
             While lisHaveSameNameBeam.Count <> 0
                 Dim jcs As KeyValuePair(Of RenraRio.DB.BeamSymbol, Integer) = lisHaveSameNameBeam(I)
@@ -432,7 +432,7 @@ Public Class TableCoverProgress
     End Sub
 
     Private Sub CancleBeam()
-        If CheckBox1.Checked Then
+        If CheckBox1.Checked = True Then
             Dim I As Integer = 0
             While lisHaveSameNameBeam.Count <> 0
                 lisHaveSameNameBeam.Remove(lisHaveSameNameBeam.Item(I))
@@ -453,7 +453,7 @@ Public Class TableCoverProgress
     End Sub
 
     Private Sub SureWall()
-        If CheckBox1.Checked Then
+        If CheckBox1.Checked = True Then
             Dim I As Integer = 0
             While lisHaveSameNameWall.Count <> 0
                 Dim jcs As KeyValuePair(Of RenraRio.DB.WallSymbol, Integer) = lisHaveSameNameWall(I)
@@ -486,7 +486,7 @@ Public Class TableCoverProgress
     End Sub
 
     Private Sub CancleWall()
-        If CheckBox1.Checked Then
+        If CheckBox1.Checked = True Then
             Dim I As Integer = 0
             While lisHaveSameNameWall.Count <> 0
                 lisHaveSameNameWall.Remove(lisHaveSameNameWall.Item(I))
@@ -506,7 +506,7 @@ Public Class TableCoverProgress
 
     End Sub
     Private Sub SureMCD()
-        If CheckBox1.Checked Then
+        If CheckBox1.Checked = True Then
             Dim I As Integer = 0
             While lisHaveSameNameMCD.Count <> 0
                 Dim strHoleMW As RenraRio.DB.DoorWindowHoleSymbol = lisHaveSameNameMCD(I)
@@ -564,7 +564,7 @@ Public Class TableCoverProgress
     End Sub
 
     Private Sub CancleMCD()
-        If CheckBox1.Checked Then
+        If CheckBox1.Checked = True Then
             Dim I As Integer = 0
             While lisHaveSameNameMCD.Count <> 0
                 lisHaveSameNameMCD.Remove(lisHaveSameNameMCD.Item(I))

@@ -55,10 +55,10 @@ Public Class TableCurrency
     ''' </summary>
     Public Shared Sub SizeBd(ByVal sign1 As Boolean, ByVal signA As Boolean, ByVal signB As Boolean, ByVal sectionSize As String, ByRef width As Integer, ByRef height As Integer)
         Dim reg As New System.Text.RegularExpressions.Regex("^[A-Z][0-9]+[X＊*][A-Z][0-9]+$")
-        If sign1 Then
+        If sign1 = True Then
             If signA = False OrElse signB = False Then
                 ' Sizes with a capital letter before each number are left as they are.
-                If reg.IsMatch(sectionSize) Then
+                If reg.IsMatch(sectionSize) = True Then
                     Return
                 End If
                 If sectionSize.Contains("x") Then
@@ -696,7 +696,7 @@ Public Class TableCurrency
         Next
         ' Transposes the grid: column c becomes row c - 1 and row r becomes column r + 1, which
         ' keeps rows from 1 and columns from 2.
-        If rbHTableCheck Then
+        If rbHTableCheck = True Then
             For Each cell As Cell In listCells
                 Dim x As Integer = cell.RowIndex
                 cell.RowIndex = cell.ColumnIndex - 1

@@ -504,7 +504,7 @@ Public Class WallTableChangeForm : Inherits ExcuteFormCmdBase
         IsMatch = True
         '匹配列标题完成
         For j = 2 To Me.grdSrcData.ColumnCount - 1
-            If ColumnTtitleMatch.Contains(j.ToString) Then
+            If ColumnTtitleMatch.Contains(j.ToString) = True Then
                 DirectCast(Me.grdSrcData.Columns(j), DataGridViewTextBoxColumn).HeaderText = ColumnTtitleMatch.Item(j.ToString).ToString
             End If
         Next
@@ -887,7 +887,7 @@ Public Class WallTableChangeForm : Inherits ExcuteFormCmdBase
         filterLisWallData.Clear()
 
         For Each item In LisWallData
-            If item.Visible Then
+            If item.Visible = True Then
                 filterLisWallData.Add(item)
             End If
         Next

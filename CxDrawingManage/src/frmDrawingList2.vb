@@ -380,7 +380,7 @@ Public Class frmDrawingList2
             End If
             Return path
         Else
-            If isexists Then
+            If isexists = True Then
                 System.IO.Directory.Delete(origialPath)
             End If
             Return Nothing

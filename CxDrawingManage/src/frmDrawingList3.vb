@@ -196,7 +196,7 @@ Public Class frmDrawingList3
             Dim pBorder As DrawingType = GridView1.GetRow(gridViewInfo.RowHandle)
             If pBorder Is Nothing Then Exit Sub
             Dim oldValue As Boolean = pBorder.Pcheck
-            If pBorder.Pcheck Then
+            If pBorder.Pcheck = True Then
                 pBorder.Pcheck = False
             Else
                 pBorder.Pcheck = True
@@ -281,7 +281,7 @@ Public Class frmDrawingList3
     Private Sub RbFindName_CheckedChanged(sender As Object, e As EventArgs) Handles RbFindName.CheckedChanged
         If GridControl1.DataSource Is Nothing Then Exit Sub
         ' CheckedChanged fires on both radios when switching; only the newly checked one acts.
-        If RbFindName.Checked Then
+        If RbFindName.Checked = True Then
             Dim borderList As List(Of DrawingType) = GridControl1.DataSource
             For Each borderModel As DrawingType In borderList
                 ' Restores each name from its number, the value set by text picking.
@@ -293,7 +293,7 @@ Public Class frmDrawingList3
     '编号点击事件
     Private Sub RbDefault_CheckedChanged(sender As Object, e As EventArgs) Handles RbDefault.CheckedChanged
         If GridControl1.DataSource Is Nothing Then Exit Sub
-        If RbDefault.Checked Then
+        If RbDefault.Checked = True Then
             Dim borderList As List(Of DrawingType) = GridControl1.DataSource
             Dim index As Integer = 1
             For Each borderModel As DrawingType In borderList
@@ -445,7 +445,7 @@ Public Class frmDrawingList3
                         Dim path = strpath & dwgname
 
 
-                        If RaldaZa.MxBase.MxGraphic.GraphicFilter.SavePartToDwg(projDBManage.DrawingCadObj, listEntSave, path, Nothing) Then
+                        If RaldaZa.MxBase.MxGraphic.GraphicFilter.SavePartToDwg(projDBManage.DrawingCadObj, listEntSave, path, Nothing) = True Then
                             Dim closeType As Integer = 0
                             ' Each saved file is passed to sm with its frame corners and path.
                             sm.SetDwg(New Tuple(Of Double, Double, Double, Double, String)(pt1.x, pt1.y, pt2.x, pt2.y, path))

@@ -41,7 +41,7 @@ Public Class AiFmExplodeBlock
     ''' 20. Otherwise the block is kept and its id is added to idSet.
     ''' </summary>
     Private Function IsExplodeBblock(blockObj As MxDrawBlockReference, ByRef idSet As CXObjIdSet) As Boolean
-        If IsBlockAttributeAxis(blockObj, idSet) Then
+        If IsBlockAttributeAxis(blockObj, idSet) = True Then
             Return True
         End If
         Dim kBlockIterator As MxDrawBlockTableRecordIterator = blockObj.BlockTableRecord.NewIterator()

@@ -408,7 +408,7 @@ Public Class BaseBeam
             End If
             beamDim.AddDimLines(line)
             mIdSet.Add(line.Id)
-            If RecoDimSecondLineByText2(beamDim, line, mIdSet, LineList, ArcList) Then
+            If RecoDimSecondLineByText2(beamDim, line, mIdSet, LineList, ArcList) = True Then
                 inParam.AddBeamDim(beamDim)
             Else
                 inParam.NoDimLineBeamDimCol.Add(beamDim)

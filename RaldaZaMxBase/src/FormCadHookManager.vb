@@ -59,7 +59,7 @@ Public Class FormCadHookManager
             Dim Info As New WinAPIClass.GUITHREADINFO
             ' Space is rerouted only when a drawing runs a command, the caret is in this form and
             ' the check below passes.
-            If WinAPIClass.IsEditCursor(Info) Then
+            If WinAPIClass.IsEditCursor(Info) = True Then
                 If Info.hwndActive <> Form.Handle Then
                     Exit Sub
                 End If
@@ -71,7 +71,7 @@ Public Class FormCadHookManager
                 ' The hooked space is cancelled and typed again with SendKeys.SendWait. IsSendKey
                 ' is set before sending, and the sent space is let through once.
                 If e.KeyCode = Keys.Space Then
-                    If IsSendKey Then
+                    If IsSendKey = True Then
                         IsSendKey = False
                     Else
                         e.IsCancle = True
@@ -109,7 +109,7 @@ Public Class FormCadHookManager
         ''' </summary>
         Public Overrides Sub KeyDown(ByVal e As HookKeyEventArgs)
             For Each cad In ListCad
-                If cad.IsRuningCommand Then
+                If cad.IsRuningCommand = True Then
                     cad.HookKeyDelegate(e)
                 End If
             Next
@@ -120,7 +120,7 @@ Public Class FormCadHookManager
         ''' InputControl.isShowDialog is True.
         ''' </summary>
         Public Overrides Sub MouseEvent(ByVal e As HookMouseEventArgs)
-            If InputControl.isShowDialog Then
+            If InputControl.isShowDialog = True Then
                 Exit Sub
             End If
 
@@ -129,7 +129,7 @@ Public Class FormCadHookManager
 
                 If e.Buttons = HookMouseButton.PressLeft Then
                     Dim Info As New WinAPIClass.GUITHREADINFO
-                    If WinAPIClass.IsEditCursor(Info) Then
+                    If WinAPIClass.IsEditCursor(Info) = True Then
                     End If
                 End If
 

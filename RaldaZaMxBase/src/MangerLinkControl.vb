@@ -128,7 +128,7 @@ Public Class MangerLinkComponet
             MxCadSystemVar.SetBlnSysVar(MxDraw, MxCadSystemVar.MxblnSysVarName.OSMODE, value)
 
             ' The Boolean write comes first and 5031 second, so the drawing ends with 5031.
-            If value Then
+            If value = True Then
                 MxDraw.SetSysVarLong("OSMODE", 5031)
             End If
         End Set

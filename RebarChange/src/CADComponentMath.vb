@@ -802,11 +802,11 @@ Public Class CADComponentMath
                 obj1.GetBegEndPoint(line1pt1, line1pt2)
                 ' Segments whose ends lie within wcLen of each other on both axes are rejected
                 ' before any overlap test.
-                If IsSamePoint(line1pt1, line1pt2, wcLen) Then
+                If IsSamePoint(line1pt1, line1pt2, wcLen) = True Then
                     Return False
                 End If
                 obj2.GetBegEndPoint(line2pt1, line2pt2)
-                If IsSamePoint(line2pt1, line2pt2, wcLen) Then
+                If IsSamePoint(line2pt1, line2pt2, wcLen) = True Then
                     Return False
                 End If
                 ' IsLineOnLine accepts only when its first pair is the longer one, so both orders

@@ -198,9 +198,9 @@ Partial Public Class ComGirderChangeClass
                 Dim arcOriginPt As New PointDouble
                 ' GetArcWidth is tried in both orders. If neither succeeds, arcA_R and arcB_R
                 ' stay 0, the width is 0, and the pair is skipped.
-                If GetArcWidth(arcObjShape, arcshape, arcA_R, arcB_R) Then
+                If GetArcWidth(arcObjShape, arcshape, arcA_R, arcB_R) = True Then
                     arcOriginPt = arcBTmp
-                ElseIf GetArcWidth(arcshape, arcObjShape, arcA_R, arcB_R) Then
+                ElseIf GetArcWidth(arcshape, arcObjShape, arcA_R, arcB_R) = True Then
                     arcOriginPt = arcATmp
                 End If
                 ' Example: measured radii 1000 and 1200 give width 200 and a centre-line
@@ -244,13 +244,13 @@ Partial Public Class ComGirderChangeClass
                         col.RemoveAt(i)
                     End If
                 End If
-                If ishave Then Exit While
+                If ishave = True Then Exit While
                 ii = ii + 1
             End While
 
             ' After a pair is removed, the next unchecked arc has shifted into index i, so i
             ' is only advanced when no partner was found.
-            If ishave Then
+            If ishave = True Then
             Else
                 i = i + 1
             End If
@@ -484,12 +484,12 @@ Partial Public Class ComGirderChangeClass
                     End If
 
                 End If
-                If ishave Then Exit While
+                If ishave = True Then Exit While
                 ii = ii + 1
             End While
             ' A matched label is removed and i stays put, because the next label has shifted
             ' into index i.
-            If ishave Then
+            If ishave = True Then
                 textcol.RemoveAt(i)
             Else
                 i = i + 1

@@ -26,7 +26,7 @@ Partial Public Class ComGirderChangeClass
             Dim GirderLineList0 As List(Of GraphicsBlock) = New List(Of GraphicsBlock)
             Dim GirderLineList1 As List(Of GraphicsBlock) = New List(Of GraphicsBlock)
             '创建第一组梁
-            If line0.mainGirder Then
+            If line0.mainGirder = True Then
                 GirderData.GirderList.Add(line0)
             End If
             GirderData.GirderGroupList.Add(line0)
@@ -78,7 +78,7 @@ Partial Public Class ComGirderChangeClass
                 ' next one.
                 For i As Integer = girders.Count - 1 To 0 Step -1
                     Dim GirderObj As Girder = girders(i)
-                    If GirderObj.isArcGirder Then
+                    If GirderObj.isArcGirder = True Then
                         Continue For
                     End If
                     Dim GirderShape00 As PublicClass.GirderLineShape = GirderObj.llist0(0)
@@ -86,10 +86,10 @@ Partial Public Class ComGirderChangeClass
 
                     ' Same orientation: edge 0 lies on edge 0 and edge 1 on edge 1, so the shapes
                     ' keep their side.
-                    If CADComponentMath.IsOnTheSameLine(girderline00pt0, girderline00pt1, GirderShape00.Pt1, GirderShape00.pt2, 2, 15) _
-                    AndAlso CADComponentMath.IsOnTheSameLine(girderline01pt0, girderline01pt1, GirderShape01.Pt1, GirderShape01.pt2, 2, 15) Then
+                    If CADComponentMath.IsOnTheSameLine(girderline00pt0, girderline00pt1, GirderShape00.Pt1, GirderShape00.pt2, 2, 15) = True _
+                    AndAlso CADComponentMath.IsOnTheSameLine(girderline01pt0, girderline01pt1, GirderShape01.Pt1, GirderShape01.pt2, 2, 15) = True Then
                         '判断梁是否主梁，是主梁数据添加到第一组，不是主梁添到第二组
-                        If GirderObj.mainGirder Then
+                        If GirderObj.mainGirder = True Then
                             GirderData.GirderList.Add(GirderObj)
                         End If
                         GirderData.GirderGroupList.Add(GirderObj)
@@ -100,10 +100,10 @@ Partial Public Class ComGirderChangeClass
                             GirderLineList1.Add(CType(GirderShapeObj, PublicClass.GirderLineShape).lineObj)
                         Next
                         girders.RemoveAt(i)
-                    ElseIf CADComponentMath.IsOnTheSameLine(girderline01pt0, girderline01pt1, GirderShape00.Pt1, GirderShape00.pt2, 2, 15) _
-                    AndAlso CADComponentMath.IsOnTheSameLine(girderline00pt0, girderline00pt1, GirderShape01.Pt1, GirderShape01.pt2, 2, 15) Then
+                    ElseIf CADComponentMath.IsOnTheSameLine(girderline01pt0, girderline01pt1, GirderShape00.Pt1, GirderShape00.pt2, 2, 15) = True _
+                    AndAlso CADComponentMath.IsOnTheSameLine(girderline00pt0, girderline00pt1, GirderShape01.Pt1, GirderShape01.pt2, 2, 15) = True Then
                         '判断梁是否主梁，是主梁数据添加到第一组，不是主梁添到第二组
-                        If GirderObj.mainGirder Then
+                        If GirderObj.mainGirder = True Then
                             GirderData.GirderList.Add(GirderObj)
                         End If
                         GirderData.GirderGroupList.Add(GirderObj)
@@ -141,9 +141,9 @@ Partial Public Class ComGirderChangeClass
                         OrElse ComponentMath.CalcDistance(girderline00pt0, GirderArcShape13pt) <= Me.size + 5 _
                         OrElse ComponentMath.CalcDistance(girderline00pt1, GirderArcShape13pt) <= Me.size + 5 Then
                             '加入一组中
-                            If ComponentMath.IsArcParallel(girderline00, GirderArcShape12.arcobj) _
+                            If ComponentMath.IsArcParallel(girderline00, GirderArcShape12.arcobj) = True _
                             AndAlso ComponentMath.IsArcParallel(girderline01, GirderArcShape13.arcobj) Then
-                                If GirderObj1.mainGirder Then
+                                If GirderObj1.mainGirder = True Then
                                     GirderData.GirderList.Add(GirderObj1)
                                 End If
                                 GirderData.GirderGroupList.Add(GirderObj1)
@@ -162,9 +162,9 @@ Partial Public Class ComGirderChangeClass
                                 ' an Add raises an InvalidOperationException. The jump also skips
                                 ' the index increment below.
                                 GoTo GOTO20
-                            ElseIf ComponentMath.IsArcParallel(girderline01, GirderArcShape12.arcobj) _
-                            AndAlso ComponentMath.IsArcParallel(girderline00, GirderArcShape13.arcobj) Then
-                                If GirderObj1.mainGirder Then
+                            ElseIf ComponentMath.IsArcParallel(girderline01, GirderArcShape12.arcobj) = True _
+                            AndAlso ComponentMath.IsArcParallel(girderline00, GirderArcShape13.arcobj) = True Then
+                                If GirderObj1.mainGirder = True Then
                                     GirderData.GirderList.Add(GirderObj1)
                                 End If
                                 GirderData.GirderGroupList.Add(GirderObj1)
@@ -348,7 +348,7 @@ GOTO20:
             ' replaced by one segment between the outermost points. count does not advance, so the
             ' merged segment is tried against the next one. Overlapping or separated segments stay
             ' apart.
-            If ComponentMath.IsSamePoint(assingPtList(1), assingPtList(2)) Then
+            If ComponentMath.IsSamePoint(assingPtList(1), assingPtList(2)) = True Then
 
                 list.RemoveAt(count)
                 list(count) = (LayerObjectClass.ConstructGraphy(assingPtList(0), assingPtList(assingPtList.Length - 1)))
@@ -381,7 +381,7 @@ GOTO20:
             OrderClass.PtOrder(assingPtList1, 2)
 
 
-            If ComponentMath.IsSamePoint(assingPtList1(1), assingPtList1(2)) Then
+            If ComponentMath.IsSamePoint(assingPtList1(1), assingPtList1(2)) = True Then
 
                 templist.RemoveAt(count)
                 templist(count) = (LayerObjectClass.ConstructGraphy(assingPtList1(0), assingPtList1(assingPtList1.Length - 1)))
@@ -417,8 +417,8 @@ GOTO20:
             Dim originpt1 As PointDouble = ComponentMath.GetOriginPtByMbr(nextGirderArc.DblMbr)
             Dim radius1 As Double = ComponentMath.GetRadiusByMbr(nextGirderArc.DblMbr)
             '判断是否一个包含在一个内或者有交点
-            If ComponentMath.IsArcFullContainArc(originpt0, radius0, girderArc.StartAng, girderArc.EndAng, originpt1, radius1, nextGirderArc.StartAng, nextGirderArc.EndAng) _
-            OrElse ComponentMath.IsArcFullContainArc(originpt1, radius1, nextGirderArc.StartAng, nextGirderArc.EndAng, originpt0, radius0, girderArc.StartAng, girderArc.EndAng) Then
+            If ComponentMath.IsArcFullContainArc(originpt0, radius0, girderArc.StartAng, girderArc.EndAng, originpt1, radius1, nextGirderArc.StartAng, nextGirderArc.EndAng) = True _
+            OrElse ComponentMath.IsArcFullContainArc(originpt1, radius1, nextGirderArc.StartAng, nextGirderArc.EndAng, originpt0, radius0, girderArc.StartAng, girderArc.EndAng) = True Then
                 ' When one arc contains the other, the longer one stays. On equal length, the arc
                 ' at count is removed.
                 If girderArc.CalcLen > nextGirderArc.CalcLen Then
@@ -456,8 +456,8 @@ GOTO20:
             Dim originpt1 As PointDouble = ComponentMath.GetOriginPtByMbr(nextGirderArc.DblMbr)
             Dim radius1 As Double = ComponentMath.GetRadiusByMbr(nextGirderArc.DblMbr)
             '判断是否一个包含在一个内或者有交点
-            If ComponentMath.IsArcFullContainArc(originpt0, radius0, girderArc.StartAng, girderArc.EndAng, originpt1, radius1, nextGirderArc.StartAng, nextGirderArc.EndAng) _
-            OrElse ComponentMath.IsArcFullContainArc(originpt1, radius1, nextGirderArc.StartAng, nextGirderArc.EndAng, originpt0, radius0, girderArc.StartAng, girderArc.EndAng) Then
+            If ComponentMath.IsArcFullContainArc(originpt0, radius0, girderArc.StartAng, girderArc.EndAng, originpt1, radius1, nextGirderArc.StartAng, nextGirderArc.EndAng) = True _
+            OrElse ComponentMath.IsArcFullContainArc(originpt1, radius1, nextGirderArc.StartAng, nextGirderArc.EndAng, originpt0, radius0, girderArc.StartAng, girderArc.EndAng) = True Then
                 If girderArc.CalcLen > nextGirderArc.CalcLen Then
                     templist.RemoveAt(count + 1)
 
@@ -495,7 +495,7 @@ GOTO20:
             For i1 As Integer = i + 1 To supportList.Count - 1
                 Dim compasuppordata1 As SupportClass = supportList(i)
                 Dim compasuppordata2 As SupportClass = supportList(i1)
-                If OrderClass.ComparePt(compasuppordata1.pt, compasuppordata2.pt) Then
+                If OrderClass.ComparePt(compasuppordata1.pt, compasuppordata2.pt) = True Then
                     Dim SuppporData As SupportClass = supportList(i)
                     supportList(i) = supportList(i1)
                     supportList(i1) = SuppporData
@@ -566,7 +566,7 @@ GOTO20:
         If GirderData.GirderList.Count = 1 Then
 
             Dim girder As Girder = GirderData.GirderList(0)
-            If GetSingleGirderData(GirderData, NewGirderList, girder, type) Then
+            If GetSingleGirderData(GirderData, NewGirderList, girder, type) = True Then
                 If NewGirderList.Count > 0 Then
                     For Each NewGirderObj In NewGirderList
                         ' GetArcGirder reads llist0(0) and llist1(0), so girders with an empty
@@ -607,7 +607,7 @@ GOTO20:
             If NewGirderList.Count = 0 Then
                 Return False
             End If
-            If GetMoreGirderData(GirderData, NewGirderList, type) Then
+            If GetMoreGirderData(GirderData, NewGirderList, type) = True Then
                 If NewGirderList.Count > 0 Then
                     For Each NewGirderObj In NewGirderList
                         If NewGirderObj.llist0.Count = 0 OrElse NewGirderObj.llist1.Count = 0 Then

@@ -35,7 +35,7 @@ Partial Public Class ComGirderChangeClass
                 While ii < list.Count
                     Dim linetemp As GirderLineShape = list(ii)
                     OrderClass.PtOrder(linetemp.Pt1, linetemp.pt2)
-                    If CADComponentMath.LineProjectionline(lineGirder.Pt1, lineGirder.pt2, linetemp.Pt1, linetemp.pt2, 1) OrElse CADComponentMath.IsLineOverLine(lineGirder.Pt1, lineGirder.pt2, linetemp.Pt1, linetemp.pt2) Then
+                    If CADComponentMath.LineProjectionline(lineGirder.Pt1, lineGirder.pt2, linetemp.Pt1, linetemp.pt2, 1) = True OrElse CADComponentMath.IsLineOverLine(lineGirder.Pt1, lineGirder.pt2, linetemp.Pt1, linetemp.pt2) Then
                         llist0.Add(list(ii))
                         GetMaxLenPT(lineGirder, linetemp)
                         list.RemoveAt(ii)
@@ -47,7 +47,7 @@ Partial Public Class ComGirderChangeClass
                 While ii < templist.Count
                     Dim lineTemp1 As GirderLineShape = templist(ii)
 
-                    If CADComponentMath.LineProjectionline(lineGirder.Pt1, lineGirder.pt2, lineTemp1.Pt1, lineTemp1.pt2, 1) OrElse CADComponentMath.IsLineOverLine(lineGirder.Pt1, lineGirder.pt2, lineTemp1.Pt1, lineTemp1.pt2) Then
+                    If CADComponentMath.LineProjectionline(lineGirder.Pt1, lineGirder.pt2, lineTemp1.Pt1, lineTemp1.pt2, 1) = True OrElse CADComponentMath.IsLineOverLine(lineGirder.Pt1, lineGirder.pt2, lineTemp1.Pt1, lineTemp1.pt2) Then
 
                         llist1.Add(templist(ii))
                         GetMaxLenPT(lineGirder, lineTemp1)
@@ -148,9 +148,9 @@ Partial Public Class ComGirderChangeClass
     ''' pairs that line with its closest parallel partner at a beam-like spacing.
     ''' </summary>
     Private Sub GetPosbzGirder(quadTree As QuadTreeClass, ByRef dataCol As List(Of Girder), exLen As Double)
-        If LbzNameList Is Nothing Then Exit Sub
+        If LbzNameList Is Nothing = True Then Exit Sub
         If LbzNameList.Count = 0 Then Exit Sub
-        If quadTree.GetAllGraphy() Is Nothing Then
+        If quadTree.GetAllGraphy() Is Nothing = True Then
             Exit Sub
         End If
         If quadTree.GetAllGraphy().Count = 0 Then
@@ -365,7 +365,7 @@ Partial Public Class ComGirderChangeClass
             Dim Ppbind As Integer = -1
             ' When no free line is near, a line already held by another label may be taken. This
             ' happens only if the text is closer to it than that label's own distanceLen.
-            If tempLen = Double.MaxValue AndAlso findCol Then
+            If tempLen = Double.MaxValue AndAlso findCol = True Then
                 For i = 0 To pbCol.Count - 1
                     Dim lbz = pbCol(i)
                     For j = 0 To lbz.LineList.Count - 1

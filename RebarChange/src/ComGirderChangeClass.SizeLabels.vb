@@ -454,7 +454,7 @@ Partial Public Class ComGirderChangeClass
             ' A single candidate within pdlen is needed unless moreBreak is set. In that case the
             ' nearest one is taken, and with strict < the first of equal distances wins. num is
             ' read only when juli was set during this text's scan.
-            If juli < pdlen AndAlso (breakFsNum = 1 OrElse moreBreak) Then
+            If juli < pdlen AndAlso (breakFsNum = 1 OrElse moreBreak = True) Then
                 Dim tmpLineObj As GraphicsBlock = quadTree.GetGraphyById(IdList(num))
                 tmptxtobj.distanceLen = juli
                 tmptxtobj.LineList = New List(Of CadLib.GraphicsBlock)

@@ -275,7 +275,7 @@ Partial Public Class ComGirderChangeClass
                 Dim p = 0
                 For p = 0 To supportlist.Count - 1
                     Dim suppotGra = supportlist(p)
-                    If supportInfo.SupportID = suppotGra.SupportID OrElse CADCommGraphyClass.TowGrapsIsIntersect(supportInfo.SupportGrap, suppotGra.SupportGrap) Then
+                    If supportInfo.SupportID = suppotGra.SupportID OrElse CADCommGraphyClass.TowGrapsIsIntersect(supportInfo.SupportGrap, suppotGra.SupportGrap) = True Then
                         Exit For
                     End If
                 Next

@@ -296,7 +296,7 @@ Partial Public Class ComGirderChangeClass
                 OrderClass.PtOrder2(ptList1, 2)
                 ' This compares the middle two of the four ordered end points. The pieces merge
                 ' only when that gap is within minLen (size, 1000 by default).
-                If CADComponentMath.IsSamePoint(ptList1(1), ptList1(2), minLen) Then
+                If CADComponentMath.IsSamePoint(ptList1(1), ptList1(2), minLen) = True Then
                     For Each le In girder2.llist0
                         girder1.llist0.Add(CreateGirderLineShape(le))
                     Next
@@ -336,7 +336,7 @@ Partial Public Class ComGirderChangeClass
                 ptList1(2) = line2.Pt1
                 ptList1(3) = line2.pt2
                 OrderClass.PtOrder2(ptList1, 2)
-                If CADComponentMath.IsSamePoint(ptList1(1), ptList1(2), minLen) Then
+                If CADComponentMath.IsSamePoint(ptList1(1), ptList1(2), minLen) = True Then
                     For Each le In girder2.llist0
                         girder1.llist0.Add(CreateGirderLineShape(le))
                     Next
@@ -439,14 +439,14 @@ Partial Public Class ComGirderChangeClass
         line2 = girder1.llist1(0)
         line3 = girder2.llist0(0)
         line4 = girder2.llist1(0)
-        If CADComponentMath.IsOnTheSameLine(line1.Pt1, line1.pt2, line3.Pt1, line3.pt2, 1, 3) Then
-            If CADComponentMath.IsOnTheSameLine(line2.Pt1, line2.pt2, line4.Pt1, line4.pt2, 1, 3) Then
+        If CADComponentMath.IsOnTheSameLine(line1.Pt1, line1.pt2, line3.Pt1, line3.pt2, 1, 3) = True Then
+            If CADComponentMath.IsOnTheSameLine(line2.Pt1, line2.pt2, line4.Pt1, line4.pt2, 1, 3) = True Then
                 Return True
             End If
         End If
 
-        If CADComponentMath.IsOnTheSameLine(line1.Pt1, line1.pt2, line4.Pt1, line4.pt2, 1, 3) Then
-            If CADComponentMath.IsOnTheSameLine(line2.Pt1, line2.pt2, line3.Pt1, line3.pt2, 1, 3) Then
+        If CADComponentMath.IsOnTheSameLine(line1.Pt1, line1.pt2, line4.Pt1, line4.pt2, 1, 3) = True Then
+            If CADComponentMath.IsOnTheSameLine(line2.Pt1, line2.pt2, line3.Pt1, line3.pt2, 1, 3) = True Then
                 Dim tem As ArrayList = girder1.llist0
                 girder1.llist0 = girder1.llist1
                 girder1.llist1 = tem
@@ -462,7 +462,7 @@ Partial Public Class ComGirderChangeClass
         If girder1.lbz.higth <> girder2.lbz.higth Then Return False
         If girder1.lbz.offsetValue <> girder2.lbz.offsetValue Then Return False
         ' Arcs also need the same name, size and offset before the geometric test.
-        If ComponentMath.IsOnSameLineOrArc(girder1.arcCenterObj, girder2.arcCenterObj) Then Return True Else Return False
+        If ComponentMath.IsOnSameLineOrArc(girder1.arcCenterObj, girder2.arcCenterObj) = True Then Return True Else Return False
     End Function
 
     ''' <summary>

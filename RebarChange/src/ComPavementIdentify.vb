@@ -71,7 +71,7 @@ ByVal bzLineList As List(Of GraphicsBlock), ByVal bzTextList As List(Of TextObje
                 ' point is the one kept.
                 For i As Integer = allResultPavementGraphyList.Count - 1 To 0 Step -1
                     Dim noSelectedObj = allResultPavementGraphyList(i)
-                    If OverlayClass.IsPointInGraphy(noSelectedObj, pickPoint) Then
+                    If OverlayClass.IsPointInGraphy(noSelectedObj, pickPoint) = True Then
                         selectedPavementObj = noSelectedObj
                         Exit For
                     End If
@@ -91,7 +91,7 @@ ByVal bzLineList As List(Of GraphicsBlock), ByVal bzTextList As List(Of TextObje
             For i = Me.bzTextList.Count - 1 To 0 Step -1
                 Dim tmpItem = Me.bzTextList(i)
                 Dim tmpGraphy As GraphicsBlock = CADCommTextClass.GetGraphyByText(tmpItem)
-                If LayerObjectClass.IsAreaFullContain(unionBlock, tmpGraphy) Then
+                If LayerObjectClass.IsAreaFullContain(unionBlock, tmpGraphy) = True Then
                     Continue For
                 End If
                 '在文字中的结果
@@ -99,7 +99,7 @@ ByVal bzLineList As List(Of GraphicsBlock), ByVal bzTextList As List(Of TextObje
             Next
             For i = allResultPavementGraphyList.Count - 1 To 0 Step -1
                 Dim tmpItem = allResultPavementGraphyList(i)
-                If LayerObjectClass.IsAreaFullContain(unionBlock, tmpItem) Then
+                If LayerObjectClass.IsAreaFullContain(unionBlock, tmpItem) = True Then
                     Continue For
                 End If
                 allResultPavementGraphyList.RemoveAt(i)
@@ -209,12 +209,12 @@ ByVal bzLineList As List(Of GraphicsBlock), ByVal bzTextList As List(Of TextObje
                 Dim pavementData As PavementDataClass = objsDic(minId)
                 ' Only corners already present as keys receive a value; this method never adds
                 ' keys.
-                If pavementData.PointHeightDic.ContainsKey(minPoint) Then
+                If pavementData.PointHeightDic.ContainsKey(minPoint) = True Then
                     Dim tmpHeightData As TextObjDataClass = pavementData.PointHeightDic(minPoint)
                     If tmpHeightData IsNot Nothing Then
                         ' Entries built with ConfirmHeight True are never overwritten by the
                         ' distance rule.
-                        If tmpHeightData.ConfirmHeight Then
+                        If tmpHeightData.ConfirmHeight = True Then
                             '有最准确的判断在,不能覆盖
                             Continue For
                         End If
@@ -245,7 +245,7 @@ ByVal bzLineList As List(Of GraphicsBlock), ByVal bzTextList As List(Of TextObje
                             End If
                             otherPavementData.PointHeightDic.TryGetValue(otherPointTmp, otherTextObjData)
                             If otherTextObjData IsNot Nothing Then
-                                If otherTextObjData.ConfirmHeight Then
+                                If otherTextObjData.ConfirmHeight = True Then
                                     '有最准确的判断在,不能覆盖
                                     Continue For
                                 End If
@@ -327,7 +327,7 @@ ByVal bzLineList As List(Of GraphicsBlock), ByVal bzTextList As List(Of TextObje
                     Next
                 Next
                 ' A corner equal to the default PointDouble is treated as no match.
-                If minPoint.Equals(New PointDouble) Then
+                If minPoint.Equals(New PointDouble) = True Then
                     Continue For
                 End If
                 Dim pointDisDic As New Dictionary(Of PointDouble, Double)
@@ -592,7 +592,7 @@ ByVal bzLineList As List(Of GraphicsBlock), ByVal bzTextList As List(Of TextObje
         For j = bzTextList.Count - 1 To 0 Step -1
             Dim tmpText = bzTextList.Item(j)
             ' Non-numeric labels are removed, so every label kept can be converted with CDbl.
-            If IsNumeric(tmpText.TextStr) Then
+            If IsNumeric(tmpText.TextStr) = True Then
                 Continue For
             End If
             bzTextList.RemoveAt(j)

@@ -25,7 +25,7 @@ Public Class FZGraphyClass
             Dim rec = ComponentMath.GetTowLineIntersecPt(gxPt, gyPt, gx2Pt, gy2Pt)
             ' The crossing only counts when IsBreakLine holds for both segments with the computed
             ' point.
-            If ComponentMath.IsBreakLine(gxPt, gyPt, rec) AndAlso ComponentMath.IsBreakLine(gx2Pt, gy2Pt, rec) Then
+            If ComponentMath.IsBreakLine(gxPt, gyPt, rec) = True AndAlso ComponentMath.IsBreakLine(gx2Pt, gy2Pt, rec) = True Then
                 rePt = rec
                 Return True
             End If
@@ -42,7 +42,7 @@ Public Class FZGraphyClass
                     Dim cypt2 As New PointDouble
                     DirectCast(obj2, UnionBlock).data(1).GetBegEndPoint(cxpt2, cypt2)
                     Dim rec2 = ComponentMath.GetTowLineIntersecPt(cxpt1, cypt1, cxpt2, cypt2)
-                    If ComponentMath.IsBreakLine(cxpt1, cypt1, rec2) AndAlso ComponentMath.IsBreakLine(cxpt2, cypt2, rec2) Then
+                    If ComponentMath.IsBreakLine(cxpt1, cypt1, rec2) = True AndAlso ComponentMath.IsBreakLine(cxpt2, cypt2, rec2) = True Then
                         rePt = rec2
                         Return True
                     End If
@@ -89,7 +89,7 @@ Public Class FZGraphyClass
             Dim gy2Pt As New PointDouble
             obj2.GetBegEndPoint(gx2Pt, gy2Pt)
             Dim rec = ComponentMath.GetTowLineIntersecPt(gxPt, gyPt, gx2Pt, gy2Pt)
-            If ComponentMath.IsBreakLine(gxPt, gyPt, rec) AndAlso ComponentMath.IsBreakLine(gx2Pt, gy2Pt, rec) Then
+            If ComponentMath.IsBreakLine(gxPt, gyPt, rec) = True AndAlso ComponentMath.IsBreakLine(gx2Pt, gy2Pt, rec) = True Then
                 Return True
             End If
             Return False
@@ -102,12 +102,12 @@ Public Class FZGraphyClass
                 Dim gy2Pt As New PointDouble
                 DirectCast(obj2, UnionBlock).data(1).GetBegEndPoint(gx2Pt, gy2Pt)
                 Dim rec = ComponentMath.GetTowLineIntersecPt(gxPt, gyPt, gx2Pt, gy2Pt)
-                If ComponentMath.IsBreakLine(gxPt, gyPt, rec) AndAlso ComponentMath.IsBreakLine(gx2Pt, gy2Pt, rec) Then
+                If ComponentMath.IsBreakLine(gxPt, gyPt, rec) = True AndAlso ComponentMath.IsBreakLine(gx2Pt, gy2Pt, rec) = True Then
                     Return True
                 End If
                 Return False
             Else
-                If OverlayClass.IsLineOverAreaGraphy(obj1, obj2) Then
+                If OverlayClass.IsLineOverAreaGraphy(obj1, obj2) = True Then
                     Return True
                 End If
             End If
@@ -120,12 +120,12 @@ Public Class FZGraphyClass
                 Dim gy2Pt As New PointDouble
                 DirectCast(obj1, UnionBlock).data(1).GetBegEndPoint(gx2Pt, gy2Pt)
                 Dim rec = ComponentMath.GetTowLineIntersecPt(gxPt, gyPt, gx2Pt, gy2Pt)
-                If ComponentMath.IsBreakLine(gxPt, gyPt, rec) AndAlso ComponentMath.IsBreakLine(gx2Pt, gy2Pt, rec) Then
+                If ComponentMath.IsBreakLine(gxPt, gyPt, rec) = True AndAlso ComponentMath.IsBreakLine(gx2Pt, gy2Pt, rec) = True Then
                     Return True
                 End If
                 Return False
             Else
-                If OverlayClass.IsLineOverAreaGraphy(obj2, obj1) Then
+                If OverlayClass.IsLineOverAreaGraphy(obj2, obj1) = True Then
                     Return True
                 End If
             End If
@@ -139,20 +139,20 @@ Public Class FZGraphyClass
                     Dim cypt2 As New PointDouble
                     DirectCast(obj2, UnionBlock).data(1).GetBegEndPoint(cxpt2, cypt2)
                     Dim rec2 = ComponentMath.GetTowLineIntersecPt(cxpt1, cypt1, cxpt2, cypt2)
-                    If ComponentMath.IsBreakLine(cxpt1, cypt1, rec2) AndAlso ComponentMath.IsBreakLine(cxpt2, cypt2, rec2) Then
+                    If ComponentMath.IsBreakLine(cxpt1, cypt1, rec2) = True AndAlso ComponentMath.IsBreakLine(cxpt2, cypt2, rec2) = True Then
                         Return True
                     End If
                     Return False
-                ElseIf OverlayClass.IsLineOverAreaGraphy(DirectCast(obj1, UnionBlock).data(1), obj2) Then
+                ElseIf OverlayClass.IsLineOverAreaGraphy(DirectCast(obj1, UnionBlock).data(1), obj2) = True Then
                     Return True
                 End If
             Else
                 If DirectCast(obj2, UnionBlock).data.Count = 1 Then
-                    If OverlayClass.IsLineOverAreaGraphy(DirectCast(obj2, UnionBlock).data(1), obj1) Then
+                    If OverlayClass.IsLineOverAreaGraphy(DirectCast(obj2, UnionBlock).data(1), obj1) = True Then
                         Return True
                     End If
                 Else
-                    If OverlayClass.IsOverGraphy(obj2, obj1) Then
+                    If OverlayClass.IsOverGraphy(obj2, obj1) = True Then
                         Return True
                     End If
                 End If
@@ -188,7 +188,7 @@ Public Class FZGraphyClass
             ' walk below can reach either side.
             For n As Integer = m + 1 To gxlist.Count - 1
                 Dim objn = gxlist(n).obj
-                If IsOverTowObj(objm, objn) Then
+                If IsOverTowObj(objm, objn) = True Then
                     Dim tempCol As New Collection
                     If col.Contains(gxlist(m).orderId.ToString) Then
                         tempCol = col(gxlist(m).orderId.ToString)
@@ -225,7 +225,7 @@ Public Class FZGraphyClass
             Dim fzgxlist = New List(Of GraphyTableClass)
             fzgxlist.Add(gxtable)
             fzlist.Add(fzgxlist)
-            If col.Contains(gxtable.orderId.ToString) Then
+            If col.Contains(gxtable.orderId.ToString) = True Then
                 Dim tempCol As Collection = col(gxtable.orderId.ToString)
                 subfunction(gxlist, col, tempCol, tempx, fzgxlist)
             End If
@@ -248,7 +248,7 @@ Public Class FZGraphyClass
             End If
             reCol.Add(gxlist(CInt(msdt) - 1), msdt.ToString())
             objlist.Add(gxlist(CInt(msdt) - 1))
-            If fzcol.Contains(msdt) Then
+            If fzcol.Contains(msdt) = True Then
                 Dim fzcol2 As Collection = fzcol(msdt)
                 subfunction(gxlist, fzcol, fzcol2, reCol, objlist)
             End If
@@ -537,7 +537,7 @@ Public Class FZGraphyClass
                     For ic = 0 To c2
                         Dim cx_p1 = lshapeObj(ic).Pt1
                         Dim cx_p2 = lshapeObj(ic).pt2
-                        If ComponentMath.IsOnLine(cx_pt1, cx_p1, cx_p2) AndAlso ComponentMath.IsOnLine(cx_pt2, cx_p1, cx_p2) Then  '相同直线
+                        If ComponentMath.IsOnLine(cx_pt1, cx_p1, cx_p2) = True AndAlso ComponentMath.IsOnLine(cx_pt2, cx_p1, cx_p2) = True Then  '相同直线
                             Dim ccol As Collection = lineGroupCol(CStr(ic))
                             ccol.Add(obj)
                             Exit For

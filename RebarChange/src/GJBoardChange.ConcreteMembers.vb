@@ -503,7 +503,7 @@ Partial Public Class GJBoardChange
 
                     IsFindBase = GetProfle(zzGraphy, kv.Profle, retPT)
                     neededBase = kv.Profle
-                    If IsFindBase Then Exit For
+                    If IsFindBase = True Then Exit For
                 Next
                 If IsFindBase = False Then
                     For Each kv As CoreWallProfle In info.CoreWallList
@@ -511,7 +511,7 @@ Partial Public Class GJBoardChange
 
                         IsFindBase = GetProfle(zzGraphy, kv.Profle, retPT)
                         neededBase = kv.Profle
-                        If IsFindBase Then Exit For
+                        If IsFindBase = True Then Exit For
                     Next
                 End If
 

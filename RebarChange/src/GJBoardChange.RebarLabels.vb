@@ -38,7 +38,7 @@ Partial Public Class GJBoardChange
                         Dim curPt As PointDouble = GetTowGraphyPt(xLine, beamObj)
                         ' Keeps only crossings that fall between the polyline's own start and end,
                         ' not on its extension.
-                        If IsOnSect(curPt, begpt, endpt) Then
+                        If IsOnSect(curPt, begpt, endpt) = True Then
                             ptList.Add(curPt)
                         End If
                     ElseIf TypeOf (beamObj) Is ArcBlock Then
@@ -57,7 +57,7 @@ Partial Public Class GJBoardChange
                         For i As Integer = 0 To curArcPts.Length - 1
                             ' Line and circle crossings can fall on the undrawn part of the
                             ' circle; only those on the drawn arc are kept.
-                            If IsINArc(curArcPts(i), curCenterpt, curRadius, curEnd, curStart, 3) Then
+                            If IsINArc(curArcPts(i), curCenterpt, curRadius, curEnd, curStart, 3) = True Then
                                 ptList.Add(curArcPts(i))
                             End If
                         Next
@@ -75,7 +75,7 @@ Partial Public Class GJBoardChange
                         Dim polyObj As PolyLineBlock = beamObj
                         polyObj.GetBegEndPoint(begpt, endpt)
                         Dim curPt As PointDouble = GetTowGraphyPt(xLine, beamObj)
-                        If IsOnSect(curPt, begpt, endpt) Then
+                        If IsOnSect(curPt, begpt, endpt) = True Then
                             ptList.Add(curPt)
                         End If
                     ElseIf TypeOf (beamObj) Is ArcBlock Then
@@ -90,7 +90,7 @@ Partial Public Class GJBoardChange
                             Continue For
                         End If
                         For i As Integer = 0 To curArcPts.Length - 1
-                            If IsINArc(curArcPts(i), curCenterpt, curRadius, curEnd, curStart, 3) Then
+                            If IsINArc(curArcPts(i), curCenterpt, curRadius, curEnd, curStart, 3) = True Then
                                 ptList.Add(curArcPts(i))
                             End If
                         Next
@@ -111,7 +111,7 @@ Partial Public Class GJBoardChange
                             Dim polyObj As PolyLineBlock = boardObj
                             polyObj.GetBegEndPoint(begpt, endpt)
                             Dim curPt As PointDouble = GetTowGraphyPt(xLine, boardObj)
-                            If IsOnSect(curPt, begpt, endpt) Then
+                            If IsOnSect(curPt, begpt, endpt) = True Then
                                 ptList.Add(curPt)
                             End If
                         ElseIf TypeOf (boardObj) Is ArcBlock Then
@@ -126,7 +126,7 @@ Partial Public Class GJBoardChange
                                 Continue For
                             End If
                             For j As Integer = 0 To curArcPts.Length - 1
-                                If IsINArc(curArcPts(j), curCenterpt, curRadius, curEnd, curStart, 3) Then
+                                If IsINArc(curArcPts(j), curCenterpt, curRadius, curEnd, curStart, 3) = True Then
                                     ptList.Add(curArcPts(j))
                                 End If
                             Next
@@ -191,10 +191,10 @@ Partial Public Class GJBoardChange
             ' Segments longer than 450 are not treated as hooks.
             If objDis > 450 Then Continue For
             Dim objAngle = GraphicsMathLib.ComponentMath.GetLineAngle(stPt, edPt)
-            If IsIntersection(info.boardLine, obj) Then
+            If IsIntersection(info.boardLine, obj) = True Then
                 ' A hook must cross the bar and have one end on the bar's left or right endpoint.
                 ' The side its other end lies on decides the type: -1 gives BJ_DJ, 1 gives BJ_MJ.
-                If IsSamePoint(leftPt, stPt) OrElse IsSamePoint(rightPt, stPt) Then
+                If IsSamePoint(leftPt, stPt) = True OrElse IsSamePoint(rightPt, stPt) = True Then
                     ' The matched hook is taken out of the caller's list, so no later bar can
                     ' claim it.
                     Dim curDirection = GetDirection(leftPt, rightPt, edPt)
@@ -208,7 +208,7 @@ Partial Public Class GJBoardChange
                         info.bjName = GJBoardProperty.BJ_FJ
                         Exit For
                     End If
-                ElseIf IsSamePoint(leftPt, edPt) OrElse IsSamePoint(rightPt, edPt) Then
+                ElseIf IsSamePoint(leftPt, edPt) = True OrElse IsSamePoint(rightPt, edPt) = True Then
                     Dim curDirection = GetDirection(leftPt, rightPt, stPt)
                     If curDirection = -1 OrElse curDirection = 1 Then hookLines.RemoveAt(j)
                     If curDirection = -1 Then
@@ -223,7 +223,7 @@ Partial Public Class GJBoardChange
                 End If
             End If
         Next
-        If String.IsNullOrEmpty(info.bjName) Then
+        If String.IsNullOrEmpty(info.bjName) = True Then
             If recognitionType = RecognitionType.strengthenPlan Then '当为方案版时
                 info.bjType = GJBoardProperty.BJ_DJ
                 info.bjName = GJBoardProperty.BJ_DJMBLP
@@ -277,7 +277,7 @@ Partial Public Class GJBoardChange
             ' Plain numbers count as sizes only for bars that are neither BJ_MJ nor BJ_DJ. On
             ' those two types a number falls through to the label branch, where IsNumeric keeps it
             ' out of NonTextObjs.
-            If IsNumeric(textObj.TextStr) AndAlso textObj.TextStr.Contains("@") = False AndAlso info.bjType <> GJBoardProperty.BJ_MJ AndAlso info.bjType <> GJBoardProperty.BJ_DJ Then
+            If IsNumeric(textObj.TextStr) = True AndAlso textObj.TextStr.Contains("@") = False AndAlso info.bjType <> GJBoardProperty.BJ_MJ AndAlso info.bjType <> GJBoardProperty.BJ_DJ Then
                 Dim valueStr As String = Regex.Replace(textObj.TextStr, ConstDefine.ConstDefine.REGULAR_GETNUM, "")
                 ' Values below 100 are not taken as sizes.
                 If CDbl(valueStr) < 100 Then
@@ -318,7 +318,7 @@ Partial Public Class GJBoardChange
                         ' If the line joining the earlier chosen text to this one crosses the bar,
                         ' the two texts lie on opposite sides. The nearer one then replaces the
                         ' size instead of being added to it.
-                        If IsIntersection(teXtObject, info.boardLine) Then
+                        If IsIntersection(teXtObject, info.boardLine) = True Then
                             If CalcDistance(pt1, tntersectPt) > CalcDistance(pt2, tntersectPt) Then
                                 If intersectDist < bjbzDis1 AndAlso intersectDist < intersectDist1 Then
                                     info.bjSize = valueStr
@@ -383,7 +383,7 @@ Partial Public Class GJBoardChange
                     End If
 
                 End If
-            ElseIf textObj.TextStr.Contains("#") Then  '加
+            ElseIf textObj.TextStr.Contains("#") = True Then  '加
                 ' The bar is extended 300 at each end so a "#" text just past an end still counts.
                 Dim newstPt1 As PointDouble = GetExtendPt(pt1, pt2, 300)
                 Dim newEndPt1 As PointDouble = GetExtendPt(pt2, pt1, 300)
@@ -426,7 +426,7 @@ Partial Public Class GJBoardChange
                     bzStr = bzStr.Replace("/", "k")
                 End If
                 Dim bzMacth As Boolean = regularBGJ.IsMatch(bzStr)
-                If bzMacth Then
+                If bzMacth = True Then
                     ' The nearest matching label wins, judged on the nearer of its two distances.
                     If intersectDist < bjbzDis AndAlso intersectDist < intersectDist1 Then
                         Dim matchstr As Match = regularBGJ.Match(bzStr)
@@ -487,7 +487,7 @@ Partial Public Class GJBoardChange
                 If intersectnum >= 2 Then                                                               '判断两上端点是否在梁体内部
                     info.BoardList.Add(oneBoard)
                     istate = True
-                ElseIf GraphicsMathLib.ComponentMath.IsFullContain(pModel, info.boardLine) Then
+                ElseIf GraphicsMathLib.ComponentMath.IsFullContain(pModel, info.boardLine) = True Then
                     Dim pt_1 = GetPtToObjMinLen(pt1, pModel)
                     Dim pt_2 = GetPtToObjMinLen(pt2, pModel)
                     Dim startpt As PointDouble
@@ -529,7 +529,7 @@ Partial Public Class GJBoardChange
                 Dim newModel As GraphicsBlock = Nothing
                 ' The region outline is grown by half that width before the containment test.
                 GetExtenGraphy(pModel, ExtenDis / 2, newModel, False)
-                If GraphicsMathLib.ComponentMath.IsFullContain(newModel, info.boardLine) Then
+                If GraphicsMathLib.ComponentMath.IsFullContain(newModel, info.boardLine) = True Then
                     info.BoardList.Add(oneBoard)
                     boarIDlist.Add(oneBoard)
                     Continue For

@@ -313,7 +313,7 @@ Partial Public Class GJBoardChange
             If pts Is Nothing OrElse pts.Count = 0 Then Continue For
             ' Only a scope line perpendicular to the span can act as a side support. It also needs
             ' an arc on it within range.
-            If GraphicsMathLib.LayerObjectClass.IsVirticalObj(lineGphy, info.boardLine) Then
+            If GraphicsMathLib.LayerObjectClass.IsVirticalObj(lineGphy, info.boardLine) = True Then
                 '此直线与板跨方向垂直
                 '并且此直线上没有支座
                 Dim isHasInperndent As Boolean = False

@@ -261,7 +261,7 @@ Partial Public Class GJPoleChange
                 If textLevelObjDic.TryGetValue(t, objs) Then
                     newPoleData.ColumnDetailsData.ColumnDetailsPosText.LevelTexts.AddRange(objs)
                 Else
-                    If textLevelObjDic.ContainsKey(SplitTypeEnum.NonSeparatorSplit) Then
+                    If textLevelObjDic.ContainsKey(SplitTypeEnum.NonSeparatorSplit) = True Then
                         newPoleData.ColumnDetailsData.ColumnDetailsPosText.LevelTexts.AddRange(textLevelObjDic(SplitTypeEnum.NonSeparatorSplit))
                     Else
                         If PoleDataGroup.ColumnDetailsData.ColumnDetailsPosText.LevelTexts.Count > 0 Then
@@ -273,7 +273,7 @@ Partial Public Class GJPoleChange
                 If GJ_splitTextDic.TryGetValue(t, objs) Then
                     newPoleData.ColumnDetailsData.ColumnDetailsPosText.ZXSteelTexts.AddRange(objs)
                 Else
-                    If GJ_splitTextDic.ContainsKey(SplitTypeEnum.NonSeparatorSplit) Then
+                    If GJ_splitTextDic.ContainsKey(SplitTypeEnum.NonSeparatorSplit) = True Then
                         newPoleData.ColumnDetailsData.ColumnDetailsPosText.ZXSteelTexts.AddRange(GJ_splitTextDic(SplitTypeEnum.NonSeparatorSplit))
                     Else
                         If PoleDataGroup.ColumnDetailsData.ColumnDetailsPosText.ZXSteelTexts.Count > 0 Then
@@ -301,7 +301,7 @@ Partial Public Class GJPoleChange
                     If GuJin_splitTextDic.TryGetValue(t, objs) Then
                         newPoleData.ColumnDetailsData.ColumnDetailsPosText.HoopingTexts.AddRange(objs)
                     Else
-                        If GuJin_splitTextDic.ContainsKey(SplitTypeEnum.NonSeparatorSplit) Then
+                        If GuJin_splitTextDic.ContainsKey(SplitTypeEnum.NonSeparatorSplit) = True Then
                             newPoleData.ColumnDetailsData.ColumnDetailsPosText.HoopingTexts.AddRange(GuJin_splitTextDic(SplitTypeEnum.NonSeparatorSplit))
                         Else
                             If PoleDataGroup.ColumnDetailsData.ColumnDetailsPosText.HoopingTexts.Count > 0 Then
@@ -316,7 +316,7 @@ Partial Public Class GJPoleChange
                     If twoDirectionSteelCentralTendon_splitTextDic.TryGetValue(t, objs) Then
                         newPoleData.ColumnDetailsData.ColumnDetailsPosText.ZXSteelTexts.AddRange(objs)
                     Else
-                        If twoDirectionSteelCentralTendon_splitTextDic.ContainsKey(SplitTypeEnum.NonSeparatorSplit) Then
+                        If twoDirectionSteelCentralTendon_splitTextDic.ContainsKey(SplitTypeEnum.NonSeparatorSplit) = True Then
                             newPoleData.ColumnDetailsData.ColumnDetailsPosText.ZXSteelTexts.AddRange(twoDirectionSteelCentralTendon_splitTextDic(SplitTypeEnum.NonSeparatorSplit))
                         End If
                     End If
@@ -326,7 +326,7 @@ Partial Public Class GJPoleChange
                     If oneDirectionSteelCentralTendon_splitTextDic.TryGetValue(t, objs) Then
                         newPoleData.ColumnDetailsData.ColumnDetailsPosText.ZXSteelTexts.AddRange(objs)
                     Else
-                        If oneDirectionSteelCentralTendon_splitTextDic.ContainsKey(SplitTypeEnum.NonSeparatorSplit) Then
+                        If oneDirectionSteelCentralTendon_splitTextDic.ContainsKey(SplitTypeEnum.NonSeparatorSplit) = True Then
                             newPoleData.ColumnDetailsData.ColumnDetailsPosText.ZXSteelTexts.AddRange(oneDirectionSteelCentralTendon_splitTextDic(SplitTypeEnum.NonSeparatorSplit))
                         End If
                     End If
@@ -337,7 +337,7 @@ Partial Public Class GJPoleChange
                     If KGJ_splitTextDic.TryGetValue(t, objs) Then
                         newPoleData.ColumnDetailsData.ColumnDetailsPosText.HoopingTexts.AddRange(objs)
                     Else
-                        If KGJ_splitTextDic.ContainsKey(SplitTypeEnum.NonSeparatorSplit) Then
+                        If KGJ_splitTextDic.ContainsKey(SplitTypeEnum.NonSeparatorSplit) = True Then
                             newPoleData.ColumnDetailsData.ColumnDetailsPosText.HoopingTexts.AddRange(KGJ_splitTextDic(SplitTypeEnum.NonSeparatorSplit))
                         End If
                     End If

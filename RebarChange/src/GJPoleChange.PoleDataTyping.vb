@@ -188,7 +188,7 @@ Partial Public Class GJPoleChange
                                 Next
                             End If
                         Next
-                        If isSame Then
+                        If isSame = True Then
                             Continue For
                         Else
                             posColumnDetailsData.ColumnDetailsPosText.NameTexts.Add(nameText)
@@ -239,7 +239,7 @@ Partial Public Class GJPoleChange
                     (groupText.ColumnDetailsText.ZXSteelTexts.Count = 0 AndAlso groupText.ColumnDetailsText.HoopingTexts.Count > 0) Then
                     isSituLine = True
                 End If
-                If isSituLine Then
+                If isSituLine = True Then
                     Dim isInPoint As Boolean = False
 
                     If groupText.ColumnDetailsText.ZXSteelTexts.Count > 0 Then
@@ -277,12 +277,12 @@ Partial Public Class GJPoleChange
                                     End If
                                     For Each posSteelText In poleDataGroup.ColumnDetailsData.ColumnDetailsRebarGraphy.ZXSteelGraphys
                                         Dim pointPosRebarText As PointDouble = ComponentMath.GetOriginPtByMbr(posSteelText.obj.DblMbr)
-                                        If OverlayClass.IsPointInGraphy(UnionGraphy, pointPosRebarText) Then
+                                        If OverlayClass.IsPointInGraphy(UnionGraphy, pointPosRebarText) = True Then
                                             isInPoint = True
                                             Exit For
                                         End If
                                     Next
-                                    If isInPoint Then
+                                    If isInPoint = True Then
                                         Exit For
                                     End If
                                 Next
@@ -317,7 +317,7 @@ Partial Public Class GJPoleChange
                     End If
                 End If
 
-                If isSituLine Then
+                If isSituLine = True Then
                     groupText.type = DataTypeEnum.InSituLine
                     For Each textZxText In groupText.ColumnDetailsText.ZXSteelTexts
                         textZxText.type = DataTypeEnum.InSituInformation

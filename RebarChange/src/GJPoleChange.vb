@@ -22,9 +22,9 @@ Partial Public Class GJPoleChange
             Dim textobj As TextObjectBlock = bzTextList.Item(i)
             ' Excluded texts are compared trimmed and with that one character removed, so they
             ' must be stored in that form.
-            If excludeStrList.Contains(textobj.TextStr.Trim.Replace(ChrW(8224), "")) Then
+            If excludeStrList.Contains(textobj.TextStr.Trim.Replace(ChrW(8224), "")) = True Then
                 bzTextList.RemoveAt(i)
-            ElseIf regexBz2.IsMatch(textobj.TextStr) Then '弯折标注2
+            ElseIf regexBz2.IsMatch(textobj.TextStr) = True Then '弯折标注2
                 ' 1⊙2-Φ12/10-600-500/100~200@4/6  当/表示多少根,@表示多少排，/表示多排时 上面/前面是第一排，下面/后面是第二排，以该例为4根第一排，6根第二排
                 Dim bzstr As String = textobj.TextStr.Replace(ChrW(9711), "").Replace(ra2wc6crpds(1), ra2wc6crpds(0))
                 Dim str1 As String = New Regex(ChrW(9507) + ".*").Replace(bzstr, "")
@@ -40,7 +40,7 @@ Partial Public Class GJPoleChange
                 bzstr2 = str1 + ra2wc6crpds(250) + str2
                 '仔细匹配文字内容分组
                 bzTextList.Item(i).TextStr = bzstr2
-            ElseIf regexBzstr3.IsMatch(textobj.TextStr) Then
+            ElseIf regexBzstr3.IsMatch(textobj.TextStr) = True Then
                 Dim bzstr As String = textobj.TextStr
                 Dim bzStrList23 = bzstr.Replace(ra2wc6crpds(41), ChrW(9507)).Split({"~"c})
                 If bzStrList23.Length < 2 OrElse Not bzStrList23(1).Contains("@") Then Continue For
@@ -55,7 +55,7 @@ Partial Public Class GJPoleChange
                 Dim bzstr23 = ""
                 bzstr23 = bzStr1 + ra2wc6crpds(250) + bzStr2
                 bzTextList.Item(i).TextStr = bzstr23
-            ElseIf bzstr3.IsMatch(textobj.TextStr) Then
+            ElseIf bzstr3.IsMatch(textobj.TextStr) = True Then
                 Dim bzstr As String = textobj.TextStr.Replace(ChrW(9711), "").Replace(ra2wc6crpds(1), ra2wc6crpds(0))
                 Dim str1 As String = New Regex(ChrW(9507) + ".*").Replace(bzstr, "")
                 Dim str2 As String = New Regex(ChrW(9507) + ".*").Match(bzstr).Value
@@ -283,7 +283,7 @@ Partial Public Class GJPoleChange
             Dim bzLines1 = New List(Of GraphicsBlock)
             For oi As Integer = graphyList.Count - 1 To 0 Step -1
                 Dim bzobj = graphyList(oi)
-                If LayerObjectClass.IsIntersection(graphy1, bzobj) Then
+                If LayerObjectClass.IsIntersection(graphy1, bzobj) = True Then
                     bzLines1.Add(bzobj)
                     ' Lines crossed by the horizontal probe are taken out, so the vertical probe
                     ' cannot pick them again.
@@ -353,7 +353,7 @@ Partial Public Class GJPoleChange
             Dim bzLines2 = New List(Of GraphicsBlock)
             For oi As Integer = graphyList.Count - 1 To 0 Step -1
                 Dim bzobj = graphyList(oi)
-                If LayerObjectClass.IsIntersection(graphy2, bzobj) Then
+                If LayerObjectClass.IsIntersection(graphy2, bzobj) = True Then
                     bzLines2.Add(bzobj)
                     graphyList.RemoveAt(oi)
                 End If
@@ -410,14 +410,14 @@ Partial Public Class GJPoleChange
                         ' Once set, sameName stays true for the remaining table names.
                         Dim sameName = False
                         For Each nameText In ColumnDetailsData.ColumnDetailsPosText.NameTexts
-                            If IsSameName(DirectCast(concentText.Obj, TextObjectBlock).TextStr, DirectCast(nameText.Obj, TextObjectBlock).TextStr) Then
+                            If IsSameName(DirectCast(concentText.Obj, TextObjectBlock).TextStr, DirectCast(nameText.Obj, TextObjectBlock).TextStr) = True Then
                                 sameName = True
                             Else
                                 '拆分集中标注文字
                                 Dim tempConcentTextList = TextProcessMode(New List(Of GraphyTableClass) From {concentText}, 1)
                                 For Each ctl In tempConcentTextList.Values
                                     For Each gce In ctl
-                                        If IsSameName(DirectCast(nameText.Obj, TextObjectBlock).TextStr, DirectCast(gce.Obj, TextObjectBlock).TextStr) Then '集中标注文字中含名称
+                                        If IsSameName(DirectCast(nameText.Obj, TextObjectBlock).TextStr, DirectCast(gce.Obj, TextObjectBlock).TextStr) = True Then '集中标注文字中含名称
                                             sameName = True
                                             Exit For
                                         End If

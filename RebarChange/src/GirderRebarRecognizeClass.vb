@@ -1520,7 +1520,7 @@ Public Class GirderRebarRecognizeClass
 
                 ' A head text containing DK makes a named annotation. Without a name, a group with
                 ' at most one nearby text is given up and its text is returned to the pool.
-                If textUnion.TextStr.ToUpper.Contains("DK") Then
+                If textUnion.TextStr.ToUpper.Contains("DK") = True Then
                     bzInfo.nameText = textUnion
                     newbzInfoList.Add(bzInfo)
                     If hoopingList.Count > 0 Then

@@ -103,7 +103,7 @@ Public Class InputTextDecideClass
             End If
         ElseIf type = InputType.noSpecial Then
             ' Keys that match this pattern are dropped.
-            If e.KeyChar <> Chr(8) AndAlso RegexFM.IsMatch(e.KeyChar.ToString, "[^(\s)！!@#￥$%……^&*()（）【】{}+=-~`<《》?？,.，。'’‘:：”“;；/、]$", Nothing) Then
+            If e.KeyChar <> Chr(8) AndAlso RegexFM.IsMatch(e.KeyChar.ToString, "[^(\s)！!@#￥$%……^&*()（）【】{}+=-~`<《》?？,.，。'’‘:：”“;；/、]$", Nothing) = True Then
                 e.Handled = True
             End If
         ElseIf type = InputType.moreNumber Then '数组类型（数字、逗号）

@@ -160,7 +160,7 @@ Partial Public Class PolegjzsClass
                 Else
                     '需要重新选择边界
                     '例如图框中，除了柱子，还有墙边线，墙边线与柱
-                    If dirpolebounds Then
+                    If dirpolebounds = True Then
                         DrawJXObj()
                         fids = Nothing
                         CadObj.GetAllObjs(fno + 1, fids)

@@ -470,7 +470,7 @@ Partial Public Class PolegjzsClass
                 Dim pt0 As PointDouble = refpts(i - 1)
                 Dim pt As PointDouble = refpts(i)
                 Dim pt1 As PointDouble = refpts(i + 1)
-                If IsOnSect(pt, pt0, pt1) Then
+                If IsOnSect(pt, pt0, pt1) = True Then
 
 
                 Else

@@ -15,7 +15,7 @@ Partial Public Class PolegjzsClass
         Dim Graphy_Out As CadLib.GraphicsBlock = Nothing
         Dim ps_Max_pt1 As CadLib.PointDouble = New CadLib.PointDouble(Integer.MaxValue, Integer.MaxValue)
         Dim ps_Max_pt2 As Integer = -1
-        If IsClose Then
+        If IsClose = True Then
             Dim ptTemp As CadLib.PointDouble
             ' The last point of a closed outline repeats the first, so it is left out of the
             ' search.
@@ -81,7 +81,7 @@ Partial Public Class PolegjzsClass
         Dim endDb As CadLib.PointDouble = New CadLib.PointDouble
 
         '偏移加密点
-        If IsClose Then '多边形
+        If IsClose = True Then '多边形
             '自动将立点设置为第一个点,
             Dim Psgj As CadLib.GraphicsBlock = GraphicsMathLib.LayerObjectClass.ConstructGraphy(ps)
             Dim po As CadLib.PointDouble = GraphicsMathLib.ComponentMath.GetOriginPtByMbr(Psgj.DblMbr)

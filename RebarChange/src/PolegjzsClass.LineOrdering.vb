@@ -15,7 +15,7 @@ Partial Public Class PolegjzsClass
         If RebarCommClass.regexSize.IsMatch(pName) Then pName = RebarCommClass.regexSize.Replace(pName, "").Trim()
         If RebarCommClass.regexSize.IsMatch(mName) Then mName = RebarCommClass.regexSize.Replace(mName, "").Trim()
         ' An empty pName only matches an empty mName.
-        If (String.IsNullOrEmpty(pName) = False AndAlso pName.Contains(mName) = False) OrElse (String.IsNullOrEmpty(mName) = False AndAlso String.IsNullOrEmpty(pName)) Then
+        If (String.IsNullOrEmpty(pName) = False AndAlso pName.Contains(mName) = False) OrElse (String.IsNullOrEmpty(mName) = False AndAlso String.IsNullOrEmpty(pName) = True) Then
             Return False
         ElseIf pName.Contains(mName) = False Then
             Return False
@@ -146,7 +146,7 @@ Partial Public Class PolegjzsClass
         Dim fids() As Integer = Nothing
         Dim i As Integer
         CadObj.GetAllObjs(curfno, fids)
-        If fids Is Nothing Then Exit Sub
+        If fids Is Nothing = True Then Exit Sub
         For Each fid As Integer In fids
             Dim rctemp As GraphyRec = New GraphyRec
             Dim obj As GraphicsBlock = CadObj.GetObjValue(curfno, fid, rctemp)
@@ -259,13 +259,13 @@ Partial Public Class PolegjzsClass
         Dim fids() As Integer = Nothing
         Dim i As Integer
         CadObj.GetAllObjs(curfno, fids)
-        If fids Is Nothing Then Exit Sub
+        If fids Is Nothing = True Then Exit Sub
         For Each fid As Integer In fids
             Dim rctemp As GraphyRec = New GraphyRec
             Dim obj As GraphicsBlock = CadObj.GetObjValue(curfno, fid, rctemp)
             Dim jxObj As GraphicsBlock = Nothing
             jxObj = LayerObjectClass.GetRotateObj(obj, rotate, pt)
-            If jxObj Is Nothing Then
+            If jxObj Is Nothing = True Then
                 Continue For
             End If
             CadObj.EditObject(curfno, rctemp.fid, jxObj, rctemp)
@@ -294,7 +294,7 @@ Partial Public Class PolegjzsClass
         Dim extendpt As PointDouble = ComponentMath.GetExtendPt(cjpt1, angle1, 1000)
         Dim ptt As PointDouble = cjpt1
         Dim linept As PointDouble = ComponentMath.GetTowLineIntersecPt(pt1, pt2, extendpt, ptt)
-        If ComponentMath.IsBreakLine(pt1, pt2, linept) Then
+        If ComponentMath.IsBreakLine(pt1, pt2, linept) = True Then
             '防止割角方向交换
             angle1 = lineAng - 45
             angle2 = lineAng - 135
@@ -343,7 +343,7 @@ Partial Public Class PolegjzsClass
         Dim extendpt As PointDouble = ComponentMath.GetExtendPt(cjpt2, angle1, 1000)
         Dim ptt As PointDouble = cjpt2
         Dim linept As PointDouble = ComponentMath.GetTowLineIntersecPt(pt1, pt2, extendpt, ptt)
-        If ComponentMath.IsBreakLine(pt1, pt2, linept) Then
+        If ComponentMath.IsBreakLine(pt1, pt2, linept) = True Then
             '防止割角方向交换
             angle1 = lineAng - 45
             angle2 = lineAng - 135
@@ -382,7 +382,7 @@ Partial Public Class PolegjzsClass
         Dim linefno As Integer = fno + 1
         Dim lineids() As Integer = Nothing
         CadObj.GetAllObjs(linefno, lineids)
-        If lineids Is Nothing Then Exit Sub
+        If lineids Is Nothing = True Then Exit Sub
         Dim linesCol As Collection = New Collection
         For i = 0 To lineids.Length - 1
             Dim lineobj As GraphicsBlock = CadObj.GetObjValue(linefno, lineids(i))
@@ -394,7 +394,7 @@ Partial Public Class PolegjzsClass
                 pt1 = New PointDouble
                 pt2 = New PointDouble
                 lineobj.GetBegEndPoint(pt1, pt2)
-                If ComponentMath.IsSamePoint(pt1, pt2) Then
+                If ComponentMath.IsSamePoint(pt1, pt2) = True Then
                     Continue For
                 End If
             End If
@@ -422,7 +422,7 @@ Partial Public Class PolegjzsClass
 
         Dim lineids() As Integer = Nothing
         CadObj.GetAllObjs(fno, lineids)
-        If lineids Is Nothing Then Exit Sub
+        If lineids Is Nothing = True Then Exit Sub
         Dim linesCol As Collection = New Collection
         For i = 0 To lineids.Length - 1
             Dim lineobj As GraphicsBlock = CadObj.GetObjValue(fno, lineids(i))
@@ -435,7 +435,7 @@ Partial Public Class PolegjzsClass
                 pt1 = New PointDouble
                 pt2 = New PointDouble
                 lineobj.GetBegEndPoint(pt1, pt2)
-                If ComponentMath.IsSamePoint(pt1, pt2) Then
+                If ComponentMath.IsSamePoint(pt1, pt2) = True Then
                     Continue For
                 End If
             End If
@@ -465,7 +465,7 @@ Partial Public Class PolegjzsClass
     ''' order until OrderAngle.
     ''' </summary>
     Private Sub fzSameAngleObjs(objcol As Collection, ByRef orderSameLine As Collection)
-        If objcol Is Nothing Then Exit Sub
+        If objcol Is Nothing = True Then Exit Sub
         Dim orderfidarray() As Integer = Nothing
         Dim tmpCol As Collection = New Collection
         For i = 1 To objcol.Count
@@ -491,7 +491,7 @@ Partial Public Class PolegjzsClass
                 angle = 400
             End If
             Dim bjcol As Collection = Nothing
-            If tmpCol.Contains(CStr(angle)) Then
+            If tmpCol.Contains(CStr(angle)) = True Then
                 bjcol = tmpCol(CStr(angle))
             Else
                 If Not orderfidarray Is Nothing Then
@@ -525,7 +525,7 @@ Partial Public Class PolegjzsClass
     ''' </summary>
     Private Sub FZSameLine(sameAngleCol As Collection, ByRef sameLineCol As Collection)
         '找到属于同一直线的线段
-        If sameAngleCol Is Nothing Then Exit Sub
+        If sameAngleCol Is Nothing = True Then Exit Sub
         sameLineCol = New Collection
         For i = 1 To sameAngleCol.Count
             Dim pts() As LineShape = Nothing
@@ -538,7 +538,7 @@ Partial Public Class PolegjzsClass
                 begpt = New PointDouble
                 endpt = New PointDouble
                 lineFidObj.obj.GetBegEndPoint(begpt, endpt)
-                If pts Is Nothing Then
+                If pts Is Nothing = True Then
                     ReDim pts(0)
                     Dim mLineShape As New LineShape
 
@@ -555,7 +555,7 @@ Partial Public Class PolegjzsClass
                         Dim pt1, pt2 As PointDouble
                         pt1 = pts(k).pt1
                         pt2 = pts(k).pt2
-                        If ComponentMath.IsOnLine(begpt, pt1, pt2) AndAlso ComponentMath.IsOnLine(endpt, pt1, pt2) Then
+                        If ComponentMath.IsOnLine(begpt, pt1, pt2) = True AndAlso ComponentMath.IsOnLine(endpt, pt1, pt2) = True Then
                             Dim tmpCol As Collection = sameLineColtmp(k.ToString)
                             tmpCol.Add(lineFidObj, Nothing, Nothing, Nothing)
                             Exit While

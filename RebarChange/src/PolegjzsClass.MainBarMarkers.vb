@@ -398,7 +398,7 @@ Partial Public Class PolegjzsClass
     '-----------------------------------------------
     Public Sub AxesFont(ByVal fno As Integer, ByVal fid As Integer, ByVal OrigPt As PointDouble, ByVal caption As String)
         ' When IssPro is True, no label is added.
-        If IssPro Then Exit Sub
+        If IssPro = True Then Exit Sub
         Dim li_graphyobj As New GraphyRec
         Dim TextObject As TextObjectBlock
         TextObject = New TextObjectBlock

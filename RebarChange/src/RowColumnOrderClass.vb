@@ -110,7 +110,7 @@ Public Class RowColumnOrderClass
             Dim obj As RowColumInfo = colobj(1)
             maxYmbr = currcInfoObj.Obj.DblMbr.YMax
             minYmbr = currcInfoObj.Obj.DblMbr.YMin
-            If IsRowOver(currcInfoObj.Obj.DblMbr, obj.Obj.DblMbr) Then
+            If IsRowOver(currcInfoObj.Obj.DblMbr, obj.Obj.DblMbr) = True Then
                 mbrbeforerowobj = colobj(1)
             Else
                 mbrbeforecolumnobj = colobj(1)
@@ -248,7 +248,7 @@ Public Class RowColumnOrderClass
                 ' or top-to-bottom.
                 maxYmbr = objs(0).Obj.DblMbr.YMax
                 minYmbr = objs(0).Obj.DblMbr.YMin
-                If IsRowOver(objs(0).Obj.DblMbr, objs(1).Obj.DblMbr) Then
+                If IsRowOver(objs(0).Obj.DblMbr, objs(1).Obj.DblMbr) = True Then
                     OrderObjsX(objs)
                 Else
                     OrderObjsY(objs)
@@ -292,14 +292,14 @@ Public Class RowColumnOrderClass
                     For k As Integer = 1 To RowColumnCol.Count
                         If removeIndexCol.Contains(k.ToString) Then Continue For
                         If IsRowOver(DirectCast(RowColumnCol(i), RowColumInfo).Obj.DblMbr,
-                                     DirectCast(RowColumnCol(k), RowColumInfo).Obj.DblMbr) Then
+                                     DirectCast(RowColumnCol(k), RowColumInfo).Obj.DblMbr) = True Then
                             removeIndexCol.Add(k, k.ToString)
                             colobj.Add(RowColumnCol(k))
                         End If
                     Next
                 End If
                 If removeIndexCol.Contains(j.ToString) Then Continue For
-                If IsRowOver(DirectCast(RowColumnCol(i), RowColumInfo).Obj.DblMbr, DirectCast(RowColumnCol(j), RowColumInfo).Obj.DblMbr) Then
+                If IsRowOver(DirectCast(RowColumnCol(i), RowColumInfo).Obj.DblMbr, DirectCast(RowColumnCol(j), RowColumInfo).Obj.DblMbr) = True Then
                     removeIndexCol.Add(j, j.ToString)
                     colobj.Add(RowColumnCol(j))
                 End If
@@ -375,14 +375,14 @@ Public Class RowColumnOrderClass
                 If j = RowColumnCol.Count Then
                     For k As Integer = 1 To RowColumnCol.Count
                         If removeIndexCol.Contains(k.ToString) Then Continue For
-                        If IsColumnOver(DirectCast(RowColumnCol(i), RowColumInfo).Obj.DblMbr, DirectCast(RowColumnCol(k), RowColumInfo).Obj.DblMbr) Then
+                        If IsColumnOver(DirectCast(RowColumnCol(i), RowColumInfo).Obj.DblMbr, DirectCast(RowColumnCol(k), RowColumInfo).Obj.DblMbr) = True Then
                             removeIndexCol.Add(k, k.ToString)
                             colobj.Add(RowColumnCol(k))
                         End If
                     Next
                 End If
                 If removeIndexCol.Contains(j.ToString) Then Continue For
-                If IsColumnOver(DirectCast(RowColumnCol(i), RowColumInfo).Obj.DblMbr, DirectCast(RowColumnCol(j), RowColumInfo).Obj.DblMbr) Then
+                If IsColumnOver(DirectCast(RowColumnCol(i), RowColumInfo).Obj.DblMbr, DirectCast(RowColumnCol(j), RowColumInfo).Obj.DblMbr) = True Then
                     removeIndexCol.Add(j, j.ToString)
                     colobj.Add(RowColumnCol(j))
                 End If

@@ -110,7 +110,7 @@ Public Class Axischange
                     End If
                 End If
             Next
-            If findZfText Then
+            If findZfText = True Then
                 curSign.zftext = zftexts(minDistanceAndInTextPtEllipseI)
                 ' The matched text is removed, so no text is given to two circles.
                 zftexts.Remove(minDistanceAndInTextPtEllipseI)
@@ -162,7 +162,7 @@ Public Class Axischange
                     End If
                 End If
             Next
-            If findZfText Then
+            If findZfText = True Then
                 curSign.zftext = zftexts(minDistanceAndInTextPtEllipseI)
                 zftexts.Remove(minDistanceAndInTextPtEllipseI)
                 GetSignLine(curSign, lines)
@@ -212,7 +212,7 @@ Public Class Axischange
         Dim mline1 As line
         For i = 1 To ZLGraphicsCol.Count
             ZLblock = ZLGraphicsCol(i)
-            If ZLblock Is Nothing Then
+            If ZLblock Is Nothing = True Then
                 Continue For
             End If
             changlGraphy(ZLblock)
@@ -236,7 +236,7 @@ Public Class Axischange
                     Exit For
                 End If
             Next
-            If isMerge Then
+            If isMerge = True Then
             Else
                 i += 1
             End If
@@ -262,7 +262,7 @@ Public Class Axischange
             mzfSign = zfsigncol(i)
             ' A sign with no text or an empty string moves to deleteZfsignCol. i advances only
             ' when the sign is kept, since a removal shifts the next sign into slot i.
-            If IsDBNull(mzfSign.zftext) Then
+            If IsDBNull(mzfSign.zftext) = True Then
                 deleteZfsignCol.Add(mzfSign)
                 zfsigncol.Remove(i)
             Else
@@ -300,7 +300,7 @@ Public Class Axischange
         Dim ptZf As PointDouble
         For i = 1 To GraphicsCol.Count
             obj = GraphicsCol(i)
-            If obj Is Nothing Then
+            If obj Is Nothing = True Then
                 Continue For
             End If
             If TypeOf obj Is TextObjectBlock Then
@@ -683,7 +683,7 @@ Public Class Axischange
             For k = 0 To lengthL
                 Dim mline = CType(zlLlines(k), line)
                 Dim Layandline = ConstructAxisLine(mline)
-                If Layandline Is Nothing Then
+                If Layandline Is Nothing = True Then
                     Continue For
                 End If
                 Dim mAxisLineClass As New AxisLineClass
@@ -697,7 +697,7 @@ Public Class Axischange
         For k = 0 To noGroupLeList.Count - 1
             Dim mline = CType(noGroupLeList(k), line)
             Dim Layandline = ConstructAxisLine(mline)
-            If Layandline Is Nothing Then
+            If Layandline Is Nothing = True Then
                 Continue For
             End If
             Dim mAxisLineClass As New AxisLineClass
@@ -1018,7 +1018,7 @@ Public Class Axischange
                     Continue For
                 End If
                 linelist = New List(Of line)
-                If GetZfSign(zfsignList, mline, linelist) Then
+                If GetZfSign(zfsignList, mline, linelist) = True Then
                     ' GetZfSign takes the line ByRef and may add labels to it, so the result is
                     ' written back to its slot.
                     lines(k) = mline
@@ -1070,7 +1070,7 @@ Public Class Axischange
             End If
 
             linelist = New List(Of line)
-            If GetZfSign(zfsignList, mline, linelist) Then
+            If GetZfSign(zfsignList, mline, linelist) = True Then
                 noGroupLeList(j) = mline
 
             Else
@@ -1174,7 +1174,7 @@ Public Class Axischange
             ' Signs whose leader lies on the axis line itself stay in the list for pairing. Other
             ' signs attach to the axis; once one is attached, only signs with the same text join
             ' it.
-            If ComponentMath.IsLineOnLine(le.linept0, le.linept1, linept0, linept1) Then
+            If ComponentMath.IsLineOnLine(le.linept0, le.linept1, linept0, linept1) = True Then
                 i += 1
                 Continue While
             End If
@@ -1247,7 +1247,7 @@ Public Class Axischange
             ' A sign is taken when its circle passes within 100 of either end of the line. It is
             ' removed from the shared collection so no other line takes it. A line keeps at most
             ' two labels.
-            If ComponentMath.IsOnArc(le.linept0, mzfsign.origpt, mzfsign.r, 0, 360, wuchalen) Then
+            If ComponentMath.IsOnArc(le.linept0, mzfsign.origpt, mzfsign.r, 0, 360, wuchalen) = True Then
                 If le.zfsign Is Nothing Then
                     ReDim le.zfsign(0)
                 Else
@@ -1257,7 +1257,7 @@ Public Class Axischange
                 le.zfsign(le.zfsign.Length - 1) = mzfsign
                 nozfLineCol.Remove(i)
                 If le.zfsign.Length = 2 Then Exit While
-            ElseIf ComponentMath.IsOnArc(le.linept1, mzfsign.origpt, mzfsign.r, 0, 360, wuchalen) Then
+            ElseIf ComponentMath.IsOnArc(le.linept1, mzfsign.origpt, mzfsign.r, 0, 360, wuchalen) = True Then
                 If le.zfsign Is Nothing Then
                     ReDim le.zfsign(0)
                 Else
@@ -1324,7 +1324,7 @@ Public Class Axischange
                     End If
                 End If
             Next
-            If find21 Then
+            If find21 = True Then
                 arc = zlArcCol(minDistanceI1)
                 If arc.zfsign Is Nothing OrElse arc.zfsign.Length = 0 Then
                     ReDim arc.zfsign(0)
@@ -1372,7 +1372,7 @@ Public Class Axischange
                 End If
             Next
 
-            If find21 Then
+            If find21 = True Then
                 arc = zlArcCol(minDistanceI1)
                 If arc.zfsign Is Nothing OrElse arc.zfsign.Length = 0 Then
                     ReDim arc.zfsign(0)

@@ -20,10 +20,10 @@ Public Class NameVerifier
             'str1 + str2 名称
             ExtractName(gjname(i), str1, str2, Namebreak)
 
-            If Namebreak Or NameEndbreak Then
+            If Namebreak = True Or NameEndbreak = True Then
                 '验证名称
                 Dim str1Old As String = str1
-                If VerifyName(gjname(i), sign, str1, str2) Then
+                If VerifyName(gjname(i), sign, str1, str2) = True Then
                     Return True
                 End If
                 ' Stops before the lookahead below, which reads gjname(i + 1).
@@ -74,7 +74,7 @@ Public Class NameVerifier
             str2 = str2 + name
 
         Else
-            If ZJlist.Contains(str2) Then
+            If ZJlist.Contains(str2) = True Then
 
                 str1 = ""
                 str2 = ""
@@ -94,7 +94,7 @@ Public Class NameVerifier
         If name Like "[0-9]" Or name Like "[E]" Then
             str2 = str2 + name
         Else
-            If ZJlist.Contains(str2) Then
+            If ZJlist.Contains(str2) = True Then
 
                 str1 = ""
                 str2 = ""
@@ -145,7 +145,7 @@ Public Class NameVerifier
         If GJZL = "S" Or GJZL = "-YL" Or GJZL = "+YLS" Then       '以一定字符开头的钢类对照表
             ' Contains matches whole entries, so the grade must equal an entry exactly, commas
             ' included. On a match both strings are cleared so the next segment starts fresh.
-            If ZJlist.Contains(str2) Then
+            If ZJlist.Contains(str2) = True Then
                 str1 = ""
                 str2 = ""
                 Return False

@@ -129,13 +129,13 @@ Public Class AxisManager
     Public Function GetMovePt(ByVal aimAxisHandle As AxisManager, ByRef originPt As MxDrawPoint, ByRef aimPt As MxDrawPoint) As Boolean
         Dim aimAxisDimCol = aimAxisHandle.GetAxisDimCol(False)
         Dim originAxisDimCol = GetAxisDimCol(False)
-        If (GetRealMovePt(originAxisDimCol, aimAxisDimCol, originPt, aimPt, False)) Then
+        If (GetRealMovePt(originAxisDimCol, aimAxisDimCol, originPt, aimPt, False) = True) Then
             Return True
         End If
 
         aimAxisDimCol = aimAxisHandle.GetAxisDimCol(True)
         originAxisDimCol = GetAxisDimCol(True)
-        If (GetRealMovePt(originAxisDimCol, aimAxisDimCol, originPt, aimPt, True)) Then
+        If (GetRealMovePt(originAxisDimCol, aimAxisDimCol, originPt, aimPt, True) = True) Then
             Return True
         End If
 

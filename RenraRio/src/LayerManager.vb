@@ -318,7 +318,7 @@ Public Class LayerManager
         '先将所有构建图层遍历一遍。
         For Each item In mCptLayerDic
             '可见的图层才需要判断。
-            If (item.Value.IsOff) Then
+            If (item.Value.IsOff = True) Then
                 Continue For
             End If
 

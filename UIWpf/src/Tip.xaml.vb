@@ -12,7 +12,7 @@ Public Class Tip
     End Sub
     Public Sub Init(ByVal pTipStr As String, ByVal isNeedVisible As Boolean)
         tbReason.Text = pTipStr
-        If Not isNeedVisible Then
+        If isNeedVisible = False Then
             ' Hidden keeps the link's layout space, unlike Collapsed.
             hrLink.Visibility = Visibility.Hidden
         End If

@@ -14,7 +14,7 @@ Public Class ExcuteFormCmdBase
     Protected Overrides Sub OnClosing(ByVal e As System.ComponentModel.CancelEventArgs)
         MyBase.OnClosing(e)
         ' Modal forms close at once, without waiting for the CAD command.
-        If Me.Modal Then Return
+        If Me.Modal = True Then Return
         If _CadCommondBounding.IsNothing Then Return
         If Not ExcuteCmdManager.ActivityExcuteCommand.IsRunningMxCmd() Then Return
 

@@ -31,7 +31,7 @@ Partial Public Class BaseBeamRebarTable
                 Dim tempStr As String = ""
                 ' Stores the normalized text in tempStr, not the raw input. Input that does not
                 ' match is ignored silently, so the previous brace value stays.
-                If CustomRebarFun.matchRebarValue("Z", value, True, tempStr, 0, False) Then
+                If CustomRebarFun.matchRebarValue("Z", value, True, tempStr, 0, False) = True Then
                     If isBaseBeam Then
                         CType(mXInstanceBaseBeam.GetXSymble, XSymbleBaseBeam).Brace = tempStr
                     Else
@@ -61,7 +61,7 @@ Partial Public Class BaseBeamRebarTable
                 Dim tempStr As String = ""
                 ' The same rule applies as for mBrace. Unmatched text keeps the old spacing, and
                 ' an empty string clears it.
-                If CustomRebarFun.matchRebarValue("e", value, True, tempStr, 0, False) Then
+                If CustomRebarFun.matchRebarValue("e", value, True, tempStr, 0, False) = True Then
                     If isBaseBeam Then
                         CType(mXInstanceBaseBeam.GetXSymble, XSymbleBaseBeam).Hooppj = tempStr
                     Else

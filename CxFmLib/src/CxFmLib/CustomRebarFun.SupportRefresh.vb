@@ -990,7 +990,7 @@ Partial Public Class CustomRebarFun
                 Dim newSpan As XDbInstance.XInstanceBaseBeamSpan = pBaseBeam.AddSpan(tmpPoly, 0, 0)
                 ' If AddSpan returns Nothing, the segment is skipped without support handles.
                 ' Later segments still use their own index.
-                If newSpan Is Nothing Then Continue For
+                If newSpan Is Nothing = True Then Continue For
                 ' Handles come from the mHandle of the segment's two points, so a shared point
                 ' links the same support to both neighbouring spans.
                 newSpan.StartSupportHandle = NewZzPoints(index).mHandle

@@ -29,7 +29,7 @@ Public Class FrmBoardRebarData
         Dim listInstance As New List(Of XInstance)
         ' With isReco the given list is shown; otherwise the four slab rebar types of the active
         ' floor are loaded.
-        If isReco Then
+        If isReco = True Then
             listInstance.AddRange(listBoardRebar)
         Else
             listInstance.AddRange(m_DbM.MxDraw.GetXInstace(FloorComponentTypeEnum.LBSGJ, m_UiM.ActivityFloor))

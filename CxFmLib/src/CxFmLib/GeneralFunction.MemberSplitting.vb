@@ -164,7 +164,7 @@ Partial Public Class GeneralFunction
                             bHandled = True
                         End If
                         ' One pick cuts at most one beam.
-                        If bHandled Then
+                        If bHandled = True Then
                             Exit For
                         End If
                     End If

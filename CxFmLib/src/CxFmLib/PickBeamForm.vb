@@ -198,7 +198,7 @@ Public Class PickBeamForm
                                 '自动识别梁
                                 mFrom.DrawBeam(pBeamOrFBData_b, cnt)
 
-                                If isNoName Then
+                                If isNoName = True Then
                                     MsgBox("该构件属性设置成功,共完成属性设置的个数为" + CStr(cnt) + "个;" + vbCrLf +
                                             "名称未识别,按默认格式设置名称！")
                                 End If
@@ -268,7 +268,7 @@ Public Class PickBeamForm
                         cnt = 0
                         '自动识别梁
                         mFrom.DrawBeam(pBeamOrFBData_b, cnt)
-                        If isNoName Then
+                        If isNoName = True Then
                             MsgBox("该构件属性设置成功,共完成属性设置的个数为" + CStr(cnt) + "个;" + vbCrLf +
                                     "名称未识别,按默认格式设置名称！")
                         End If

@@ -98,8 +98,8 @@ Public Class RecoBrickWall
             For Each ln As CxLine In mResutCol
                 ' A line is erased only if both ends are inside the grown boundary. Lines crossing
                 ' the boundary stay.
-                If RaldaZa.MxBase.MxMath.PolylineUtil.IsPointInPolygon(ln.StartPt, plS) AndAlso _
-                    RaldaZa.MxBase.MxMath.PolylineUtil.IsPointInPolygon(ln.EndPt, plS) Then
+                If RaldaZa.MxBase.MxMath.PolylineUtil.IsPointInPolygon(ln.StartPt, plS) = True AndAlso _
+                    RaldaZa.MxBase.MxMath.PolylineUtil.IsPointInPolygon(ln.EndPt, plS) = True Then
                     ln.Erased()
                 End If
             Next
@@ -158,7 +158,7 @@ Public Class RecoBrickWall
                 ' Candidate walls must be parallel or anti-parallel to the opening, within 1, and
                 ' must lie within 100 of its extended line.
                 If MxBase.MxMath.GeometryMath.IsSameOrInverseAngle(pCxMcd.StartLine.Angle, mCxWall.Angle, 1) = False Then Continue For
-                If IsSegmentCoverSegment(mPt1, mPt2, mCxWall.Curve.GetStartPoint, mCxWall.Curve.GetEndPoint, 100) Then
+                If IsSegmentCoverSegment(mPt1, mPt2, mCxWall.Curve.GetStartPoint, mCxWall.Curve.GetEndPoint, 100) = True Then
                     result.Add(mCxWall)
                 End If
             Next
@@ -179,10 +179,10 @@ Public Class RecoBrickWall
         ' Coverage then needs an end of either segment to project onto the other.
         Dim mDis As Double = MxBase.MxMath.GeometryMath.GetPointToLineDistance(linePt1, lePt1, lePt2, True)
         If mDis > isCalEndPtCover Then Return False
-        If MxBase.MxMath.GeometryMath.IsPointProjectOnSegment(lePt1, linePt1, linePt2) Then Return True
-        If MxBase.MxMath.GeometryMath.IsPointProjectOnSegment(lePt2, linePt1, linePt2) Then Return True
-        If MxBase.MxMath.GeometryMath.IsPointProjectOnSegment(linePt1, lePt1, lePt2) Then Return True
-        If MxBase.MxMath.GeometryMath.IsPointProjectOnSegment(linePt2, lePt1, lePt2) Then Return True
+        If MxBase.MxMath.GeometryMath.IsPointProjectOnSegment(lePt1, linePt1, linePt2) = True Then Return True
+        If MxBase.MxMath.GeometryMath.IsPointProjectOnSegment(lePt2, linePt1, linePt2) = True Then Return True
+        If MxBase.MxMath.GeometryMath.IsPointProjectOnSegment(linePt1, lePt1, lePt2) = True Then Return True
+        If MxBase.MxMath.GeometryMath.IsPointProjectOnSegment(linePt2, lePt1, lePt2) = True Then Return True
         Return False
     End Function
 
@@ -281,7 +281,7 @@ Public Class RecoBrickWall
             End While
             ' A merge lengthens the wall, so it may now reach boxes already skipped. Setting i to
             ' -1 makes Next restart the box scan at 0.
-            If mIsConn Then i = -1
+            If mIsConn = True Then i = -1
         Next
         Return mResultCol
     End Function
@@ -437,7 +437,7 @@ Public Class RecoBrickWall
             ' matches a value smaller than the current width, the curve is replaced by one through
             ' the old midpoint, turned 90 degrees, with half the old width passed for each
             ' side. For example, a wall 1000 wide with a 240-long curve becomes 240 wide.
-            If IsContainsWidth(curWall.Curve.Distance(), mWidth) Then
+            If IsContainsWidth(curWall.Curve.Distance(), mWidth) = True Then
                 If mWidth < curWall.Width Then
                     Dim mCxLine As CxLine = curWall.Curve
                     Dim pt1 As MxDrawXLib.MxDrawPoint = MxBase.MxMath.GeometryMath.GetCenterPoint(mCxLine.StartPt, mCxLine.EndPt)
@@ -485,12 +485,12 @@ Public Class RecoBrickWall
         For Each apObj As CxLine In mResultCol
             If layer <> apObj.Layer Then Continue For
             If MxBase.MxMath.GeometryMath.IsSameOrInverseAngle(ang, apObj.Angle, 1) = False Then Continue For
-            If pt.IsEqualTo(apObj.StartPt, 2) Then
+            If pt.IsEqualTo(apObj.StartPt, 2) = True Then
                 ' The matched line is erased so that no other wall end can claim it. The first
                 ' match is returned.
                 apObj.Erased()
                 Return apObj
-            ElseIf pt.IsEqualTo(apObj.EndPt, 2) Then
+            ElseIf pt.IsEqualTo(apObj.EndPt, 2) = True Then
                 apObj.Erased()
                 Return apObj
             End If

@@ -122,13 +122,13 @@ Public Class UProColumnControl
         For i = 0 To tmpSet.Count - 1
             Dim tmpEntity As MxDrawCustomEntity = CType(tmpSet.Item(i), MxDrawCustomEntity)
             XComponentParam.SetPointComponentParam(tmpEntity, ang, ceditIsMirror.Checked)
-            If UpdataPropertyControl.SetRepairError(tmpEntity) Then
+            If UpdataPropertyControl.SetRepairError(tmpEntity) = True Then
                 repairFlag = True
             End If
             '设置涉及到的对象为选中状态
             m_DbM.AddCurrentSelect(tmpEntity.ObjectID)
         Next
-        If repairFlag Then
+        If repairFlag = True Then
             ' Only the first selected entity is reported in the error event.
             Dim tmpE = CType(tmpSet.Item(0), MxDrawCustomEntity)
             Dim arg = New CxEvent.UpdataErrorEndArgs(m_DbM.MxDraw.GetXSymbleByInsId(tmpE.ObjectID))

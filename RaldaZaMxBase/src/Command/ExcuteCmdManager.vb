@@ -39,7 +39,7 @@ Namespace Command
 
                 Dim p As ExcuteHistoryMgr.ExcuteData = Nothing
                 '判断是否正在运行
-                If mCmdMgr.IsRunningExcute(pCurCmd.GetName, p) Then
+                If mCmdMgr.IsRunningExcute(pCurCmd.GetName, p) = True Then
                     If p.ICadCommond.Param.IsPressSameExcuteOnlyRunningCommand Then
                         Return p.ICadCommond
                     End If

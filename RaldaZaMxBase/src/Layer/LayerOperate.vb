@@ -249,7 +249,7 @@ Public Class LayerOperate
         layerIterato = layerTabPtr.NewIterator
 
 
-        If isVisible Then
+        If isVisible = True Then
 
             ' Every record in the table is switched, including the current layer.
             Do While layerIterato.Done = False

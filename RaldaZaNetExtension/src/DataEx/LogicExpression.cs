@@ -25,7 +25,7 @@ namespace RaldaZa.NetExtension.DataEx
                 string errMsg;
                 // The validator sees the untrimmed value, but the trimmed text is what gets
                 // stored.
-                if (!validator(this, value, _operatorType, _rightOperand, out errMsg)) throw new Exception(errMsg);
+                if (validator(this, value, _operatorType, _rightOperand, out errMsg) == false) throw new Exception(errMsg);
                 _leftOperand = value.Trim();
             }
         }
@@ -110,7 +110,7 @@ namespace RaldaZa.NetExtension.DataEx
             string errMsg;
             // The arguments are checked before trimming and stored trimmed. The fields were set to
             // "" and None first so a validator that inspects the caller sees a defined state.
-            if (!DefaultValidate(this, leftOperand, operateType, rightOperand, out errMsg)) throw new Exception(errMsg);
+            if (DefaultValidate(this, leftOperand, operateType, rightOperand, out errMsg) == false) throw new Exception(errMsg);
             _leftOperand = leftOperand.Trim();
             _operatorType = operateType;
             // A null right operand throws here, while an empty one is allowed.
@@ -503,7 +503,7 @@ namespace RaldaZa.NetExtension.DataEx
                 case LogicOperatorType.Contain:
                     return (leftOperand.Contains(rightOperand));
                 case LogicOperatorType.NoContain:
-                    return (!leftOperand.Contains(rightOperand));
+                    return (leftOperand.Contains(rightOperand) == false);
                 default:
                     return false;
 
@@ -517,7 +517,7 @@ namespace RaldaZa.NetExtension.DataEx
                 errMsg = ("左侧不能为null，且除在右侧外不允许使用空白符");
             else if (operatorType == LogicOperatorType.None)
                 errMsg = ("必须提供逻辑操作符，以便构造一个合法的逻辑表达式");
-            else if (MathEx.IsNumLogicOperatorType(operatorType) && operatorType != LogicOperatorType.Equal && operatorType != LogicOperatorType.NoEqual && !StringOperate.IsNumeric(rightOperand))
+            else if (MathEx.IsNumLogicOperatorType(operatorType) && operatorType != LogicOperatorType.Equal && operatorType != LogicOperatorType.NoEqual && (StringOperate.IsNumeric(rightOperand) == false))
                 errMsg = string.Format("逻辑运算号为[{0}]的情况右侧必须为数字!", operatorType);
             // The result is valid only when no rule set a message, so the first failing rule wins.
             return (errMsg.Length == 0);

@@ -421,7 +421,7 @@ Namespace DB
                         Next
                         If endNum = 0 OrElse beginNum = 0 Then signFalse = 1
                         If endNum <> 0 AndAlso beginNum <> 0 Then
-                            If bFloorContainLayer Then
+                            If bFloorContainLayer = True Then
                                 For i = beginNum To endNum
                                     If i = 0 Then Continue For
                                     DisPlayNum.Add(i)

@@ -262,7 +262,7 @@ Namespace DB
             newStr = newStr.Replace("Φ", "")
             Dim objRule As AiFmSysDataConfig.RebarRegexClass = m_DbM.SystemDb.GetRebarMatchItem("1105")
             Dim r As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(newStr, objRule.Value)
-            If r.Success Then
+            If r.Success = True Then
                 ' Only the matched part is kept, not the whole input.
                 Me.pRebarManage.EncryptionArea = r.Value
             Else

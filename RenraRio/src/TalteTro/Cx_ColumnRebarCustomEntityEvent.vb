@@ -83,7 +83,7 @@ Friend Class Cx_ColumnRebarCustomEntityEvent
             Dim handlestr = cusEntity.GetString(BelneVia.PubString.m_cEntFatherHandle)
 
 
-            If String.IsNullOrEmpty(handlestr) Then
+            If String.IsNullOrEmpty(handlestr) = True Then
                 Return
             End If
 
@@ -114,7 +114,7 @@ Friend Class Cx_ColumnRebarCustomEntityEvent
             Dim handlestr = cusEntity.GetString(BelneVia.PubString.m_cEntFatherHandle)
 
 
-            If String.IsNullOrEmpty(handlestr) Then
+            If String.IsNullOrEmpty(handlestr) = True Then
                 Return
             End If
 
@@ -142,7 +142,7 @@ Friend Class Cx_ColumnRebarCustomEntityEvent
             Dim handlestr = cusEntity.GetString(BelneVia.PubString.m_cEntFatherHandle)
 
 
-            If String.IsNullOrEmpty(handlestr) Then
+            If String.IsNullOrEmpty(handlestr) = True Then
                 Return
             End If
 
@@ -168,7 +168,7 @@ Friend Class Cx_ColumnRebarCustomEntityEvent
 
             Dim pText = MxGraphic.GraphicConstruct.ConstructText("钢筋直径：" + objColumnRebar.GetZjStr(isWarning), minP, 0, 100)
 
-            If isWarning Then
+            If isWarning = True Then
                 pDraw.Color = Layer.LayerOperate.ConvertColorToInt32(Color.Red.R, Color.Red.G, Color.Red.B)
             Else
                 pDraw.Color = Layer.LayerOperate.ConvertColorToInt32(Color.White.R, Color.White.G, Color.White.B)
@@ -180,7 +180,7 @@ Friend Class Cx_ColumnRebarCustomEntityEvent
             Dim handlestr = cusEntity.GetString(BelneVia.PubString.m_cEntFatherHandle)
 
 
-            If String.IsNullOrEmpty(handlestr) Then
+            If String.IsNullOrEmpty(handlestr) = True Then
                 Return
             End If
 
@@ -205,7 +205,7 @@ Friend Class Cx_ColumnRebarCustomEntityEvent
 
             Dim pText = MxGraphic.GraphicConstruct.ConstructText("钢筋根数：" + objColumnRebar.GetGjStr(isWarning), minP, 0, 100)
 
-            If isWarning Then
+            If isWarning = True Then
                 pDraw.Color = Layer.LayerOperate.ConvertColorToInt32(Color.Red.R, Color.Red.G, Color.Red.B)
             Else
                 pDraw.Color = Layer.LayerOperate.ConvertColorToInt32(Color.White.R, Color.White.G, Color.White.B)
@@ -216,7 +216,7 @@ Friend Class Cx_ColumnRebarCustomEntityEvent
         ElseIf cxName = PubString.m_sDbjgjbxxbhqy Then
             Dim handlestr = cusEntity.GetString(BelneVia.PubString.m_cEntFatherHandle)
 
-            If String.IsNullOrEmpty(handlestr) Then
+            If String.IsNullOrEmpty(handlestr) = True Then
                 Return
             End If
 

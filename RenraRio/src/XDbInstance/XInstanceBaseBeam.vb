@@ -174,14 +174,14 @@ Namespace XDbInstance
                 ' 1500 and 1500 give 0.2→0.05 and 0.05→-0.1.
                 For Each item In GetSpans()
                     Dim vNewOffset As Double = vOldOffset * vCurLen / vSumLen
-                    If bIsAdd Then
+                    If bIsAdd = True Then
                         item.StartLevelOffset = vBeginOffset - vNewOffset
                     Else
                         item.StartLevelOffset = vBeginOffset + vNewOffset
                     End If
                     vCurLen += item.GetLocationCuve.GetLength2
                     vNewOffset = vOldOffset * vCurLen / vSumLen
-                    If bIsAdd Then
+                    If bIsAdd = True Then
                         item.EndLevelOffset = vBeginOffset - vNewOffset
                     Else
                         item.EndLevelOffset = vBeginOffset + vNewOffset

@@ -64,7 +64,7 @@ Namespace XDbInstance
                 If xInstance.ComponentType = g_Board_Str Then
                     Dim intRevitID As Integer = 0
 
-                    If cadEntityBoard.GetxDataLong(g_Revit_RevitID_Str, 0, intRevitID) Then
+                    If cadEntityBoard.GetxDataLong(g_Revit_RevitID_Str, 0, intRevitID) = True Then
                         r.Add(intRevitID)
                     End If
                 End If
@@ -459,7 +459,7 @@ Namespace XDbInstance
                 If XInstanceCurve IsNot Nothing Then
                     If XInstanceCurve.ComponentType = g_DT_Beam_Str Then
                         Dim intRevitID As Integer = 0
-                        If XInstanceCurve.GetEntity().GetxDataLong(g_Revit_RevitID_Str, 0, intRevitID) Then
+                        If XInstanceCurve.GetEntity().GetxDataLong(g_Revit_RevitID_Str, 0, intRevitID) = True Then
                             Return intRevitID
                         End If
                     ElseIf XInstanceCurve.ComponentType = g_CoreWall_Str Then

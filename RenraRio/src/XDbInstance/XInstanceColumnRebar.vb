@@ -210,7 +210,7 @@ Public Class XInstanceColumnRebar
                 End If
 
                 '检查文字单是否相同
-                If aXInstanceColumnRebar.TextPosion.IsEqualTo(TextPosion, 1) AndAlso aXInstanceColumnRebar.mName = mName Then
+                If aXInstanceColumnRebar.TextPosion.IsEqualTo(TextPosion, 1) = True AndAlso aXInstanceColumnRebar.mName = mName Then
                     For Each aXInstanceDB As XInstanceColumnRebar In listXInstanceColumnRebar
                         If aXInstanceDB.GetHandle = aXInstanceColumnRebar.GetHandle Then
                             listXInstanceColumnRebar.Remove(aXInstanceDB)
@@ -228,7 +228,7 @@ Public Class XInstanceColumnRebar
                 Dim aminPt As MxDrawPoint = aXInstanceColumnRebar.GetMinPt()
                 ' Min corners within 1 of each other count as overlapping. Each hit tries the next
                 ' slot 500 further along x, and maxX counts the slots skipped.
-                If aminPt.IsEqualTo(minPt, 1) Then
+                If aminPt.IsEqualTo(minPt, 1) = True Then
                     maxX += 1
                     minPt.x += 500
                     isRecheck = True
@@ -1606,7 +1606,7 @@ Public Class XInstanceColumnRebar
         newStr = newStr.Replace(" ", "")
         Dim reg As RenraRio.DB.AiFmSysDataConfig.RebarRegexClass = m_DbM.SystemDb.GetRebarMatchItem("mEncryptionArea")
         Dim match As Match = Regex.Match(newStr, reg.Value)
-        If match.Success Then
+        If match.Success = True Then
             mEncryptionArea = match.Value
         Else
             MsgBox(reg.Explain, , "错误")
@@ -1687,7 +1687,7 @@ Public Class XInstanceColumnRebar
                     Dim centerpt = MxMath.GeometryMath.GetCenterPoint(maxInterpt, oneLine.EndPoint)
                     ' The new segment is kept only if its midpoint lies inside the inner line, so
                     ' extensions that run outside the shape are dropped.
-                    If PolylineUtil.IsPointInPolygon(centerpt, bhcPolyline) Then
+                    If PolylineUtil.IsPointInPolygon(centerpt, bhcPolyline) = True Then
                         ptline.EndPoint = maxInterpt
 
                         Dim ptline1 As New MxDrawLine
@@ -1746,7 +1746,7 @@ Public Class XInstanceColumnRebar
                 If maxdis <> Double.MaxValue Then
                     '1.连接延长线和自己线段，检查是否在bg边内部
                     Dim centerpt = MxMath.GeometryMath.GetCenterPoint(maxInterpt, oneLine.StartPoint)
-                    If PolylineUtil.IsPointInPolygon(centerpt, bhcPolyline) Then
+                    If PolylineUtil.IsPointInPolygon(centerpt, bhcPolyline) = True Then
                         ptline2.StartPoint = maxInterpt
 
                         Dim ptline3 As New MxDrawLine
@@ -1830,15 +1830,15 @@ Public Class XInstanceColumnRebar
         ' a line already there.
         For Each aline As MxDrawLine In listLine
             '相交部分
-            If MxMath.GeometryMath.IsSegmentCoverSegment(pl.StartPoint, pl.EndPoint, aline.StartPoint, aline.EndPoint, False) Then
+            If MxMath.GeometryMath.IsSegmentCoverSegment(pl.StartPoint, pl.EndPoint, aline.StartPoint, aline.EndPoint, False) = True Then
                 If isEnd = False Then
-                    If MxMath.GeometryMath.IsSamePoint(pl.StartPoint, aline.StartPoint, 1) OrElse
-                    MxMath.GeometryMath.IsSamePoint(pl.StartPoint, aline.EndPoint, 1) Then
+                    If MxMath.GeometryMath.IsSamePoint(pl.StartPoint, aline.StartPoint, 1) = True OrElse
+                    MxMath.GeometryMath.IsSamePoint(pl.StartPoint, aline.EndPoint, 1) = True Then
                         Return True
                     End If
                 Else
-                    If MxMath.GeometryMath.IsSamePoint(pl.EndPoint, aline.StartPoint, 1) OrElse
-                    MxMath.GeometryMath.IsSamePoint(pl.EndPoint, aline.EndPoint, 1) Then
+                    If MxMath.GeometryMath.IsSamePoint(pl.EndPoint, aline.StartPoint, 1) = True OrElse
+                    MxMath.GeometryMath.IsSamePoint(pl.EndPoint, aline.EndPoint, 1) = True Then
                         Return True
                     End If
                 End If

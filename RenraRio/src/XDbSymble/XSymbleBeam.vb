@@ -339,7 +339,7 @@ Inherits XSymbleCurve
         ' The base refresh runs first. Placed instances then reassert their rebar only on request.
         ' Each instance must be an XInstanceBaseBeam, or the cast throws.
         MyBase.Refresh()
-        If isRefreshOther Then
+        If isRefreshOther = True Then
             Dim myInstanceList = GetInstances2()
             For Each item In myInstanceList
                 Dim beam = CType(item, RenraRio.XDbInstance.XInstanceBaseBeam)
