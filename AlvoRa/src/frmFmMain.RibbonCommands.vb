@@ -107,6 +107,7 @@ Partial Public Class frmFmMain
         End If
         If m_App.UiM.ActivityDwgNode.NetNode.Level = 0 Then
             MsgBox("请选择要拆分的文件", MsgBoxStyle.Information, "提示")
+            Exit Sub
         End If
         ' Me is passed so the split-name form receives the main form.
         Command.ExcuteCmdManager.Excute(m_App.DbM.DrawingCadObj, GetType(CxDrawingManage.frmSetSplitDrawingName), Me, False)
@@ -285,6 +286,7 @@ Partial Public Class frmFmMain
         End If
         If m_App.UiM.ActivityDwgNode.NetNode.Level = 0 Then
             MsgBox("请选择要拆分的文件", MsgBoxStyle.Information, "提示")
+            Exit Sub
         End If
         Command.ExcuteCmdManager.Excute(m_App.DbM.DrawingCadObj, GetType(CxDrawingManage.DrawingFrame))
     End Sub

@@ -55,4 +55,42 @@ Public Class SplitFromDrawingNodeTests
             frm.Dispose()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub SplitAndFrameOnTheRoot_AskForAFileAndStartNoCommand()
+        Dim frm = MainWindowTests.OpenMainWindow()
+        Dim started As New List(Of BelneVia.Command.IExcuteCommand)
+        Dim onStart As BelneVia.Command.ExcuteCmdManager.OnStartEventHandler = Sub(c) started.Add(c)
+        AddHandler BelneVia.Command.ExcuteCmdManager.OnStart, onStart
+        Try
+            Dim cad As New AxMxDrawXLib.AxMxDrawX()
+            cad.DrawLine(0, 0, 1000, 0)
+            Dim dwg = Path.Combine(m_App.DbM.ProjectPath, "in", "F1.dwg")
+            Directory.CreateDirectory(Path.GetDirectoryName(dwg))
+            Assert.True(cad.SaveDwgFile(dwg))
+            MainWindowTests.AnswerDialogs(dwg, AddressOf frm.BtnDrawingSplitAuto.PerformClick)
+            Dim tree = frm.FrmFmMainUser.pDrawingInfoControl.pDrawingManage.tvwDrawingList
+            tree.SelectedNode = tree.Nodes(0)
+
+            ' The request for a file is closed; whatever a started command would then ask is ended.
+            Using timer As New Timer With {.Interval = 100}
+                AddHandler timer.Tick,
+                    Sub()
+                        For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                            f.Close()
+                        Next
+                        m_App.DrawingCadObj.StopAllCommand()
+                    End Sub
+                timer.Start()
+                frm.BtnDrawingSplitUser.PerformClick()
+                frm.BarButtonItem21.PerformClick()
+            End Using
+
+            Assert.Empty(started)
+        Finally
+            RemoveHandler BelneVia.Command.ExcuteCmdManager.OnStart, onStart
+            BelneVia.Command.ExcuteCmdManager.CloseEndExcute()
+            frm.Dispose()
+        End Try
+    End Sub
 End Class
