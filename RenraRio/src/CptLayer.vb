@@ -13,12 +13,12 @@ Public Class CptLayer
         End Get
     End Property
     ''' <summary>
-    ''' 图层是否显示
+    ''' 图层是否关闭
     ''' </summary>
     ''' <returns></returns>
     Public ReadOnly Property IsOff As Boolean
         Get
-            Return Not mRecord.IsOff
+            Return mRecord.IsOff
         End Get
     End Property
 

@@ -184,4 +184,20 @@ Public Class SessionTests
             Assert.True(layers.GetAt("CxDwgDrawing_40#WALL").IsOff)
         End Using
     End Sub
+
+    ' The stair and ramp layer is a component layer of floor 0.
+    <Fact>
+    Public Sub CurrentFloorVisibleLayers_HoldTheStairLayerOnlyWhileItIsOn()
+        Dim projDir As String = Nothing
+        Dim sysDir = NewFolders(projDir)
+        Dim db = OpenSession(sysDir, projDir, "P4")
+        db.ProjectDb.ActivityFloor = 0
+        db.CptCadObj.AddLayer("0层_楼梯坡道")
+        db.RefreshLayerManage()
+
+        Assert.Equal({"0层_楼梯坡道"}, db.LayerManage.GetCurrentFloorVisibleLayer().ToArray())
+        db.CptCadObj.GetDatabase().GetLayerTable().GetAt("0层_楼梯坡道").IsOff = True
+        Assert.Empty(db.LayerManage.GetCurrentFloorVisibleLayer())
+        db.CloseAll()
+    End Sub
 End Class
