@@ -200,4 +200,40 @@ Public Class SessionTests
         Assert.Empty(db.LayerManage.GetCurrentFloorVisibleLayer())
         db.CloseAll()
     End Sub
+
+    ' The grid reads a drop-down's entries through the context of the property it is open on.
+    Private Class GridContext : Implements ComponentModel.ITypeDescriptorContext
+        Public Sub New(prop As ComponentModel.PropertyDescriptor)
+            PropertyDescriptor = prop
+        End Sub
+        Public ReadOnly Property PropertyDescriptor As ComponentModel.PropertyDescriptor Implements ComponentModel.ITypeDescriptorContext.PropertyDescriptor
+        Public ReadOnly Property Container As ComponentModel.IContainer Implements ComponentModel.ITypeDescriptorContext.Container
+        Public ReadOnly Property Instance As Object Implements ComponentModel.ITypeDescriptorContext.Instance
+        Public Sub OnComponentChanged() Implements ComponentModel.ITypeDescriptorContext.OnComponentChanged
+        End Sub
+        Public Function OnComponentChanging() As Boolean Implements ComponentModel.ITypeDescriptorContext.OnComponentChanging
+            Return True
+        End Function
+        Public Function GetService(serviceType As Type) As Object Implements IServiceProvider.GetService
+            Return Nothing
+        End Function
+    End Class
+
+    ' The type drop-down of a slab top bar offers the bottom bar and turns it into one, and the other way round.
+    <Fact>
+    Public Sub SlabBarTypeConversion_OffersTheOtherSlabBarKind_AndConvertsToIt()
+        Dim projDir As String = Nothing
+        Dim sysDir = NewFolders(projDir)
+        Dim db = OpenSession(sysDir, projDir, "P6")
+        db.NewMxDrawEx(db.CptCadObj)
+        db.RefreshLayerManage()
+        For Each kind In {"LJMJ", "LJDJ"}
+            Dim ins = RenraRio.DrawXInstance.DrawBoardRebar(db.MxDraw.CreateXSymbleBoardRebar(1, "B" & kind, kind, "C8@200", Nothing))
+            Dim prop = ComponentModel.TypeDescriptor.GetProperties(ins)("ChangeMeType")
+            Dim other = prop.Converter.GetStandardValues(New GridContext(prop)).Cast(Of String)().First(Function(v) v <> kind)
+            prop.SetValue(ins, other)
+            Assert.Equal(other, ins.ComponentType)
+        Next
+        db.CloseAll()
+    End Sub
 End Class

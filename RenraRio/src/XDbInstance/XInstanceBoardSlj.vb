@@ -204,7 +204,7 @@ Namespace XDbInstance
                 Dim items As String = ""
                 Select Case context.PropertyDescriptor.DisplayName
                     Case "类型转换"
-                        items = "主梁,次梁"
+                        items = "LJMJ,LJDJ"
                 End Select
                 ' For any other display name the list holds a single empty choice.
                 Dim itemr As String() = items.Split(",")
@@ -280,7 +280,7 @@ Namespace XDbInstance
                 Dim items As String = ""
                 Select Case context.PropertyDescriptor.DisplayName
                     Case "类型转换"
-                        items = "主梁,次梁"
+                        items = "LJMJ,LJDJ"
                 End Select
                 Dim itemr As String() = items.Split(",")
                 Return New StandardValuesCollection(itemr)
