@@ -487,7 +487,7 @@ Public Class DbManager
 
     Public Function GetTemplatePath() As String
         Dim sourcePath As String = pSysPath & "CacheFiles\Template.mxg"
-        Dim backPath As String = ProjectPath & "Template.mxg"
+        Dim backPath As String = GetProjectBakSecondDirectory() & "\Template.mxg"
         ' Each call copies the cache template over the project's copy, so changes to the project
         ' copy do not survive.
         System.IO.File.Copy(sourcePath, backPath, True)

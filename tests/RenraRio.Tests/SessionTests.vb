@@ -201,6 +201,17 @@ Public Class SessionTests
         db.CloseAll()
     End Sub
 
+    <Fact>
+    Public Sub TemplatePath_GivesACopyOfTheCacheTemplate()
+        Dim projDir As String = Nothing
+        Dim sysDir = NewFolders(projDir)
+        Dim db = OpenSession(sysDir, projDir, "P5")
+
+        Dim copy = db.GetTemplatePath()
+        Assert.Equal(File.ReadAllBytes(Path.Combine(sysDir, "CacheFiles", "Template.mxg")), File.ReadAllBytes(copy))
+        db.CloseAll()
+    End Sub
+
     ' The grid reads a drop-down's entries through the context of the property it is open on.
     Private Class GridContext : Implements ComponentModel.ITypeDescriptorContext
         Public Sub New(prop As ComponentModel.PropertyDescriptor)
