@@ -46,12 +46,12 @@ Public Class BeamArray
                     If pFirst.StartSupport.IsColumnSupport OrElse pFirst.StartSupport.IsCoreWallSupport() Then
                         pFirst.StartSupport.Clear()
                     End If
-                    If pFirst.EndSupport.IsColumnSupport OrElse pFirst.EndSupport.IsCoreWallSupport() Then
+                    If pEnd.EndSupport.IsColumnSupport OrElse pEnd.EndSupport.IsCoreWallSupport() Then
                         pEnd.EndSupport.Clear()
                     End If
                 Case BeamInfo.ECantileverBeam.A
                     If Not pFirst.StartSupport.IsNothing Then
-                        If pFirst.EndSupport.IsColumnSupport OrElse pFirst.EndSupport.IsCoreWallSupport() Then
+                        If pEnd.EndSupport.IsColumnSupport OrElse pEnd.EndSupport.IsCoreWallSupport() Then
                             pEnd.EndSupport.Clear()
                         End If
                     ElseIf Not pEnd.EndSupport.IsNothing Then
