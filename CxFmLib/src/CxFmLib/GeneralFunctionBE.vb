@@ -330,7 +330,7 @@ Partial Public Class GeneralFunction
 
                 '绘制填充
                 Dim oAttr = XElementCreate.CreateAttrBase(m_DbM.CptCadObj, copyEntity)
-                Dim pPolyline = CType(oAttr, XInstanceBeam).GetGeometry
+                Dim pPolyline = oAttr.GetGeometry
                 Dim Hrb As MxDrawResbuf
                 Dim plHatch As MxDrawHatch
                 Hrb = New MxDrawResbuf
