@@ -120,17 +120,17 @@ Public Class GradientArrow
             radian = Tan(GeometryMath.AngleToRadian(CType(str(0), Double)))
         End If
         '起始边缘标高
-        If IsNumeric(EdgeElevationComboBoxEdit.Text) Then
+        If IsNumeric(EdgeElevationComboBoxEdit.Text.TrimEnd("m"c)) Then
             ' Plain numeric text replaces the base level outright, so "-500" counts as numeric and
             ' is absolute. Only non-numeric text reaches the "-" or "+" branches, which apply the
             ' part after the sign relative to the base. Any other text leaves the base level
-            ' unchanged.
-            TiltAxisLevel = EdgeElevationComboBoxEdit.Text
+            ' unchanged. A trailing unit m is dropped first, so "15.000m" reads as 15.000.
+            TiltAxisLevel = EdgeElevationComboBoxEdit.Text.TrimEnd("m"c)
         ElseIf EdgeElevationComboBoxEdit.Text.Contains("-") Then
-            Dim str() As String = Split(EdgeElevationComboBoxEdit.Text, "-")
+            Dim str() As String = Split(EdgeElevationComboBoxEdit.Text.TrimEnd("m"c), "-")
             TiltAxisLevel = TiltAxisLevel - str(1)
         ElseIf EdgeElevationComboBoxEdit.Text.Contains("+") Then
-            Dim str() As String = Split(EdgeElevationComboBoxEdit.Text, "+")
+            Dim str() As String = Split(EdgeElevationComboBoxEdit.Text.TrimEnd("m"c), "+")
             TiltAxisLevel = TiltAxisLevel + str(1)
         End If
         Dim pt As MxDrawPoint
