@@ -99,8 +99,8 @@ Public Class GradientArrow
 
     Private Sub SimpleButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SimpleButton2.Click
         '用户点击坡度轴所在楼板的坡度生成按钮才把坡度轴所在标高设成坡度起点标高
-        If BoardType = "XBoardData" Then
-            ' XBoardData slabs slope from the floor top level; every other board type, rafts
+        If BoardType = Const_Strings.StrCommon_20 Then
+            ' Slabs slope from the floor top level; every other board type, rafts
             ' included, uses the floor bottom level.
             TiltAxisLevel = TopElevation
             Level = TopElevation  '坡度轴标高
@@ -185,7 +185,7 @@ Public Class GradientArrow
         For Each pXSymbleParameter As XSymbleParameter In GradientArrowParent.listXSymbleParameter
             ' The raft and ordinary slab branches are identical apart from the board type and must
             ' be kept in step.
-            If BoardType = "XRaftFoundationBoardData" Then '筏板
+            If BoardType <> Const_Strings.StrCommon_20 Then '筏板
                 Dim pBoard As XInstanceRaftFoundationBoard = pXSymbleParameter.pBoard
                 Dim pl As MxDrawPolyline = pBoard.GetGeometry
                 Dim ptInner As MxDrawPoint = PolylineUtil.GetPolylineInnerPt(pl)        '取得边界线内一点
