@@ -140,7 +140,7 @@ Public Class GradientArrow
         If (Level < TiltAxisLevel) Then '偏移坡度轴
             If radian > 0 Then
                 pt = GeometryMath.GetCenterPoint(GradientArrowParent.TiltAxis.GetStartPoint, GradientArrowParent.TiltAxis.GetEndPoint)
-                pt = GeometryMath.GetExtendPoint(pt, GradientArrowParent.PositiveAngle, 1000)
+                pt = GeometryMath.GetExtendPoint(pt, GeometryMath.AngleToRadian(GradientArrowParent.PositiveAngle), 1000)
                 Dim pl As MxDrawPolyline = PolylineUtil.NewPolyline(New MxDrawPoint() {GradientArrowParent.TiltAxis.GetStartPoint, GradientArrowParent.TiltAxis.GetEndPoint}, False)
                 ' The axis is moved to where the slope meets the base level: distance =
                 ' (TiltAxisLevel - Level) * 1000 / radian. For example, 0.3 above the base at
@@ -152,7 +152,7 @@ Public Class GradientArrow
                 GradientArrowParent.TiltAxis = tiltAxis
             Else
                 pt = GeometryMath.GetCenterPoint(GradientArrowParent.TiltAxis.GetStartPoint, GradientArrowParent.TiltAxis.GetEndPoint)
-                pt = GeometryMath.GetExtendPoint(pt, GradientArrowParent.PositiveAngle, -1000)
+                pt = GeometryMath.GetExtendPoint(pt, GeometryMath.AngleToRadian(GradientArrowParent.PositiveAngle), -1000)
                 Dim pl As MxDrawPolyline = PolylineUtil.NewPolyline(New MxDrawPoint() {GradientArrowParent.TiltAxis.GetStartPoint, GradientArrowParent.TiltAxis.GetEndPoint}, False)
                 pl = PolylineUtil.OfferSet(pl, pt, (TiltAxisLevel - Level) * 1000 / radian)
                 Dim tiltAxis As MxDrawLine = New MxDrawLine
@@ -163,7 +163,7 @@ Public Class GradientArrow
         Else
             If radian > 0 Then
                 pt = GeometryMath.GetCenterPoint(GradientArrowParent.TiltAxis.GetStartPoint, GradientArrowParent.TiltAxis.GetEndPoint)
-                pt = GeometryMath.GetExtendPoint(pt, GradientArrowParent.PositiveAngle, -1000)
+                pt = GeometryMath.GetExtendPoint(pt, GeometryMath.AngleToRadian(GradientArrowParent.PositiveAngle), -1000)
                 Dim pl As MxDrawPolyline = PolylineUtil.NewPolyline(New MxDrawPoint() {GradientArrowParent.TiltAxis.GetStartPoint, GradientArrowParent.TiltAxis.GetEndPoint}, False)
                 pl = PolylineUtil.OfferSet(pl, pt, (TiltAxisLevel - Level) * 1000 / radian)
                 Dim tiltAxis As MxDrawLine = New MxDrawLine
@@ -172,7 +172,7 @@ Public Class GradientArrow
                 GradientArrowParent.TiltAxis = tiltAxis
             Else
                 pt = GeometryMath.GetCenterPoint(GradientArrowParent.TiltAxis.GetStartPoint, GradientArrowParent.TiltAxis.GetEndPoint)
-                pt = GeometryMath.GetExtendPoint(pt, GradientArrowParent.PositiveAngle, 1000)
+                pt = GeometryMath.GetExtendPoint(pt, GeometryMath.AngleToRadian(GradientArrowParent.PositiveAngle), 1000)
                 Dim pl As MxDrawPolyline = PolylineUtil.NewPolyline(New MxDrawPoint() {GradientArrowParent.TiltAxis.GetStartPoint, GradientArrowParent.TiltAxis.GetEndPoint}, False)
                 pl = PolylineUtil.OfferSet(pl, pt, (TiltAxisLevel - Level) * 1000 / radian)
                 Dim tiltAxis As MxDrawLine = New MxDrawLine
