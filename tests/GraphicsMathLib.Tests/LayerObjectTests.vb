@@ -1,0 +1,52 @@
+Public Class LayerObjectTests
+    Private Shared Function P(x As Double, y As Double) As PointDouble
+        Return New PointDouble(x, y)
+    End Function
+
+    Private Shared Function Seg(x1 As Double, y1 As Double, x2 As Double, y2 As Double) As PolyLineBlock
+        Return LayerObjectClass.ConstructGraphy(P(x1, y1), P(x2, y2))
+    End Function
+
+    Private Shared Function Square(x As Double, y As Double, size As Double) As GraphicsBlock
+        Return LayerObjectClass.ConstructGraphy({P(x, y), P(x + size, y), P(x + size, y + size), P(x, y + size), P(x, y)})
+    End Function
+
+    <Fact> Public Sub ArcOverHalfACircleIsNotInsideABoxThatHoldsOnlyItsChord()
+        ' Centre (50,50) r 40 from 0 to 270 degrees reaches x 10; the box spans x 40 to 100.
+        Dim arc As GraphicsBlock = LayerObjectClass.ConstructGraphy(P(50, 50), 40, 0, 270)
+        Assert.False(ComponentMath.IsFullContain(Square(40, 0, 60), arc))
+        Assert.True(ComponentMath.IsFullContain(Square(0, 0, 100), arc))
+    End Sub
+
+    <Fact> Public Sub OffsetRouteKeepsEachLegParallelAtItsFreeEnds()
+        Dim route As UnionBlock = LayerObjectClass.ConstructGraphy(New GraphicsBlock() {Seg(1000, 1000, 1100, 1000), Seg(1100, 1000, 1100, 1100)})
+        Dim offset As UnionBlock = Nothing
+        LayerObjectClass.OldPsExtendNewPs(route, offset, 10)
+        Dim a As PolyLineBlock = offset.data(1), b As PolyLineBlock = offset.data(2)
+        Assert.Equal(a.ps(0).Y, a.ps(1).Y, 6)
+        Assert.Equal(10.0, Math.Abs(a.ps(0).Y - 1000), 6)
+        Assert.Equal(b.ps(0).X, b.ps(1).X, 6)
+        Assert.Equal(10.0, Math.Abs(b.ps(0).X - 1100), 6)
+    End Sub
+
+    <Fact> Public Sub ConcentricArcsOfOtherRadiiAreNotOnOneCircle()
+        Dim a1 As GraphicsBlock = LayerObjectClass.ConstructGraphy(P(1000, 1000), 100, 0, 90)
+        Assert.False(LayerObjectClass.IsSameCircleArcObj(a1, LayerObjectClass.ConstructGraphy(P(1000, 1000), 200, 0, 90)))
+        Assert.True(LayerObjectClass.IsSameCircleArcObj(a1, LayerObjectClass.ConstructGraphy(P(1000, 1000), 100, 180, 270)))
+    End Sub
+
+    <Fact> Public Sub TwoLineBeamOutlineGivesNoZoneAndNoCrash()
+        Dim beam As GraphicsBlock = LayerObjectClass.ConstructGraphy(New GraphicsBlock() {Seg(1000, 1000, 2000, 1000), Seg(1000, 1300, 2000, 1300)})
+        Dim zone As GraphicsBlock = Nothing
+        LayerObjectClass.GetExtenGraphy(CType(Nothing, CadCore), beam, 100, zone)
+        Assert.Null(zone)
+    End Sub
+
+    <Fact> Public Sub MirroringAPolylineLeavesTheSourcePoints()
+        Dim poly As PolyLineBlock = CType(Square(0, 0, 100), PolyLineBlock)
+        Dim before() As PointDouble = CType(poly.ps.Clone(), PointDouble())
+        Dim mirrored As GraphicsBlock = Nothing
+        LayerObjectClass.GetJXObj(poly, 0, mirrored)
+        Assert.Equal(before, poly.ps)
+    End Sub
+End Class
