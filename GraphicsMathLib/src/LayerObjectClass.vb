@@ -608,7 +608,8 @@ Partial Public Class LayerObjectClass
 
         ElseIf TypeOf obj Is ArcBlock Then
             ' For a lone arc, this centre equals orgPt, so it lies on the axis; only the end
-            ' points are mapped, and the angles are rebuilt from them.
+            ' points are mapped, and the angles are rebuilt from them. Mirroring reverses the
+            ' sweep, so the mapped end point gives the new start angle.
             Dim arcOrgPt As PointDouble = ComponentMath.GetOriginPtByMbr(obj.DblMbr)
             Dim r As Double = ComponentMath.GetRadiusByMbr(obj.DblMbr)
             Dim EndAng As Double = 360 - CType(obj, ArcBlock).EndAng
@@ -622,7 +623,7 @@ Partial Public Class LayerObjectClass
             Dim Ang1 As Double = ComponentMath.GetLineAngle(tt, arcOrgPt)
             Dim Ang2 As Double = ComponentMath.GetLineAngle(tt1, arcOrgPt)
 
-            jxObj = ConstructGraphy(arcOrgPt, r, Ang1, Ang2)
+            jxObj = ConstructGraphy(arcOrgPt, r, Ang2, Ang1)
         ElseIf TypeOf obj Is UnionBlock Then
             ' Count + 1 slots keep each member at its 1-based Collection index; slot 0 stays
             ' Nothing.
@@ -656,7 +657,7 @@ Partial Public Class LayerObjectClass
                     Dim Ang1 As Double = ComponentMath.GetLineAngle(tt, arcOrgPt)
                     Dim Ang2 As Double = ComponentMath.GetLineAngle(tt1, arcOrgPt)
 
-                    Ipobj(Number) = ConstructGraphy(arcOrgPt, r, Ang1, Ang2)
+                    Ipobj(Number) = ConstructGraphy(arcOrgPt, r, Ang2, Ang1)
                 End If
             Next
             jxObj = ConstructGraphy(Ipobj)

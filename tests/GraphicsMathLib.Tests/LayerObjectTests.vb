@@ -49,4 +49,13 @@ Public Class LayerObjectTests
         LayerObjectClass.GetJXObj(poly, 0, mirrored)
         Assert.Equal(before, poly.ps)
     End Sub
+
+    <Fact> Public Sub MirroredArcKeepsItsQuarterSweep()
+        Dim arc As GraphicsBlock = LayerObjectClass.ConstructGraphy(P(1000, 1000), 100, 0, 90)
+        Dim lone As GraphicsBlock = Nothing, inUnion As GraphicsBlock = Nothing
+        LayerObjectClass.GetJXObj(arc, 0, lone)
+        LayerObjectClass.GetJXObj(LayerObjectClass.ConstructGraphy(New GraphicsBlock() {arc, Seg(1000, 1000, 1100, 1000)}), 0, inUnion)
+        Assert.Equal(50 * Math.PI, lone.CalcLen(), 3)
+        Assert.Equal(50 * Math.PI, CType(inUnion, UnionBlock).data.OfType(Of ArcBlock)().Single().CalcLen(), 3)
+    End Sub
 End Class
