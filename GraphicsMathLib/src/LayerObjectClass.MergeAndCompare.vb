@@ -575,10 +575,12 @@ Partial Public Class LayerObjectClass
     End Sub
 
     Public Shared Function GetMbrValue(ByVal pts As PointDouble()) As MBRDoubleVar
-        ' The rectangle starts from a new MBRDoubleVar, not from the first point. CInt rounds half
-        ' to even, so 2.5 becomes 2 and 3.5 becomes 4, and it throws OverflowException outside
-        ' Integer range.
+        ' The rectangle starts from inverted bounds, so the first point's Min and Max replace
+        ' them. CInt rounds half to even, so 2.5 becomes 2 and 3.5 becomes 4, and it throws
+        ' OverflowException outside Integer range.
         Dim Mbr As New MBRDoubleVar
+        Mbr.XMin = Double.MaxValue : Mbr.YMin = Double.MaxValue
+        Mbr.XMax = Double.MinValue : Mbr.YMax = Double.MinValue
         For Each pt As PointDouble In pts
             Mbr.XMin = CInt(Math.Min(Mbr.XMin, pt.X))
             Mbr.XMax = CInt(Math.Max(Mbr.XMax, pt.X))

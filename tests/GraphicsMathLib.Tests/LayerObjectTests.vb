@@ -58,4 +58,9 @@ Public Class LayerObjectTests
         Assert.Equal(50 * Math.PI, lone.CalcLen(), 3)
         Assert.Equal(50 * Math.PI, CType(inUnion, UnionBlock).data.OfType(Of ArcBlock)().Single().CalcLen(), 3)
     End Sub
+
+    <Fact> Public Sub BoxOfPointsAwayFromTheOriginStartsAtTheirLeastCorner()
+        Dim box As MBRDoubleVar = LayerObjectClass.GetMbrValue({P(1000, 1200), P(2000, 1500)})
+        Assert.Equal({1000.0, 1200.0, 2000.0, 1500.0}, {box.XMin, box.YMin, box.XMax, box.YMax})
+    End Sub
 End Class
