@@ -381,7 +381,7 @@ Partial Public Class OverlayClass
     ''' <summary>
     ''' Returns True only when pt1, pt2 and midpt all lie on obj, with polyline segments tested by
     ''' IsOnSect and arcs by IsBreakArc. Each point may lie on a different segment or member. When
-    ''' the polyline or union checks fail, pt3 receives the first of midpt, pt1 and pt2, in that
+    ''' the checks fail, pt3 receives the first of midpt, pt1 and pt2, in that
     ''' order, that was not found on obj.
     ''' </summary>
     Public Shared Function IsOnObjPath(obj As GraphicsBlock, pt1 As PointDouble, pt2 As PointDouble, midpt As PointDouble, ByRef pt3 As PointDouble) As Boolean
@@ -437,8 +437,6 @@ Partial Public Class OverlayClass
                     If IsoverflagA AndAlso IsoverflagB AndAlso IsoverflagM Then Return True
                 End If
             End If
-            ' Returns without setting pt3, so the caller's value is kept.
-            Return False
         ElseIf TypeOf obj Is UnionBlock Then
             Dim objtmp As GraphicsBlock = Nothing
             For i = 1 To CType(obj, UnionBlock).data.Count

@@ -1,0 +1,19 @@
+Public Class OverlayTests
+    Private Shared Function P(x As Double, y As Double) As PointDouble
+        Return New PointDouble(x, y)
+    End Function
+
+    <Fact> Public Sub AnArcCrossingACircleSplitsIntoItsPartsOutsideAndInside()
+        Dim cover As GraphicsBlock = LayerObjectClass.ConstructGraphy(P(500, 500), 100, 0, 360)
+        Dim arc As ArcBlock = LayerObjectClass.ConstructGraphy(P(600, 500), 50, 0, 180)
+        Dim path As Drawing.Drawing2D.GraphicsPath = Nothing
+        LayerObjectClass.GraphyTransPath(cover, path)
+        Dim outside() As ArcBlock = Nothing, inside() As ArcBlock = Nothing, c1 As Collection = Nothing, c2 As Collection = Nothing
+        OverlayClass.ArcNotOverLayGraphy(arc, cover, path, False, outside)
+        OverlayClass.ArcOverLayGraphy(arc, OverlayClass.GetMbrByAreaObj(arc, c1), c1, cover, OverlayClass.GetMbrByAreaObj(cover, c2), c2, path, False, inside)
+        path.Dispose()
+        ' The circles cross where the arc is at acos(-1/4); from there to its end at 180 degrees it is inside.
+        Assert.Equal(50 * Math.Acos(0.25), inside.Single().CalcLen(), 3)
+        Assert.Equal(arc.CalcLen() - inside(0).CalcLen(), outside.Single().CalcLen(), 3)
+    End Sub
+End Class
