@@ -16,4 +16,13 @@ Public Class OverlayTests
         Assert.Equal(50 * Math.Acos(0.25), inside.Single().CalcLen(), 3)
         Assert.Equal(arc.CalcLen() - inside(0).CalcLen(), outside.Single().CalcLen(), 3)
     End Sub
+
+    <Fact> Public Sub AnArcCutByTwoLinesBreaksIntoThreeEqualPieces()
+        Dim arc As ArcBlock = LayerObjectClass.ConstructGraphy(P(1000, 1000), 100, 0, 180)
+        Dim lines() As PolyLineBlock = {LayerObjectClass.ConstructGraphy(P(1050, 990), P(1050, 1200)), LayerObjectClass.ConstructGraphy(P(950, 990), P(950, 1200))}
+        Dim pieces() As ArcBlock = Nothing, lineParts() As PolyLineBlock = Nothing
+        OverlayClass.BreakObjs(lines, {arc}, lineParts, pieces)
+        Assert.Equal(3, pieces.Length)
+        Assert.All(pieces, Sub(a) Assert.Equal(arc.CalcLen() / 3, a.CalcLen(), 3))
+    End Sub
 End Class
