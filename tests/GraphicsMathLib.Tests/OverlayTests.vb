@@ -25,4 +25,12 @@ Public Class OverlayTests
         Assert.Equal(3, pieces.Length)
         Assert.All(pieces, Sub(a) Assert.Equal(arc.CalcLen() / 3, a.CalcLen(), 3))
     End Sub
+
+    <Fact> Public Sub AnArcOnTheSameCircleCutsAnArcOfTheUnionAtItsEnd()
+        Dim u As UnionBlock = LayerObjectClass.ConstructGraphy(New GraphicsBlock() {LayerObjectClass.ConstructGraphy(P(1000, 1000), 100, 0, 90)})
+        Dim lines() As PolyLineBlock = Nothing, arcs() As ArcBlock = Nothing
+        OverlayClass.UnionNotOverLayGraphy(u, LayerObjectClass.ConstructGraphy(P(1000, 1000), 100, 315, 45), Nothing, False, lines, arcs)
+        ' The cutting arc runs along 0 to 45 degrees, so only 45 to 90 is left.
+        Assert.Equal(100 * Math.PI / 4, arcs.Single().CalcLen(), 3)
+    End Sub
 End Class
