@@ -1,14 +1,9 @@
+Imports CxFmLib.Tests.RecognitionTests
 Imports MxDrawXLib
 Imports CxFmLib
 
 ' Beams of several spans handed on as a collection by the beam array.
 Public Class BeamMergeTests
-
-    Private Shared Function Pt(x As Double, y As Double) As MxDrawPoint
-        Dim p As New MxDrawPoint
-        p.x = x : p.y = y
-        Return p
-    End Function
 
     ' A cantilevered beam of two spans, held by columns at both ends and by nothing between them:
     ' the far end's column is judged on the last span's end, not the first span's, and cleared.

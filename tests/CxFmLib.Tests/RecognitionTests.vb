@@ -108,7 +108,7 @@ Public Class RecognitionTests
         Assert.False(ends.IsColumnSupport())
     End Sub
 
-    Private Shared Function Pt(x As Double, y As Double) As MxDrawPoint
+    Friend Shared Function Pt(x As Double, y As Double) As MxDrawPoint
         Dim p As New MxDrawPoint
         p.x = x : p.y = y
         Return p

@@ -1,5 +1,5 @@
 Public Class GeometryJobTests
-    Private Shared Function P(x As Double, y As Double) As PointDouble
+    Friend Shared Function P(x As Double, y As Double) As PointDouble
         Return New PointDouble(x, y)
     End Function
 
@@ -16,11 +16,11 @@ Public Class GeometryJobTests
         Return {New Double() {x1, y1, x2, y1}, New Double() {x2, y1, x2, y2}, New Double() {x2, y2, x1, y2}, New Double() {x1, y2, x1, y1}}
     End Function
 
-    Private Shared Function Seg(x1 As Double, y1 As Double, x2 As Double, y2 As Double) As PolyLineBlock
+    Friend Shared Function Seg(x1 As Double, y1 As Double, x2 As Double, y2 As Double) As PolyLineBlock
         Return LayerObjectClass.ConstructGraphy(P(x1, y1), P(x2, y2))
     End Function
 
-    Private Shared Function Square(x As Double, y As Double, size As Double) As GraphicsBlock
+    Friend Shared Function Square(x As Double, y As Double, size As Double) As GraphicsBlock
         Return LayerObjectClass.ConstructGraphy({P(x, y), P(x + size, y), P(x + size, y + size), P(x, y + size), P(x, y)})
     End Function
 

@@ -1,16 +1,5 @@
+Imports GraphicsMathLib.Tests.GeometryJobTests
 Public Class LayerObjectTests
-    Private Shared Function P(x As Double, y As Double) As PointDouble
-        Return New PointDouble(x, y)
-    End Function
-
-    Private Shared Function Seg(x1 As Double, y1 As Double, x2 As Double, y2 As Double) As PolyLineBlock
-        Return LayerObjectClass.ConstructGraphy(P(x1, y1), P(x2, y2))
-    End Function
-
-    Private Shared Function Square(x As Double, y As Double, size As Double) As GraphicsBlock
-        Return LayerObjectClass.ConstructGraphy({P(x, y), P(x + size, y), P(x + size, y + size), P(x, y + size), P(x, y)})
-    End Function
-
     <Fact> Public Sub ArcOverHalfACircleIsNotInsideABoxThatHoldsOnlyItsChord()
         ' Centre (50,50) r 40 from 0 to 270 degrees reaches x 10; the box spans x 40 to 100.
         Dim arc As GraphicsBlock = LayerObjectClass.ConstructGraphy(P(50, 50), 40, 0, 270)

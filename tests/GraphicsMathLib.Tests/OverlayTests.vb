@@ -1,8 +1,5 @@
+Imports GraphicsMathLib.Tests.GeometryJobTests
 Public Class OverlayTests
-    Private Shared Function P(x As Double, y As Double) As PointDouble
-        Return New PointDouble(x, y)
-    End Function
-
     <Fact> Public Sub AnArcCrossingACircleSplitsIntoItsPartsOutsideAndInside()
         Dim cover As GraphicsBlock = LayerObjectClass.ConstructGraphy(P(500, 500), 100, 0, 360)
         Dim arc As ArcBlock = LayerObjectClass.ConstructGraphy(P(600, 500), 50, 0, 180)
