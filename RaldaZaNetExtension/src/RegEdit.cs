@@ -16,7 +16,7 @@ namespace RaldaZa.NetExtension
         {
             // The empty value name reads the key's default value. A missing key gives null, which
             // becomes empty text.
-            object o = Registry.GetValue(mxOcxName, "", "");
+            object o = Registry.GetValue(@"HKEY_CLASSES_ROOT\" + mxOcxName, "", "");
             if (o == null)
             {
                 return "";
@@ -34,7 +34,7 @@ namespace RaldaZa.NetExtension
         {
             // With null as the fallback, this is true only when the key exists and has a default
             // value.
-            object o = Registry.GetValue(regName, "", null);
+            object o = Registry.GetValue(@"HKEY_CLASSES_ROOT\" + regName, "", null);
             return o != null;
         }
 
