@@ -72,7 +72,7 @@ Public Class AxisComponentCopyParamControl
             If String.IsNullOrEmpty(axisComponentCopyData.TargetAxisCode) Then
                 axisComponentCopyData.TargetAxisCode = codeRange
             Else
-                If axisComponentCopyData.TargetAxisCode.Contains(codeRange) Then
+                If axisComponentCopyData.TargetAxisCode.Split(","c).Contains(codeRange) Then
                     MessageBox.Show(Me, "该轴号段已存在于列表中！", "提示", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     Return
                 End If

@@ -307,4 +307,37 @@ Public Class CydeTroTests
         CydeTro.PubModule.m_DicAxis = Nothing
         app.DbM.CloseAll()
     End Sub
+
+    ' The axis copy rules' grid and its target-range popup, on a project with no floors yet.
+    Private Shared Function AxisCopyParams(app As AlriDor.AIApplication) As Form
+        app.DbM.FloorManager = New RenraRio.FloorManager(New List(Of RenraRio.FloorLevel))
+        Dim frm As New Form
+        frm.Controls.Add(New CydeTro.AxisComponentCopyParamControl With {.DbManager = app.DbM})
+        frm.Show()
+        Return frm
+    End Function
+
+    ' Types a range into the target popup and presses its add button; gives how many messages came.
+    Private Shared Function AddTargetRange(frm As Form, first As String, last As String) As Integer
+        Ctl(frm, "txtStartAxisCode").Text = first
+        Ctl(frm, "txtEndAxisCode").Text = last
+        Return CloseMessages(Sub() CType(Ctl(frm, "btnAddTargetAxisCode"), Button).PerformClick())
+    End Function
+
+    ' The grid lists the project's rules; a range is refused only when the rule in focus already
+    ' holds that very range.
+    <Fact>
+    Public Sub AxisCopyTargets_AddARangeThatIsPartOfAnotherRangesText_AndRefuseARepeat()
+        Dim app = NewApp()
+        Dim frm = AxisCopyParams(app)
+        Dim rule = app.DbM.ProjectDb.ProjectParameter.AxisComponentCopyItem.Item(0)
+        rule.TargetAxisCode = "13～120"
+
+        Assert.Equal(0, AddTargetRange(frm, "3", "12"))
+        Assert.Equal(1, AddTargetRange(frm, "3", "12"))
+
+        Assert.Equal("13～120,3～12", rule.TargetAxisCode)
+        frm.Close()
+        app.DbM.CloseAll()
+    End Sub
 End Class

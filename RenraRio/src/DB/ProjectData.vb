@@ -207,9 +207,10 @@ End Class
 
 ''' <summary>
 ''' The rules of the axis component copy: each copies the components between two axes of some
-''' drawing frames to other axis ranges.
+''' drawing frames to other axis ranges. A grid bound to it lists the rules.
 ''' </summary>
 Public Class AxisComponentCopyItem
+    Implements System.ComponentModel.IListSource
     <XmlElement("AxisComponentCopyData")>
     Public Property Item As New List(Of AxisComponentCopyData)
 
@@ -225,6 +226,12 @@ Public Class AxisComponentCopyItem
     Public Sub Remove(ByVal data As AxisComponentCopyData)
         Item.Remove(data)
     End Sub
+
+    Private ReadOnly Property ContainsListCollection As Boolean Implements System.ComponentModel.IListSource.ContainsListCollection
+
+    Private Function GetList() As System.Collections.IList Implements System.ComponentModel.IListSource.GetList
+        Return Item
+    End Function
 End Class
 
 ''' <summary>
