@@ -279,6 +279,21 @@ Public Class DrawingRecognitionTests
         Assert.Equal({"11:2⌀20:⌀8@200", "22:2⌀20:⌀8@200"}, res.Select(Function(g) String.Join(":", g.YWRebarInfo(0).elemID, g.YWRebarInfo(0).midstr, g.YWRebarInfo(0).gjstr)))
     End Sub
 
+    <Fact> Public Sub BeamLabelWhoseLeaderStopsShortOfTheBeamStillFindsIt()
+        ' The beam of the label test. Its leader drops beside the text onto the middle of a slanted
+        ' line, which stops 100 above the beam, some 2600 from the origin.
+        Dim data As New GirderRebarDataClass
+        data.graphyObjList.AddRange({Cad(Line(0, 0, 6000, 0)), Cad(Line(0, 300, 6000, 300))})
+        data.bzLineList.AddRange({Cad(Line(2000, 900, 2000, 1300)), Cad(Line(2500, 400, 1900, 1000))})
+        data.bzTextList.Add(CType(Cad(Text("KL1(1) 300x600", 2050, 1020)), TextObjectBlock))
+        data.NameKeyDic.Add("框架梁", {"KL", "WKL"})
+        Dim beams As New ComGirderChangeClass
+        beams.Init(data)
+        Dim g = beams.ComGirder().linelastCol.Single()
+        Assert.Equal({"KL1", "1"}, {g.lbz.name, g.lbz.SpansStr})
+        Assert.Equal({0.0, 150.0, 6000.0, 150.0}, CType(g.CenterLine, PolyLineBlock).ps.SelectMany(Function(p) {Math.Round(p.X, 6), Math.Round(p.Y, 6)}))
+    End Sub
+
     <Fact> Public Sub AxisDrawnInOverlappingPiecesBecomesOneAxis()
         ' Axis 1 drawn as three overlapping pieces; the first two merge, then the third joins them.
         Dim axes As New List(Of MxDrawEntity) From {Line(0, 0, 0, 4000), Line(0, 3500, 0, 7000), Line(0, 6500, 0, 9000)}
