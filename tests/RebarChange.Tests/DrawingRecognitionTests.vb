@@ -213,6 +213,16 @@ Public Class DrawingRecognitionTests
         Next
     End Sub
 
+    <Fact> Public Sub StirrupSidesCrossedByATieAreJoinedAtTheirEndsNotAtTheTie()
+        ' A 1000 x 500 stirrup whose top side falls 20 short, and a tie crossing the bottom side at
+        ' its middle, drawn before the two upright sides: the tie is no corner of the bottom side,
+        ' so the stirrup is closed by the upright sides and the tie stays a tie piece.
+        Dim lines = {Line(0, 0, 1000, 0), Line(0, 500, 980, 500), Line(500, -10, 500, 490), Line(0, 0, 0, 500), Line(1000, 0, 1000, 500)}.Select(Function(l) CType(Cad(l), PolyLineBlock)).ToList()
+        Dim m = GetType(GJPoleChange).GetMethod("UnionDetailGraphy", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Dim shapes = CType(m.Invoke(New GJPoleChange, {New List(Of List(Of PolyLineBlock)) From {lines}}), List(Of List(Of GraphyTableClass))).Single()
+        Assert.Equal({"Tiepiece:500,-10,500,490", "Hooping:0,0,1000,500"}, shapes.Select(Function(g) g.type.ToString() & ":" & String.Join(",", Box(CType(g.obj, GraphicsBlock)).Select(Function(v) Math.Round(v, 3)))))
+    End Sub
+
     ' The pieces of a stirrup outline, each as its rounded box.
     Private Shared Function StirrupPieces(ParamArray xy As Double()) As String()
         Dim ps = Enumerable.Range(0, xy.Length \ 2).Select(Function(i) New PointDouble(xy(2 * i), xy(2 * i + 1))).ToArray()
