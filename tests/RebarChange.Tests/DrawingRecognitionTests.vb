@@ -86,6 +86,24 @@ Public Class DrawingRecognitionTests
         Assert.Equal(50.0, Math.Round(RebarCommClass.GetPtToObjbhcPLy(New PointDouble(1000, 550), edge), 6))
     End Sub
 
+    <Fact> Public Sub StirrupWithNoRecordedCrossingBarsIsSavedWithAnEmptyBarList()
+        ' A 500 square column outline and one stirrup whose crossing bars were never recorded.
+        Dim pole As New PolegjzsClass With {.CadObj = New CadCore}
+        Dim area As New PolyLineBlock With {.ps = {New PointDouble(0, 0), New PointDouble(500, 0), New PointDouble(500, 500), New PointDouble(0, 500), New PointDouble(0, 0)}, .PenCode = 3}
+        pole.CadObj.AppendObject(pole.fno + 1, area, New GraphyRec With {.fid = 1})
+        Dim hoop As New PolyLineBlock With {.ps = {New PointDouble(50, 50), New PointDouble(450, 50), New PointDouble(450, 450)}}
+        pole.CadObj.AppendObject(pole.fno + 2, hoop, New GraphyRec With {.fid = 2, .caption = "c8@100"})
+        Dim mode = GJPoleChange.changeType_enum
+        GJPoleChange.changeType_enum = ChangeTypeEnum.smart
+        Try
+            Dim saved = pole.SaveIns(area, CType(Cad(Text("KZ1", 0, 600)), TextObjectBlock), False, "1F", "500x500", False, New Dictionary(Of String, GraphicsBlock))
+            Dim gj = saved.ListGj.Single()
+            Assert.Equal({"", "C8@100"}, {gj.cjxy, gj.info})
+        Finally
+            GJPoleChange.changeType_enum = mode
+        End Try
+    End Sub
+
     <Fact> Public Sub LevelTextGoesToTheNearCornerOfEachSlabItStandsBetween()
         ' Two 4000 square slabs 3 apart; a level text above the gap is about 500 from a corner
         ' of each, nearer the left one by less than 2.
