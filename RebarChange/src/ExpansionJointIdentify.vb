@@ -195,9 +195,9 @@ Public Class ExpansionJointIdentify
                 If dic.TryGetValue(id2, expansionJointData2) = False Then Continue For
                 Dim obj2 As GraphicsBlock = expansionJointData2.slabShapeDatas.First.obj
                 If obj2 Is Nothing Then Continue For
-                ' Only pairs whose graphics overlap within 2, are not parallel and truly intersect
-                ' can produce a split point.
-                If CADComponentMath.IsOverLineGraphy(obj1, obj2, 2) = False Then Continue For
+                ' Only pairs whose graphics do not lie on each other within 2, are not parallel and
+                ' truly intersect can produce a split point.
+                If CADComponentMath.IsOverLineGraphy(obj1, obj2, 2) Then Continue For
                 If IsParallelObj(obj1, obj2) Then Continue For
                 If IsIntersection(obj1, obj2) = False Then Continue For
                 Dim pt As PointDouble = GetTowGraphyPt(obj1, obj2)
