@@ -216,6 +216,7 @@ Public Class ExpansionJointIdentify
             End If
             i1 += 1
         End While
+        m_expansionJointDatas = dic.Values.ToList
     End Sub
 
     Private Function AddPipeDatas(expansionJointDic As Dictionary(Of Integer, ExpansionJointDataClass), m_expansionJointData As ExpansionJointDataClass, quadTree As QuadTreeClass, id1 As Integer, pt As PointDouble, ByRef count As Integer, Optional wcValue As Double = 2) As Boolean
@@ -228,18 +229,23 @@ Public Class ExpansionJointIdentify
         obj1.GetBegEndPoint(pt1, pt2)
         Dim obj1New1 As GraphicsBlock = ConstructGraphy(pt1, pt)
         Dim obj1New2 As GraphicsBlock = ConstructGraphy(pt, pt2)
-        ' The original id is removed from both the tree and the dictionary before the first piece
-        ' is inserted under the next free id. count is ByRef so ids stay unique across calls.
+        ' The original id is removed from both the tree and the dictionary before the pieces are
+        ' inserted under the next free ids. count is ByRef so ids stay unique across calls.
         quadTree.DeleteObj(id1)
         expansionJointDic.Remove(id1)
         quadTree.InsertObj(count, obj1New1)
+        ' Each piece is a joint of its own, a copy of the original that keeps its id, name,
+        ' colour and heights, with its own half as the graphic.
+        Dim slabShapeData As SlabShapeDataClass = m_expansionJointData.slabShapeDatas.First
+        Dim expansionJointMiddData As New ExpansionJointDataClass With {.id = m_expansionJointData.id, .typeName = m_expansionJointData.typeName, .color = m_expansionJointData.color}
+        expansionJointMiddData.slabShapeDatas.Add(New SlabShapeDataClass With {.id = slabShapeData.id, .obj = obj1New1, .ptDataDic = New Dictionary(Of PointDouble, Double)(slabShapeData.ptDataDic)})
+        expansionJointDic.Add(count, expansionJointMiddData)
         count += 1
-        Dim expansionJointMiddData As New ExpansionJointDataClass
-        expansionJointMiddData = m_expansionJointData
-        expansionJointMiddData.slabShapeDatas.First.obj = obj1New1
-        Dim expansionJointMiddData2 As New ExpansionJointDataClass
-        expansionJointMiddData2 = m_expansionJointData
-        expansionJointMiddData2.slabShapeDatas.First.obj = obj1New1
+        Dim expansionJointMiddData2 As New ExpansionJointDataClass With {.id = m_expansionJointData.id, .typeName = m_expansionJointData.typeName, .color = m_expansionJointData.color}
+        expansionJointMiddData2.slabShapeDatas.Add(New SlabShapeDataClass With {.id = slabShapeData.id, .obj = obj1New2, .ptDataDic = New Dictionary(Of PointDouble, Double)(slabShapeData.ptDataDic)})
+        quadTree.InsertObj(count, obj1New2)
+        expansionJointDic.Add(count, expansionJointMiddData2)
+        count += 1
         Return True
     End Function
 

@@ -170,6 +170,19 @@ Public Class DrawingRecognitionTests
         Assert.Equal({"L1", "L2"}, bar.BeamList.Select(Function(b) b.MxId).OrderBy(Function(m) m))
     End Sub
 
+    <Fact> Public Sub CrossingExpansionJointsAreEachSplitInTwoAtTheCrossing()
+        ' Joint 7 along X and joint 8 along Y cross at (3000, 0), away from their ends.
+        Dim joints As New List(Of ExpansionJointDataClass)
+        For Each j In {(7, Line(0, 0, 6000, 0)), (8, Line(3000, -2000, 3000, 2000))}
+            Dim joint As New ExpansionJointDataClass With {.id = j.Item1}
+            joint.slabShapeDatas.Add(New SlabShapeDataClass With {.obj = Cad(j.Item2)})
+            joints.Add(joint)
+        Next
+        Call New ExpansionJointIdentify().BreakLineByIntersect(joints)
+        Dim got = joints.Select(Function(d) d.id & ":" & String.Join(",", Box(d.slabShapeDatas.Single().obj).Select(Function(v) Math.Round(v, 3)))).OrderBy(Function(t) t, StringComparer.Ordinal)
+        Assert.Equal({"7:0,0,3000,0", "7:3000,0,6000,0", "8:3000,-2000,3000,0", "8:3000,0,3000,2000"}, got)
+    End Sub
+
     ' The column recogniser has no public entry; its grouping step is reached by reflection.
     Private Shared Function SplitColumnByNames(group As PoleDataGroupClass) As List(Of PoleDataGroupClass)
         Dim m = GetType(GJPoleChange).GetMethod("BzClassification", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
