@@ -105,9 +105,9 @@ Public Class DLJCHandle
     ''' <param name="floorNum">预防：和连接一样，再添加一个</param>
     ''' <returns></returns>
     Public Function CheckPointComponentDljc(ByRef inEntPole As MxDrawXLib.MxDrawEntity, floorNum As Integer, Optional isForceDel As Boolean = False) As Boolean
-        ' Layer filter with a wildcard, for example floor 3 gives "*3eDLJC", so any layer name
-        ' ending in the floor number and type matches.
-        Dim layerComponentName As String = "*" & CStr(floorNum) & EnumCptType.eDLJC.ToString
+        ' The floor's instance layer of the type, for example floor 3 gives "MxCAD_Instance_3" and
+        ' the type, as XSymble.GetInstanceLayer names it.
+        Dim layerComponentName As String = XDbSymble.DxConst.xInstanceLay & CStr(floorNum) & EnumCptType.eDLJC.ToString
         Dim polineCPt As MxDrawXLib.MxDrawPolyline = XComponentParam.GetComponentProfle(m_DbM.CptCadObj, inEntPole)
         ' Circles are swapped for their bounding box so both outlines can be compared as
         ' polylines.
