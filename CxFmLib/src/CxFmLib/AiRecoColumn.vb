@@ -58,9 +58,9 @@ Public Class AiRecoColumn
             GetSurplusDataPar(pDataClass)
             RecoNoNamePole(pDataClass)
         End If
-        ' mPoleHandle receives poles only inside GetPoleSizes, so when IsRecoDetails is off the
-        ' returned handle holds none of the poles mapped in this run.
-        If mRecoPointParam.RuleParam.IsRecoDetails Then GetPoleSizes(pDataClass)
+        ' GetPoleSizes adds each mapped pole to mPoleHandle and sizes it; when IsRecoDetails is
+        ' off the mapped poles are added without sizing.
+        If mRecoPointParam.RuleParam.IsRecoDetails Then GetPoleSizes(pDataClass) Else pDataClass.mDataList.ForEach(AddressOf mPoleHandle.AddPole)
         Return mPoleHandle
     End Function
 
