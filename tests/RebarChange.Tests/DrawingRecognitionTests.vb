@@ -275,6 +275,43 @@ Public Class DrawingRecognitionTests
                      StirrupPieces(1100, 1100, 100, 1100, 100, 100, 1100, 100, 1100, 1100))
     End Sub
 
+    Private Shared Function Arc(x As Double, y As Double, r As Double, fromDeg As Double, toDeg As Double) As GraphicsBlock
+        Dim a As New MxDrawArc
+        a.Center = Pt(x, y) : a.Radius = r : a.StartAngle = fromDeg * Math.PI / 180 : a.EndAngle = toDeg * Math.PI / 180
+        Return Cad(a)
+    End Function
+
+    ' An arc's circle box and its end points, rounded.
+    Private Shared Function ArcAt(g As GraphicsBlock) As String
+        Dim b As PointDouble, e As PointDouble
+        g.GetBegEndPoint(b, e)
+        Return String.Join(",", Box(g).Concat({b.X, b.Y, e.X, e.Y}).Select(Function(v) Math.Round(v, 3)))
+    End Function
+
+    <Fact> Public Sub ArcOfAColumnIsMirroredWithItsCentre()
+        ' A quarter arc about (1000, 1000), alone and in an outline, mirrored about the X axis:
+        ' its circle and both ends go to the other side.
+        Dim m = GetType(PolegjzsClass).GetMethod("GetJXObj", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Dim quarter = Arc(1000, 1000, 100, 0, 90)
+        Assert.Equal("900,900,1100,1100,1000,900,1100,1000", ArcAt(quarter))
+        For Each obj In {quarter, GraphicsMathLib.LayerObjectClass.ConstructGraphy(New GraphicsBlock() {quarter, Cad(Line(1100, 1000, 1200, 1000))})}
+            Dim args As Object() = {obj, New PointDouble(0, 0), New PointDouble(10000, 0), Nothing}
+            m.Invoke(New PolegjzsClass, args)
+            Dim got = If(TypeOf args(3) Is UnionBlock, CType(args(3), UnionBlock).data.OfType(Of ArcBlock)().Single(), CType(args(3), GraphicsBlock))
+            Assert.Equal("900,-1100,1100,-900,1100,-1000,1000,-900", ArcAt(got))
+        Next
+    End Sub
+
+    <Fact> Public Sub RectangularColumnLyingOnItsSideIsMatchedWithItsTurn()
+        ' A 400 by 600 column outline and the same outline lying on its side elsewhere: every
+        ' corner is a right angle, and the lying one turns 270 degrees about a corner to match.
+        Dim m = GetType(PolegjzsClass).GetMethod("GetRotateAreaGraphy", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Dim args As Object() = {Cad(Outline(0, 0, 400, 0, 400, 600, 0, 600)), Cad(Outline(5000, 5000, 5600, 5000, 5600, 5400, 5000, 5400)), 0.0, New PointDouble, False}
+        Dim turned = CType(m.Invoke(New PolegjzsClass, args), GraphicsBlock)
+        Assert.Equal(270.0, CDbl(args(2)))
+        Assert.Equal({5200.0, 5400, 5600, 6000}, Box(turned))
+    End Sub
+
     ' A 200 high text whose MBR carries its width and height, as the girder recogniser reads them.
     Private Shared Function SizedText(s As String, x As Double, y As Double) As TextObjectBlock
         Dim t = CType(Cad(Text(s, x, y, 200)), TextObjectBlock)
