@@ -40,8 +40,8 @@ Public Class VerticalPipeIdentify
             pipeDatasDic.Add(i, item)
             i += 1
         Next
-        ' Any failure while merging or reading labels is swallowed. Pipes keep whatever was
-        ' assigned so far, and the loop below still filters them and fills in default diameters.
+        ' A failure while merging or reading labels goes on to the caller: the pipes would be
+        ' left unfiltered and unlabelled.
         Try
             '读取附近标注文字内容
             ConstructMaxArcOb(pipeDatasDic, m_quadTree)
@@ -51,7 +51,7 @@ Public Class VerticalPipeIdentify
             GetTextData(diameterTextList, pipeDatasDic, m_quadTree, TextTypeEnum.Diameter)
             GetTextData(numberTextList, pipeDatasDic, m_quadTree, TextTypeEnum.Number)
         Catch ex As Exception
-
+            Throw
         End Try
 
         ' Walks backwards so removing the current key does not disturb entries still to be

@@ -312,6 +312,19 @@ Public Class DrawingRecognitionTests
         Assert.Equal({5200.0, 5400, 5600, 6000}, Box(turned))
     End Sub
 
+    ' The vertical pipes found among the shapes, at most 300 across, each as its box and diameter.
+    Private Shared Function Pipes(diameterTexts As List(Of TextObjectBlock), ParamArray shapes As GraphicsBlock()) As String()
+        Dim v As New VerticalPipeIdentify
+        v.Init(shapes.Select(Function(g) New AZFMDataClass(g, "P", 1, 0)).ToList(), diameterTexts, New List(Of TextObjectBlock), New List(Of GraphicsBlock), 100, 300)
+        Return v.ComPipeIdentify().Select(Function(p) String.Join(",", Box(p.Obj1)) & ":" & p.Diameter).ToArray()
+    End Function
+
+    <Fact> Public Sub VerticalPipeRecognitionThatFailsSaysSo()
+        ' A candidate that is a circle, not an arc, stops the sorting of the shapes: the error
+        ' reaches the caller, and the circle 1000 across is not handed back as a pipe.
+        Assert.Throws(Of InvalidCastException)(Sub() Pipes(New List(Of TextObjectBlock), Arc(5000, 1000, 500, 0, 360), Cad(Circle(15000, 1000, 100))))
+    End Sub
+
     ' A 200 high text whose MBR carries its width and height, as the girder recogniser reads them.
     Private Shared Function SizedText(s As String, x As Double, y As Double) As TextObjectBlock
         Dim t = CType(Cad(Text(s, x, y, 200)), TextObjectBlock)
