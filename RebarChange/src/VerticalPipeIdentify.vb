@@ -281,7 +281,7 @@ Public Class VerticalPipeIdentify
             ' The shape is kept only if its start and end angles match within 1 and its diameter
             ' fits. For example, with maxDiameter 300, a closed circle of radius 150 is kept and
             ' one of radius 151 is dropped.
-            If CADComponentMath.IsSameAngle(begAng, endAng, 1) AndAlso radius * 2 <= maxDiameter Then
+            If CADComponentMath.IsSameAngle1(begAng, endAng, 1) AndAlso radius * 2 <= maxDiameter Then
                 Continue For
             End If
             quadTree.DeleteObj(id)

@@ -319,6 +319,11 @@ Public Class DrawingRecognitionTests
         Return v.ComPipeIdentify().Select(Function(p) String.Join(",", Box(p.Obj1)) & ":" & p.Diameter).ToArray()
     End Function
 
+    <Fact> Public Sub VerticalPipesAreTheWholeCirclesThatFit()
+        ' A circle drawn in two halves is a pipe; a lone half circle and a circle 1000 across are not.
+        Assert.Equal({"900,900,1100,1100:100"}, Pipes(New List(Of TextObjectBlock), Arc(1000, 1000, 100, 0, 180), Arc(1000, 1000, 100, 180, 360), Arc(3000, 1000, 100, 0, 180), Arc(5000, 1000, 500, 0, 360)))
+    End Sub
+
     <Fact> Public Sub VerticalPipeRecognitionThatFailsSaysSo()
         ' A candidate that is a circle, not an arc, stops the sorting of the shapes: the error
         ' reaches the caller, and the circle 1000 across is not handed back as a pipe.
