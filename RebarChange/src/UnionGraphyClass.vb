@@ -191,7 +191,7 @@ Public Class UnionGraphyClass
     ''' The id of the pooled graphic nearest the text within distance (the findIndex-th nearest),
     ''' skipping closed outlines when skipClosed; -1 when none. minLen gets its distance.
     ''' </summary>
-    Public Shared Function GetGraphyIdByTextFind(text As TextObjectBlock, distance As Double, Optional skipClosed As Boolean = True, Optional ByRef minLen As Double = Double.MaxValue, Optional findIndex As Integer = 0) As Integer
+    Public Shared Function GetGraphyIdByTextFind(text As TextObjectBlock, distance As Double, Optional skipClosed As Boolean = False, Optional ByRef minLen As Double = Double.MaxValue, Optional findIndex As Integer = 0) As Integer
         Dim box = CADCommTextClass.GetGraphyByText(text)
         Dim hits As New List(Of KeyValuePair(Of Integer, Double))
         For Each kv In AllOf(graphyQuadTree)

@@ -324,6 +324,11 @@ Public Class DrawingRecognitionTests
         Assert.Equal({"900,900,1100,1100:100"}, Pipes(New List(Of TextObjectBlock), Arc(1000, 1000, 100, 0, 180), Arc(1000, 1000, 100, 180, 360), Arc(3000, 1000, 100, 0, 180), Arc(5000, 1000, 500, 0, 360)))
     End Sub
 
+    <Fact> Public Sub SizeTextBesideAVerticalPipeGivesItsDiameter()
+        ' A pipe drawn in two halves, with "DN80" beside it and no leader.
+        Assert.Equal({"900,900,1100,1100:80"}, Pipes(New List(Of TextObjectBlock) From {CType(Cad(Text("DN80", 1150, 1000)), TextObjectBlock)}, Arc(1000, 1000, 100, 0, 180), Arc(1000, 1000, 100, 180, 360)))
+    End Sub
+
     <Fact> Public Sub VerticalPipeRecognitionThatFailsSaysSo()
         ' A candidate that is a circle, not an arc, stops the sorting of the shapes: the error
         ' reaches the caller, and the circle 1000 across is not handed back as a pipe.
