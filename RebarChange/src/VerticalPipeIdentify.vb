@@ -273,7 +273,7 @@ Public Class VerticalPipeIdentify
             Dim ob = pipeItemData.Obj1
             Dim radius = ComponentMath.GetRadiusByMbr(ob.DblMbr)
             ' Every remaining Obj1, merged results included, must be an ArcBlock, or the cast
-            ' throws into the caller's Try.
+            ' throws, and ComPipeIdentify passes the error on.
             Dim arcOb = CType(ob, ArcBlock)
             Dim begAng = 360 - arcOb.EndAng
             Dim endAng = 360 - arcOb.StartAng
