@@ -233,19 +233,16 @@ Public Class ExpansionJointIdentify
         ' inserted under the next free ids. count is ByRef so ids stay unique across calls.
         quadTree.DeleteObj(id1)
         expansionJointDic.Remove(id1)
-        quadTree.InsertObj(count, obj1New1)
         ' Each piece is a joint of its own, a copy of the original that keeps its id, name,
         ' colour and heights, with its own half as the graphic.
         Dim slabShapeData As SlabShapeDataClass = m_expansionJointData.slabShapeDatas.First
-        Dim expansionJointMiddData As New ExpansionJointDataClass With {.id = m_expansionJointData.id, .typeName = m_expansionJointData.typeName, .color = m_expansionJointData.color}
-        expansionJointMiddData.slabShapeDatas.Add(New SlabShapeDataClass With {.id = slabShapeData.id, .obj = obj1New1, .ptDataDic = New Dictionary(Of PointDouble, Double)(slabShapeData.ptDataDic)})
-        expansionJointDic.Add(count, expansionJointMiddData)
-        count += 1
-        Dim expansionJointMiddData2 As New ExpansionJointDataClass With {.id = m_expansionJointData.id, .typeName = m_expansionJointData.typeName, .color = m_expansionJointData.color}
-        expansionJointMiddData2.slabShapeDatas.Add(New SlabShapeDataClass With {.id = slabShapeData.id, .obj = obj1New2, .ptDataDic = New Dictionary(Of PointDouble, Double)(slabShapeData.ptDataDic)})
-        quadTree.InsertObj(count, obj1New2)
-        expansionJointDic.Add(count, expansionJointMiddData2)
-        count += 1
+        For Each objNew In {obj1New1, obj1New2}
+            quadTree.InsertObj(count, objNew)
+            Dim expansionJointMiddData As New ExpansionJointDataClass With {.id = m_expansionJointData.id, .typeName = m_expansionJointData.typeName, .color = m_expansionJointData.color}
+            expansionJointMiddData.slabShapeDatas.Add(New SlabShapeDataClass With {.id = slabShapeData.id, .obj = objNew, .ptDataDic = New Dictionary(Of PointDouble, Double)(slabShapeData.ptDataDic)})
+            expansionJointDic.Add(count, expansionJointMiddData)
+            count += 1
+        Next
         Return True
     End Function
 

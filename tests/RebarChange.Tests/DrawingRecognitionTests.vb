@@ -43,6 +43,11 @@ Public Class DrawingRecognitionTests
         Return {g.DblMbr.XMin, g.DblMbr.YMin, g.DblMbr.XMax, g.DblMbr.YMax}
     End Function
 
+    ' A graphic's box, rounded, as text.
+    Private Shared Function BoxText(g As GraphicsBlock) As String
+        Return String.Join(",", Box(g).Select(Function(v) Math.Round(v, 3)))
+    End Function
+
     Private Shared Function Cad(e As MxDrawEntity) As GraphicsBlock
         Return Draw.GetGraphyByEntity(e)
     End Function
@@ -179,7 +184,7 @@ Public Class DrawingRecognitionTests
             joints.Add(joint)
         Next
         Call New ExpansionJointIdentify().BreakLineByIntersect(joints)
-        Dim got = joints.Select(Function(d) d.id & ":" & String.Join(",", Box(d.slabShapeDatas.Single().obj).Select(Function(v) Math.Round(v, 3)))).OrderBy(Function(t) t, StringComparer.Ordinal)
+        Dim got = joints.Select(Function(d) d.id & ":" & BoxText(d.slabShapeDatas.Single().obj)).OrderBy(Function(t) t, StringComparer.Ordinal)
         Assert.Equal({"7:0,0,3000,0", "7:3000,0,6000,0", "8:3000,-2000,3000,0", "8:3000,0,3000,2000"}, got)
     End Sub
 
@@ -251,14 +256,14 @@ Public Class DrawingRecognitionTests
         Dim lines = {Line(0, 0, 1000, 0), Line(0, 500, 980, 500), Line(500, -10, 500, 490), Line(0, 0, 0, 500), Line(1000, 0, 1000, 500)}.Select(Function(l) CType(Cad(l), PolyLineBlock)).ToList()
         Dim m = GetType(GJPoleChange).GetMethod("UnionDetailGraphy", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         Dim shapes = CType(m.Invoke(New GJPoleChange, {New List(Of List(Of PolyLineBlock)) From {lines}}), List(Of List(Of GraphyTableClass))).Single()
-        Assert.Equal({"Tiepiece:500,-10,500,490", "Hooping:0,0,1000,500"}, shapes.Select(Function(g) g.type.ToString() & ":" & String.Join(",", Box(CType(g.obj, GraphicsBlock)).Select(Function(v) Math.Round(v, 3)))))
+        Assert.Equal({"Tiepiece:500,-10,500,490", "Hooping:0,0,1000,500"}, shapes.Select(Function(g) g.type.ToString() & ":" & BoxText(CType(g.obj, GraphicsBlock))))
     End Sub
 
     ' The pieces of a stirrup outline, each as its rounded box.
     Private Shared Function StirrupPieces(ParamArray xy As Double()) As String()
         Dim ps = Enumerable.Range(0, xy.Length \ 2).Select(Function(i) New PointDouble(xy(2 * i), xy(2 * i + 1))).ToArray()
         Dim hoop = CType(New PolegjzsClass().ApendPolyGJ1(ps, ps.First().Equals(ps.Last())), UnionBlock)
-        Return hoop.data.Cast(Of GraphicsBlock)().Select(Function(g) TypeName(g) & ":" & String.Join(",", Box(g).Select(Function(v) Math.Round(v, 3)))).ToArray()
+        Return hoop.data.Cast(Of GraphicsBlock)().Select(Function(g) TypeName(g) & ":" & BoxText(g)).ToArray()
     End Function
 
     <Fact> Public Sub CornerOfAnOpenStirrupIsRoundedAboutTheCorner()
