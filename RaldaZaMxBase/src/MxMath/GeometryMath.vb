@@ -109,11 +109,11 @@ Namespace MxMath
             Return NormAngle(GetLineAngle(vertex, pt2) - GetLineAngle(vertex, pt1))
         End Function
 
-        ''' <summary>The point at distance dist from pt1 towards pt2 (behind pt1 for a negative dist).</summary>
+        ''' <summary>The point at distance dist past pt2 on the line from pt1 through pt2 (back toward pt1 for a negative dist).</summary>
         Public Function GetExtendPoint(pt1 As MxDrawPoint, pt2 As MxDrawPoint, dist As Double) As MxDrawPoint
             Dim len As Double = CalcDistance(pt1, pt2)
-            If len < Eps Then Return NewPt(pt1.x, pt1.y, pt1.z)
-            Return NewPt(pt1.x + (pt2.x - pt1.x) / len * dist, pt1.y + (pt2.y - pt1.y) / len * dist, pt1.z)
+            If len < Eps Then Return NewPt(pt2.x, pt2.y, pt2.z)
+            Return NewPt(pt2.x + (pt2.x - pt1.x) / len * dist, pt2.y + (pt2.y - pt1.y) / len * dist, pt2.z)
         End Function
 
         ''' <summary>The point at distance dist from pt in the direction radian.</summary>

@@ -250,8 +250,8 @@ Namespace MxMath
                     ' The centre is to the left of a counterclockwise arc.
                     Dim nrad As Double = If(bl(i) > 0, r - dist, r + dist)
                     If nrad <= Eps Then Return Nothing
-                    sStart(i) = GeometryMath.GetExtendPoint(c, p1, nrad)
-                    sEnd(i) = GeometryMath.GetExtendPoint(c, p2, nrad)
+                    sStart(i) = GeometryMath.GetExtendPoint(c, p1, nrad - r)
+                    sEnd(i) = GeometryMath.GetExtendPoint(c, p2, nrad - r)
                 End If
             Next
             Dim res As New List(Of MxDrawPoint)
