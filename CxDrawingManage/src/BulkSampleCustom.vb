@@ -187,17 +187,22 @@ Public Class BulkSampleCustom
 
         ' The boundary is rotated about the bounding-box centre of the inset boundary, then
         ' mirrored, and then its lines are rebuilt and re-sorted. The new indexes refer to that
-        ' new order.
+        ' new order. mirrorX is twice the x of the vertical mirror line (a vertex plus its image).
         newPolyline.Rotate(centerPt, MxMath.GeometryMath.AngleToRadian(rotateAng))
+        Dim mirrorX As Double = newPolyline.GetPointAt(0).x
         If isMirror = True Then
             newPolyline = MxMath.PolylineUtil.GetMirrorPolyline(newPolyline, 90)
+            mirrorX = mirrorX + newPolyline.GetPointAt(0).x
         End If
 
         Dim listRotateLine As List(Of MxDrawXLib.MxDrawLine) = GetListBhcLine(newPolyline)
 
         For Each zjItem As ZjData In listZjData
-            ' The bar points are rotated about the same centre as the boundary.
+            ' The bar points are rotated about the same centre as the boundary, and mirrored with it.
             zjItem.zjPoint = MxMath.GeometryMath.RotatePoint(centerPt, zjItem.zjPoint, rotateAng)
+            If isMirror = True Then
+                zjItem.zjPoint.x = mirrorX - zjItem.zjPoint.x
+            End If
             Dim isTrue As Boolean = False
             For i = 0 To listRotateLine.Count - 1
                 Dim curLine As MxDrawXLib.MxDrawLine = listRotateLine(i)

@@ -266,4 +266,27 @@ Public Class DrawingManageTests
         Assert.Equal({"KL1", "KL2"}, {CStr(grid.Rows(0).Cells(2).Value), CStr(grid.Rows(1).Cells(2).Value)})
         find.Close()
     End Sub
+    ' A corner bar of a rectangular column, mirrored without a turn, lands on the mirrored corner:
+    ' the bar points are mirrored with the boundary.
+    <Fact>
+    Public Sub RebarMirrored_MovesACornerBarToTheMirroredCorner()
+        Dim outline As New MxDrawXLib.MxDrawPolylineClass()
+        For Each corner In {New Double() {0, 0}, New Double() {440, 0}, New Double() {440, 240}, New Double() {0, 240}}
+            outline.AddVertexAt(RaldaZa.MxBase.MxGraphic.GraphicConstruct.ConstructPoint(corner(0), corner(1), 0))
+        Next
+        outline.IsClosedStatus = True
+        Dim sample As New BulkSampleCustom()
+        Dim lines = sample.GetListBhcLine(RaldaZa.MxBase.MxMath.PolylineUtil.ScalePolyline(outline, -20))
+        Dim index = Function(x1 As Double, y1 As Double, x2 As Double, y2 As Double) CStr(lines.FindIndex(Function(l) Math.Abs(Math.Min(l.StartPoint.x, l.EndPoint.x) - x1) < 0.01 AndAlso Math.Abs(Math.Min(l.StartPoint.y, l.EndPoint.y) - y1) < 0.01 AndAlso Math.Abs(Math.Max(l.StartPoint.x, l.EndPoint.x) - x2) < 0.01 AndAlso Math.Abs(Math.Max(l.StartPoint.y, l.EndPoint.y) - y2) < 0.01) + 1)
+        Dim rebar As New RenraRio.Rebar.RebarManage()
+        ' At the bottom-left corner of the boundary (20,20)-(420,220): x of its left side, y of its bottom.
+        rebar.ListLongitudinalRebar.Add(New RenraRio.Rebar.LongitudinalRebar With {.linexh = index(20, 20, 20, 220), .dfb = 0.5, .linexh1 = index(20, 20, 420, 20), .dfb1 = 0.5})
+
+        Dim bar = sample.RotateRebarManage(rebar, outline, 0, True).ListLongitudinalRebar.Single()
+
+        Assert.Equal("", bar.linexh1)
+        Dim line = lines(CInt(bar.linexh) - 1)
+        Assert.Equal(420, line.StartPoint.x + (line.EndPoint.x - line.StartPoint.x) * bar.dfb, 3)
+        Assert.Equal(20, line.StartPoint.y + (line.EndPoint.y - line.StartPoint.y) * bar.dfb, 3)
+    End Sub
 End Class
