@@ -48,27 +48,28 @@ Partial Public Class JCTableChangeForm
                     lrSymbleDB.Name = cellText
                 ElseIf j = 2 Then
                     ' Takes the trailing number with an optional dot decimal, e.g. "标高-1.50" gives
-                    ' "-1.50". If that fails, a comma decimal is tried. If neither matches,
-                    ' Double.MaxValue marks the elevation as not given.
-                    Dim baseElevationText As String = Regex.Match(cellText, "\-?\d+([.]\d+?)?$").Value
+                    ' "-1.50". If that fails, a comma decimal is tried and read with a dot, e.g.
+                    ' "-1,50" or "-1，50" gives -1.5. If neither matches, Double.MaxValue marks the
+                    ' elevation as not given.
+                    Dim baseElevationText As String = Regex.Match(cellText, "\-?(?<![\d,，])\d+([.]\d+?)?$").Value
                     If baseElevationText <> "" Then
                         lrSymbleDB.BaseElevation = CType(baseElevationText, Double)
                     Else
                         baseElevationText = Regex.Match(cellText, "\-?\d+([，,]\d+?)?$").Value
                         If baseElevationText <> "" Then
-                            lrSymbleDB.BaseElevation = CType(baseElevationText, Double)
+                            lrSymbleDB.BaseElevation = CType(baseElevationText.Replace("，", ".").Replace(",", "."), Double)
                         Else
                             lrSymbleDB.BaseElevation = Double.MaxValue
                         End If
                     End If
                 ElseIf j = 3 Then
-                    Dim topElevationText As String = Regex.Match(cellText, "\-?\d+([.]\d+?)?$").Value
+                    Dim topElevationText As String = Regex.Match(cellText, "\-?(?<![\d,，])\d+([.]\d+?)?$").Value
                     If topElevationText <> "" Then
                         lrSymbleDB.TopElevation = CType(topElevationText, Double)
                     Else
                         topElevationText = Regex.Match(cellText, "\-?\d+([，,]\d+?)?$").Value
                         If topElevationText <> "" Then
-                            lrSymbleDB.TopElevation = CType(topElevationText, Double)
+                            lrSymbleDB.TopElevation = CType(topElevationText.Replace("，", ".").Replace(",", "."), Double)
                         Else
                             lrSymbleDB.TopElevation = Double.MaxValue
                         End If
