@@ -225,8 +225,8 @@ Partial Public Class ComponentMath
                         ' While exactly one point is held, a repeat of it is skipped.
                         If retPT.Count = 2 Then
                             Dim retPT1 As New PointDouble
-                            retPT1.X = CInt(retPT(1))
-                            retPT1.Y = CInt(retPT(2))
+                            retPT1.X = CDbl(retPT(1))
+                            retPT1.Y = CDbl(retPT(2))
                             If IsSamePoint(retPT1, pt0) Then Continue For
                         End If
                         count += 1

@@ -175,4 +175,12 @@ Public Class GeometryJobTests
         Dim arc = CType(mirrored, UnionBlock).data.OfType(Of ArcBlock)().Single()
         Assert.Equal({800.0, 0.0, 1000.0, 200.0}, {arc.DblMbr.XMin, arc.DblMbr.YMin, arc.DblMbr.XMax, arc.DblMbr.YMax})
     End Sub
+
+    <Fact> Public Sub LineAcrossANarrowStripMeetsBothItsSides()
+        ' The sides lie at x 10.6 and 11.9, 1.3 apart: two crossings, not one crossing taken twice.
+        Dim strip As PolyLineBlock = LayerObjectClass.ConstructGraphy({P(10.6, 0), P(10.6, 10), P(11.9, 10), P(11.9, 0), P(10.6, 0)})
+        Dim crossings As Collection = Nothing
+        Assert.Equal(2, ComponentMath.LinePolyArea(Seg(0, 5, 20, 5), strip, crossings))
+        Assert.Equal({10.6, 5.0, 11.9, 5.0}, crossings.Cast(Of Double)().ToArray())
+    End Sub
 End Class
