@@ -183,4 +183,8 @@ Public Class GeometryJobTests
         Assert.Equal(2, ComponentMath.LinePolyArea(Seg(0, 5, 20, 5), strip, crossings))
         Assert.Equal({10.6, 5.0, 11.9, 5.0}, crossings.Cast(Of Double)().ToArray())
     End Sub
+
+    <Fact> Public Sub AnEmptyUnionIsNotTakenAsContained()
+        Assert.False(ComponentMath.IsFullContain(Square(0, 0, 100), New UnionBlock))
+    End Sub
 End Class
