@@ -187,4 +187,9 @@ Public Class GeometryJobTests
     <Fact> Public Sub AnEmptyUnionIsNotTakenAsContained()
         Assert.False(ComponentMath.IsFullContain(Square(0, 0, 100), New UnionBlock))
     End Sub
+
+    <Fact> Public Sub APointPastTheEndOfASegmentIsMeasuredToThatEnd()
+        ' The point (20,5) lies 5 from the line through (0,0)-(10,0), but its foot falls past the end.
+        Assert.Equal(Math.Sqrt(125), ComponentMath.GetSectToSectMinLen(P(20, 5), P(20, 5), P(0, 0), P(10, 0)), 6)
+    End Sub
 End Class
