@@ -43,11 +43,12 @@ Partial Public Class ComponentMath
             Next
         End If
 
-        ' This is the foot of the perpendicular from the centre. When it lies on both shapes, the
-        ' gap is |d - r|. For example, d 7 and r 5 give 2.
+        ' This is the foot of the perpendicular from the centre. When it lies on the segment and
+        ' the circle point in its direction lies on the arc, the gap is |d - r|. For example, d 7
+        ' and r 5 give 2.
         Dim interPt As PointDouble = NormalLineInterSect(centerPt, PLPt1, PLPt2)
         If Not IsPtDblNothing(interPt) Then
-            If IsOnSect(interPt, PLPt1, PLPt2) AndAlso IsOnArc(interPt, ac) Then
+            If IsOnSect(interPt, PLPt1, PLPt2) AndAlso IsOnArc(GetExtendPt(centerPt, GetLineAngle(interPt, centerPt), rd2), ac) Then
                 Dim footDist As Double = CalcDistance(interPt, centerPt)
                 If footDist > rd2 Then
                     footDist -= rd2

@@ -192,4 +192,10 @@ Public Class GeometryJobTests
         ' The point (20,5) lies 5 from the line through (0,0)-(10,0), but its foot falls past the end.
         Assert.Equal(Math.Sqrt(125), ComponentMath.GetSectToSectMinLen(P(20, 5), P(20, 5), P(0, 0), P(10, 0)), 6)
     End Sub
+
+    <Fact> Public Sub ALineFacingTheMiddleOfAnArcIsTheGapAway()
+        ' The upper half circle (1000,1000) r 100 reaches y 1100 under the line at y 1150.
+        Dim arc As GraphicsBlock = LayerObjectClass.ConstructGraphy(P(1000, 1000), 100, 0, 180)
+        Assert.Equal(50.0, ComponentMath.CalcTwoCurveNearestDistance(Seg(950, 1150, 1050, 1150), arc), 6)
+    End Sub
 End Class
