@@ -532,8 +532,9 @@ Partial Public Class ComponentMath
     Public Shared Function DeductLineRepeatLen(ByVal srcObj As PolyLineBlock, ByVal refObj As ArcBlock, ByVal width As Integer, ByVal pt As PointDouble) As Integer
         Dim retPts() As PointDouble = Nothing
         ' The first crossing that IsBreakLine accepts on srcObj's first segment gives the distance
-        ' from pt. When none qualifies, the function reaches its end and returns 0.
-        GetArcLineIntersectPt(srcObj.ps(0), srcObj.ps(1), GetOriginPtByMbr(refObj.DblMbr), GetRadiusByMbr(refObj.DblMbr), 360 - refObj.EndAng, 360 - refObj.StartAng, retPts)
+        ' from pt, on the circle width/2 outside refObj first and then on the one width/2 inside.
+        ' When none qualifies, the function reaches its end and returns 0.
+        GetArcLineIntersectPt(srcObj.ps(0), srcObj.ps(1), GetOriginPtByMbr(refObj.DblMbr), GetRadiusByMbr(refObj.DblMbr) + (width / 2), 360 - refObj.EndAng, 360 - refObj.StartAng, retPts)
         If retPts IsNot Nothing Then
             For i As Integer = 0 To retPts.Length - 1
                 If IsBreakLine(srcObj.ps(0), srcObj.ps(1), retPts(i)) Then
@@ -543,7 +544,7 @@ Partial Public Class ComponentMath
         End If
 
         retPts = Nothing
-        GetArcLineIntersectPt(srcObj.ps(0), srcObj.ps(1), GetOriginPtByMbr(refObj.DblMbr), GetRadiusByMbr(refObj.DblMbr), 360 - refObj.EndAng, 360 - refObj.StartAng, retPts)
+        GetArcLineIntersectPt(srcObj.ps(0), srcObj.ps(1), GetOriginPtByMbr(refObj.DblMbr), GetRadiusByMbr(refObj.DblMbr) - (width / 2), 360 - refObj.EndAng, 360 - refObj.StartAng, retPts)
         If retPts IsNot Nothing Then
             For i As Integer = 0 To retPts.Length - 1
                 If IsBreakLine(srcObj.ps(0), srcObj.ps(1), retPts(i)) Then

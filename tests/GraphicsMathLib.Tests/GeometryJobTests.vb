@@ -198,4 +198,11 @@ Public Class GeometryJobTests
         Dim arc As GraphicsBlock = LayerObjectClass.ConstructGraphy(P(1000, 1000), 100, 0, 180)
         Assert.Equal(50.0, ComponentMath.CalcTwoCurveNearestDistance(Seg(950, 1150, 1050, 1150), arc), 6)
     End Sub
+
+    <Fact> Public Sub ALineMeetingAnArcOfSomeWidthIsCutBackToItsNearEdge()
+        ' The arc (1000,1000) r 100, 40 wide, has its outer edge at r 120 on the line down from
+        ' (1000,1300).
+        Dim arc As GraphicsBlock = LayerObjectClass.ConstructGraphy(P(1000, 1000), 100, 0, 180)
+        Assert.Equal(180, ComponentMath.DeductRepeatLen(Seg(1000, 1300, 1000, 1000), arc, 40, P(1000, 1300)))
+    End Sub
 End Class
