@@ -1028,6 +1028,10 @@ Public Class GraphicsBlockDataClass
         For i = 0 To MediPs.Length - 1 Step 2
             GetArcLineIntersectPt(MediPs(i), MediPs(i + 1), rArcs.OriginPt, rArcs.Radius, rArcs.StartAngle, rArcs.EndAngle, PtS)
             If PtS Is Nothing OrElse PtS.Length = 0 Then Continue For
+            ' Farthest crossing first: an interior split keeps the piece's start, so the nearer
+            ' crossing still lies on the shortened piece.
+            Dim BegPt As PointDouble = MediPs(i)
+            Array.Sort(PtS, Function(a, b) CalcDistance(BegPt, b).CompareTo(CalcDistance(BegPt, a)))
             For k As Integer = 0 To PtS.Length - 1
                 Dim Ang1 As Boolean = True
                 Dim Ang2 As Boolean = True

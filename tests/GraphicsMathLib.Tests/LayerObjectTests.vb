@@ -52,4 +52,13 @@ Public Class LayerObjectTests
         Dim box As MBRDoubleVar = LayerObjectClass.GetMbrValue({P(1000, 1200), P(2000, 1500)})
         Assert.Equal({1000.0, 1200.0, 2000.0, 1500.0}, {box.XMin, box.YMin, box.XMax, box.YMax})
     End Sub
+
+    <Fact> Public Sub ArcCrossingAStoredLineTwiceSplitsBothAtEachCrossing()
+        ' Drawn from right to left, the line meets the arc about (50,-10), r 20, at x 67.32 and 32.68.
+        Dim s As New GraphicsBlockDataClass
+        s.DrawLine(P(100, 0), P(0, 0), 0)
+        s.DrawArc(P(50, -10), 20, 0, 180, 0)
+        Assert.Equal(3, s.BlockInfoDic.Values.Select(Function(b) b.Obj).OfType(Of PolyLineBlock)().Count())
+        Assert.Equal(3, s.BlockInfoDic.Values.Select(Function(b) b.Obj).OfType(Of ArcBlock)().Count())
+    End Sub
 End Class
