@@ -1081,6 +1081,11 @@ Public Class GraphicsBlockDataClass
             Else
                 Dim Ptss2() As PointDouble = Nothing
                 GetArcTowPs(MidArcs(i).OriginPt, MidArcs(i).Radius, MidArcs(i).StartAngle, MidArcs(i).EndAngle, Ptss2)
+                ' Farthest crossing from the start first: a split keeps the piece's start, so the
+                ' nearer crossing still lies on the shortened piece.
+                Dim Orig As PointDouble = MidArcs(i).OriginPt
+                Dim StAng As Double = MidArcs(i).StartAngle
+                Array.Sort(Ptss, Function(a, b) ((GetLineAngle(b, Orig) - StAng + 720) Mod 360).CompareTo((GetLineAngle(a, Orig) - StAng + 720) Mod 360))
                 For k As Integer = 0 To Ptss.Length - 1
                     If IsArcArcBreak(rArcs.OriginPt, rArcs.Radius, rArcs.StartAngle, rArcs.EndAngle, MidArcs(i).OriginPt, MidArcs(i).Radius, MidArcs(i).StartAngle, MidArcs(i).EndAngle, Ptss(k)) Then
                         '相切点

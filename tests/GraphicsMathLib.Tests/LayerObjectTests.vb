@@ -61,4 +61,12 @@ Public Class LayerObjectTests
         Assert.Equal(3, s.BlockInfoDic.Values.Select(Function(b) b.Obj).OfType(Of PolyLineBlock)().Count())
         Assert.Equal(3, s.BlockInfoDic.Values.Select(Function(b) b.Obj).OfType(Of ArcBlock)().Count())
     End Sub
+
+    <Fact> Public Sub ArcCrossingAStoredArcTwiceSplitsBothAtEachCrossing()
+        ' The circles about (50,0) and (90,0), r 30, meet at 48.2 and 311.8 degrees on the first.
+        Dim s As New GraphicsBlockDataClass
+        s.DrawArc(P(50, 0), 30, 10, 350, 0)
+        s.DrawArc(P(90, 0), 30, 90, 270, 0)
+        Assert.Equal(6, s.BlockInfoDic.Count)
+    End Sub
 End Class
