@@ -69,4 +69,12 @@ Public Class LayerObjectTests
         s.DrawArc(P(90, 0), 30, 90, 270, 0)
         Assert.Equal(6, s.BlockInfoDic.Count)
     End Sub
+
+    <Fact> Public Sub TwoCrossingArcsMeetAtThePointOnBoth()
+        Dim a1 As GraphicsBlock = LayerObjectClass.ConstructGraphy(P(1000, 1000), 100, 0, 180)
+        Dim a2 As GraphicsBlock = LayerObjectClass.ConstructGraphy(P(1100, 1000), 100, 0, 180)
+        Dim pt As PointDouble = LayerObjectClass.GetTowGraphyPt(a1, a2)
+        Assert.Equal(1050.0, pt.X, 3)
+        Assert.Equal(1000 + Math.Sqrt(7500), pt.Y, 3)
+    End Sub
 End Class
