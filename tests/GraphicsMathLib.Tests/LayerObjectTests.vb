@@ -77,4 +77,15 @@ Public Class LayerObjectTests
         Assert.Equal(1050.0, pt.X, 3)
         Assert.Equal(1000 + Math.Sqrt(7500), pt.Y, 3)
     End Sub
+
+    <Fact> Public Sub PickedSixtyDegreeArcBoundsTheUnionByItsEnds()
+        Dim cad As New CadCore
+        cad.AppendObject(1, LayerObjectClass.ConstructGraphy(P(1000, 1000), 100, 0, 60), New GraphyRec With {.fid = 5})
+        Dim picks As New Collection
+        picks.Add(New UserPoint With {.Pt = P(1100, 1000), .fno = 1, .fid = 5})
+        picks.Add(New UserPoint With {.Pt = P(1050, 1000 + Math.Sqrt(7500)), .fno = 1, .fid = 5})
+        Dim union As UnionBlock = Nothing
+        LayerObjectClass.PsTransToUnion2(cad, picks, union)
+        Assert.Equal({1050.0, 1000.0}, {Math.Round(union.DblMbr.XMin, 3), Math.Round(union.DblMbr.YMin, 3)})
+    End Sub
 End Class
