@@ -205,4 +205,20 @@ Public Class GeometryJobTests
         Dim arc As GraphicsBlock = LayerObjectClass.ConstructGraphy(P(1000, 1000), 100, 0, 180)
         Assert.Equal(180, ComponentMath.DeductRepeatLen(Seg(1000, 1300, 1000, 1000), arc, 40, P(1000, 1300)))
     End Sub
+
+    ' MXCloseClass: the outer lines of a drawing, and the union of a picked chain.
+
+    <Fact> Public Sub ASpurDrawnTwiceOnASquareIsGatheredAsOneOuterLine()
+        Dim cad As New MXCadDrawClass.MXCadDrawClass
+        cad.SetZoomWindow(-200, -200, 300, 300)
+        For Each l In Rect(0, 0, 100, 100).Concat({New Double() {100, 100, 150, 150}, New Double() {100, 100, 150, 150}})
+            cad.DrawLine(P(l(0), l(1)), P(l(2), l(3)), 0)
+        Next
+        Dim finder As New MXCloseClass(cad)
+        finder.CalParam()
+        Dim lines() As Collection = Nothing
+        finder.GetAllLine(lines)
+        ' The spur's two ends, and the square's closed outline of five points.
+        Assert.Equal({2, 5}, lines.Select(Function(c) c.Count).OrderBy(Function(n) n).ToArray())
+    End Sub
 End Class
