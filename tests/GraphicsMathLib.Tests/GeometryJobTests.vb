@@ -221,4 +221,23 @@ Public Class GeometryJobTests
         ' The spur's two ends, and the square's closed outline of five points.
         Assert.Equal({2, 5}, lines.Select(Function(c) c.Count).OrderBy(Function(n) n).ToArray())
     End Sub
+
+    <Fact> Public Sub ChainEndingInTwoArcsOfOneCircleGivesTheLineAndTheJoinedArc()
+        ' A half disc about (1000,1000) picked from its left end: the diameter, then the two
+        ' quarter arcs of its rim.
+        Dim cad As New CadCore
+        Dim parts As GraphicsBlock() = {Seg(900, 1000, 1100, 1000), LayerObjectClass.ConstructGraphy(P(1000, 1000), 100, 0, 90), LayerObjectClass.ConstructGraphy(P(1000, 1000), 100, 90, 180)}
+        Dim ends As PointDouble() = {P(1100, 1000), P(1000, 1100), P(900, 1000)}
+        Dim ps As New Collection
+        ps.Add(New UserPoint With {.Pt = P(900, 1000), .fno = 1})
+        For k = 0 To 2
+            Dim rec As New GraphyRec
+            cad.AppendObject(1, parts(k), rec)
+            ps.Add(New UserPoint With {.Pt = ends(k), .fno = 1, .fid = rec.fid})
+        Next
+        Dim union As UnionBlock = Nothing
+        MXCloseClass.PsTransToUnion(cad, ps, union)
+        Assert.Equal(2, union.data.Count)
+        Assert.Equal(100 * Math.PI, CType(union.data(2), GraphicsBlock).CalcLen(), 3)
+    End Sub
 End Class
