@@ -30,4 +30,15 @@ Public Class OverlayTests
         ' The cutting arc runs along 0 to 45 degrees, so only 45 to 90 is left.
         Assert.Equal(100 * Math.PI / 4, arcs.Single().CalcLen(), 3)
     End Sub
+
+    <Fact> Public Sub FilteringKeepsALineThatLiesOnNoOtherLine()
+        Dim filter As Reflection.MethodInfo = GetType(OverlayClass).GetMethod("FilterOverLineArc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        Dim apart As PolyLineBlock = Seg(0, 50, 300, 50)
+        Dim args As Object() = {New GraphicsBlock() {Seg(100, 0, 200, 0), apart}, New GraphicsBlock() {Seg(0, 0, 400, 0)}}
+        filter.Invoke(Nothing, args)
+        ' The line on the long one leaves its two uncovered ends; the line lying on none is kept as it is.
+        Dim kept() As GraphicsBlock = args(1)
+        Assert.Equal(3, kept.Length)
+        Assert.Same(apart, kept(2))
+    End Sub
 End Class
