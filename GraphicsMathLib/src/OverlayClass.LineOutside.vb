@@ -350,7 +350,9 @@ Partial Public Class OverlayClass
                 linepts(1) = ptobjs(i + 1)
                 Dim pts1() As PointDouble = Nothing
                 ComponentMath.GetArcLineIntersectPt(ptobjs(i), ptobjs(i + 1), objCenter, objR, obj1as, obj1ae, pts1)
-                If pts1 Is Nothing OrElse pts1.Length < 2 Then Continue For
+                ' A segment whose line meets the circle nowhere is not split; its midpoint still
+                ' decides below whether it is kept.
+                If pts1 Is Nothing OrElse pts1.Length < 2 Then pts1 = New PointDouble() {}
                 For k = 0 To pts1.Length - 1
                     ' This is the same filtering as for union arc members. Only points that
                     ' IsBreakArc and IsBreakLine both accept split the segment.

@@ -41,4 +41,10 @@ Public Class OverlayTests
         Assert.Equal(3, kept.Length)
         Assert.Same(apart, kept(2))
     End Sub
+
+    <Fact> Public Sub ALineThatMissesACircleIsNotContainedInIt()
+        Dim circle As GraphicsBlock = LayerObjectClass.ConstructGraphy(P(500, 500), 100, 0, 360)
+        Assert.False(LayerObjectClass.IsFullContain(circle, Seg(570, 630, 630, 570)))
+        Assert.True(LayerObjectClass.IsFullContain(circle, Seg(450, 500, 550, 500)))
+    End Sub
 End Class
