@@ -637,8 +637,10 @@ Partial Public Class OverlayClass
 
                     Dim OutPs() As PointDouble = Nothing
                     ComponentMath.GetArcLineIntersectPt(sLine, eLine, arcPoint, arcR, arcSAng, arcEAng, OutPs)
+                    ' A line that meets the circle nowhere is not split; its midpoint still decides
+                    ' below whether it is kept.
                     If OutPs Is Nothing OrElse OutPs.Length < 2 Then
-                        Continue For
+                        OutPs = New PointDouble() {}
                     End If
 
                     Dim j0 As Integer
@@ -775,8 +777,10 @@ Partial Public Class OverlayClass
                         ' union branch. Each point must pass IsBreakArc for both obj1 and obj to
                         ' split obj1.
                         ComponentMath.GetTowArcIntersectPt(obj_MidPt, obj_R, obj1_MidPt, obj1_R, OutPs)
+                        ' Circles that meet in fewer than two points leave obj1 unsplit; its midpoint
+                        ' still decides below whether it is kept.
                         If OutPs Is Nothing OrElse OutPs.Length < 2 Then
-                            Continue For
+                            OutPs = New PointDouble() {}
                         End If
                         Dim j0 As Integer
                         For j0 = 0 To OutPs.Length - 1

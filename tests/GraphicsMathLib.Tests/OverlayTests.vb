@@ -47,4 +47,14 @@ Public Class OverlayTests
         Assert.False(LayerObjectClass.IsFullContain(circle, Seg(570, 630, 630, 570)))
         Assert.True(LayerObjectClass.IsFullContain(circle, Seg(450, 500, 550, 500)))
     End Sub
+
+    <Fact> Public Sub LinesAndArcsOfAUnionThatMissAnArcAreKeptWhole()
+        Dim line As PolyLineBlock = Seg(570, 630, 630, 570)
+        Dim arc As ArcBlock = LayerObjectClass.ConstructGraphy(P(800, 500), 50, 0, 90)
+        Dim u As UnionBlock = LayerObjectClass.ConstructGraphy(New GraphicsBlock() {line, arc})
+        Dim lines() As PolyLineBlock = Nothing, arcs() As ArcBlock = Nothing
+        OverlayClass.UnionNotOverLayGraphy(u, LayerObjectClass.ConstructGraphy(P(500, 500), 100, 0, 360), Nothing, False, lines, arcs)
+        Assert.Equal(line.CalcLen(), lines.Single().CalcLen(), 3)
+        Assert.Equal(arc.CalcLen(), arcs.Single().CalcLen(), 3)
+    End Sub
 End Class
