@@ -104,8 +104,9 @@ Partial Public Class GJBoardChange
                         pt = pt4
                     End If
                     ' Beams and core walls share one running minimum, so boundPt lands on the
-                    ' member closest to pt, and a tie goes to the later member. The board line is
-                    ' extended by half the member width so it can reach the member outline.
+                    ' member closest to pt that the board line reaches, and a tie goes to the later
+                    ' member. The board line is extended by half the member width so it can reach
+                    ' the member outline.
                     For Each beamItem In info.BeamList
                         Dim len As Double = GetPtToObjMinLen(pt, beamItem.Profle)
                         If len > tmpMinLen Then Continue For

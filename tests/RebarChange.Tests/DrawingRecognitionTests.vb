@@ -432,4 +432,26 @@ Public Class DrawingRecognitionTests
         ' Label 1 went to its axis by the leader, so it stays off arc B, whose end that leader starts at.
         Assert.Equal({"A", "B"}, arcs.OrderBy(Function(a) a.Radius).Select(Function(a) labels(a.AxisOperator)))
     End Sub
+
+    ' A pit edge from (4100, 2000) to (8000, 2000) whose left end reaches the pit outline at
+    ' x = 4000, beside the given beam sides, as the edge-type step leaves it.
+    Private Shared Function PitEdge(ParamArray beams As BeamProfle()) As BoardInfoClass
+        Dim info As New BoardInfoClass With {.bjName = ComponentTypeEnum.集水坑.ToString(), .bjTCType = ComponentTypeEnum.扣边梁.ToString(),
+            .boardLine = CType(Cad(Line(4100, 2000, 8000, 2000)), PolyLineBlock)}
+        info.BoardList.Add(New BoardProfle With {.Profle = Cad(Outline(0, 0, 4000, 0, 4000, 4000, 0, 4000))})
+        info.BeamList.AddRange(beams)
+        Dim m = GetType(GJBoardChange).GetMethod("GetTypeByPtToBEdgesLen", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Dim ui As New Dictionary(Of String, String) From {{mp_RebarSize2, "300,400"}}
+        Assert.True(CBool(m.Invoke(New GJBoardChange, {ui, info})))
+        Return info
+    End Function
+
+    <Fact> Public Sub PitEdgeIsMeasuredToTheNearestMemberItsLineReaches()
+        ' Beam side 1 at x = 8100 is reached by the line; side 2, above the line, is nearer but
+        ' never reached, so the edge is measured to side 1.
+        Dim info = PitEdge(New BeamProfle With {.width = 400, .Profle = Cad(Line(8100, 1000, 8100, 3000))},
+                           New BeamProfle With {.width = 300, .Profle = Cad(Line(5000, 2500, 7000, 2500))})
+        Assert.Equal("4100,400", info.bjSize)
+        Assert.Equal("4000,2000,8000,2000", BoxText(info.boardLine))
+    End Sub
 End Class
