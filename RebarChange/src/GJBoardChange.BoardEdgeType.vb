@@ -123,6 +123,9 @@ Partial Public Class GJBoardChange
                         boundPt = ptCol1.First
                         tmpMinLen = len
                     Next
+                    ' With no member reached there is nothing to measure to, so the edge is left
+                    ' as when no member is listed.
+                    If boundPt.Equals(New PointDouble) Then Return True
                     ' bjSize is "left,right". The measured length from the trimmed end to the
                     ' member fills that end's slot, and the other slot comes from the comma pair
                     ' in the UI setting. For example, LenL 850 with setting "300,400" gives

@@ -454,4 +454,12 @@ Public Class DrawingRecognitionTests
         Assert.Equal("4100,400", info.bjSize)
         Assert.Equal("4000,2000,8000,2000", BoxText(info.boardLine))
     End Sub
+
+    <Fact> Public Sub PitEdgeThatReachesNoMemberIsNotMeasuredToTheOrigin()
+        ' The only beam side lies above the line, never reached: as with no member listed, no
+        ' size is measured and the edge stays as drawn.
+        Dim info = PitEdge(New BeamProfle With {.width = 300, .Profle = Cad(Line(5000, 2500, 7000, 2500))})
+        Assert.Null(info.bjSize)
+        Assert.Equal("4100,2000,8000,2000", BoxText(info.boardLine))
+    End Sub
 End Class
