@@ -462,4 +462,18 @@ Public Class DrawingRecognitionTests
         Assert.Null(info.bjSize)
         Assert.Equal("4100,2000,8000,2000", BoxText(info.boardLine))
     End Sub
+
+    <Fact> Public Sub CommaNamedColumnsEachGetTheirCentralBarsOnce()
+        ' "KZ1,KZ2" with a side bar and one central bar text, which the two columns share: each
+        ' column gets both, the central bar once.
+        Dim col As New PoleDataGroupClass
+        Dim pos = col.ColumnDetailsData.ColumnDetailsPosText
+        pos.NameTexts.Add(Entry("KZ1,KZ2"))
+        pos.ZXSteelTexts.AddRange({Entry("4C25"), Entry("2C20", DataTypeEnum.CentralTendon)})
+        Dim res = SplitColumnByNames(col)
+        Assert.Equal({"KZ1", "KZ2"}, res.SelectMany(Function(g) Strs(g.ColumnDetailsData.ColumnDetailsPosText.NameTexts)))
+        For Each g In res
+            Assert.Equal({"4C25", "2C20"}, Strs(g.ColumnDetailsData.ColumnDetailsPosText.ZXSteelTexts))
+        Next
+    End Sub
 End Class
