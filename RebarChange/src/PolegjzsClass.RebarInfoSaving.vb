@@ -28,7 +28,7 @@ Partial Public Class PolegjzsClass
 					Dim byDisOfFid As New SortedDictionary(Of Double, String)(item.Value)
 					For Each item2 In byDisOfFid
 						Dim juli As Double = item2.Key
-						Dim fids() As String = item2.Value.Split("-")
+						Dim fids() As String = item2.Value.Split(",")
 						Dim tfid As String = fids(0)
 						Dim zjcc As Collection = New Collection
 						zjcc.Add(polename, Nothing, Nothing, Nothing) '忽略附加

@@ -499,4 +499,25 @@ Public Class DrawingRecognitionTests
             GJPoleChange.changeType_enum = mode
         End Try
     End Sub
+
+    <Fact> Public Sub BarSavedInLineOrderKeepsItsNumberLineAndLabel()
+        ' The column of the stirrup case, saved in line order, with one bar line up its left side
+        ' and a bar at its middle.
+        Dim pole As New PolegjzsClass With {.CadObj = New CadCore, .IssPro = True}
+        Dim area As New PolyLineBlock With {.ps = {New PointDouble(0, 0), New PointDouble(500, 0), New PointDouble(500, 500), New PointDouble(0, 500), New PointDouble(0, 0)}, .PenCode = 3}
+        pole.CadObj.AppendObject(pole.fno + 1, area, New GraphyRec With {.fid = 1})
+        Dim barLine = Cad(Line(50, 0, 50, 500))
+        barLine.PenCode = 1
+        pole.CadObj.AppendObject(pole.fno + 1, barLine, New GraphyRec With {.fid = 2})
+        pole.CadObj.AppendObject(pole.fno, Cad(Circle(50, 250, 10)), New GraphyRec With {.fid = 3, .caption = "C25"})
+        Dim mode = GJPoleChange.changeType_enum
+        GJPoleChange.changeType_enum = ChangeTypeEnum.smart
+        Try
+            Dim saved = pole.SaveIns(area, CType(Cad(Text("KZ1", 0, 600)), TextObjectBlock), False, "1F", "500x500", False, New Dictionary(Of String, GraphicsBlock))
+            Dim cj = saved.ListCj.Single()
+            Assert.Equal({"1", "1", "C25"}, {CStr(cj.id), CStr(cj.linexh), CStr(cj.info)})
+        Finally
+            GJPoleChange.changeType_enum = mode
+        End Try
+    End Sub
 End Class
