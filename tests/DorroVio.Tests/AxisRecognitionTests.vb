@@ -76,4 +76,18 @@ Public Class AxisRecognitionTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub GetAxisData_BubbleWithoutAxisLineGivesAnAxis10000PastItsLeader()
+        Using cad As New AxMxDrawX()
+            ' Only the bubble of axis 2 is drawn: its leader runs up from (6000, 13000) to 14000.
+            DrawBubble(cad, 6000, 13000, 0, 1, "2")
+            cad.MakeCurrentOcx()
+            Dim param As New AxisParam With {.CadObj = cad, .MinPt = GraphicConstruct.ConstructPoint(-5000, -5000),
+                .MaxPt = GraphicConstruct.ConstructPoint(20000, 20000), .IsExplode = False}
+            Dim found = New AiRecoAxis(param).GetAxisData().GetListAxisInstance().Select(AddressOf Describe).ToList()
+            ' With no line under the leader, the axis is its last segment extended 10000 past its end.
+            Assert.Equal({"2:6000,3000-6000,14000:End"}, found)
+        End Using
+    End Sub
+
 End Class
