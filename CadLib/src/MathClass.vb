@@ -1,5 +1,7 @@
 ''' <summary>
-''' Plane geometry helpers for the CadLib shapes. Angles are in degrees, counter-clockwise from +X.
+''' Plane geometry helpers for the CadLib shapes. Angles are in degrees from +X: GetEndPoint's run
+''' counter-clockwise; GetLineAngle's, an ellipse's and LineArc's run clockwise (Y down), as an
+''' arc keeps its angles.
 ''' An ellipse (or arc of one) is the one inscribed in an MBR; its angle is the parametric one,
 ''' so for a circle it is the plain polar angle.
 ''' </summary>
@@ -45,13 +47,13 @@ Public Class MathClass
         Return s / 2
     End Function
 
-    ''' <summary>Direction of the line from Orig to pt, in [0, 360). Equal points give 0.</summary>
+    ''' <summary>Direction of the line from Orig to pt, clockwise, in [0, 360). Equal points give 0.</summary>
     Public Shared Function GetLineAngle(ByVal pt As Point, ByVal Orig As Point) As Double
         Return GetLineAngle(CDbl(pt.X), CDbl(pt.Y), CDbl(Orig.X), CDbl(Orig.Y))
     End Function
     Public Shared Function GetLineAngle(ByVal x As Double, ByVal y As Double, ByVal origX As Double, ByVal origY As Double) As Double
         If x = origX AndAlso y = origY Then Return 0
-        Dim a As Double = Math.Atan2(y - origY, x - origX) * 180 / Math.PI
+        Dim a As Double = Math.Atan2(origY - y, x - origX) * 180 / Math.PI
         If a < 0 Then a += 360
         If a >= 360 Then a -= 360
         Return a
@@ -62,11 +64,14 @@ Public Class MathClass
         Return New PointDouble(pt.X + Length * Math.Cos(Angle * Math.PI / 180), pt.Y + Length * Math.Sin(Angle * Math.PI / 180))
     End Function
 
-    ''' <summary>Point at Angle on the ellipse inscribed in mbr.</summary>
+    ''' <summary>
+    ''' Point at Angle on the ellipse inscribed in mbr. An arc's angles are kept as 360 minus the
+    ''' drawing's (ConstructGraphy), so the angle runs clockwise: 90 is the bottom of the box.
+    ''' </summary>
     Public Shared Function GetEllipseAnglePTDbl(ByVal mbr As MBRDoubleVar, ByVal Angle As Double) As PointDouble
         Dim r As Double = Angle * Math.PI / 180
         Return New PointDouble((mbr.XMin + mbr.XMax) / 2 + (mbr.XMax - mbr.XMin) / 2 * Math.Cos(r),
-                               (mbr.YMin + mbr.YMax) / 2 + (mbr.YMax - mbr.YMin) / 2 * Math.Sin(r))
+                               (mbr.YMin + mbr.YMax) / 2 - (mbr.YMax - mbr.YMin) / 2 * Math.Sin(r))
     End Function
     Public Shared Function GetEllipseAnglePT(ByVal mbr As MBRDoubleVar, ByVal Angle As Double) As Point
         Dim p As PointDouble = GetEllipseAnglePTDbl(mbr, Angle)
@@ -92,7 +97,7 @@ Public Class MathClass
     End Function
 
     ''' <summary>
-    ''' Crossings of line (x1,y1)-(x2,y2) with the arc from StartAng to EndAng (counter-clockwise)
+    ''' Crossings of line (x1,y1)-(x2,y2) with the arc from StartAng to EndAng (clockwise)
     ''' of the ellipse inscribed in (xMin,yMin)-(xMax,yMax). Each crossing adds its X then its Y to
     ''' rs, nearest to (x1,y1) first. With OnSegment only crossings on the segment count.
     ''' </summary>
@@ -116,7 +121,7 @@ Public Class MathClass
         If sweep <= 0 Then sweep += 360
         For Each t As Double In ts
             If OnSegment AndAlso (t < 0 OrElse t > 1) Then Continue For
-            Dim ang As Double = Math.Atan2(v0 + t * dv, u0 + t * du) * 180 / Math.PI - StartAng
+            Dim ang As Double = Math.Atan2(-(v0 + t * dv), u0 + t * du) * 180 / Math.PI - StartAng
             ang = ang - Math.Floor(ang / 360) * 360
             If ang <= sweep + 0.000001 OrElse ang >= 360 - 0.000001 Then
                 rs.Add(x1 + t * (x2 - x1))

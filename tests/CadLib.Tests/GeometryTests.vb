@@ -26,12 +26,13 @@ Public Class GeometryTests
     End Sub
 
     <Fact> Public Sub ArcEndsAndLengthComeFromItsBox()
+        ' Kept angles 0 to 90 run clockwise: the drawing's arc from 270 to 360.
         Dim arc As New ArcBlock With {.StartAng = 0, .EndAng = 90}
         arc.DblMbr = New MBRDoubleVar With {.XMin = -10, .YMin = -10, .XMax = 10, .YMax = 10}
         Dim b, e As PointDouble
         arc.GetBegEndPoint(b, e)
         Assert.Equal(10.0, b.X, 6) : Assert.Equal(0.0, b.Y, 6)
-        Assert.Equal(0.0, e.X, 6) : Assert.Equal(10.0, e.Y, 6)
+        Assert.Equal(0.0, e.X, 6) : Assert.Equal(-10.0, e.Y, 6)
         Assert.Equal(15.708, arc.CalcLen())
     End Sub
 
@@ -47,12 +48,12 @@ Public Class GeometryTests
 
     <Fact> Public Sub RayMeetsOnlyTheArcPart()
         Dim rs As New Collection
-        ' Upper half of the circle of radius 10 about the origin, ray upward from (0,0).
-        MathClass.LineArc(0, 0, 0, 100, -10, -10, 10, 10, 0, 180, rs, True)
+        ' Upper half of the circle of radius 10 about the origin (arc angles run clockwise), ray upward from (0,0).
+        MathClass.LineArc(0, 0, 0, 100, -10, -10, 10, 10, 180, 360, rs, True)
         Assert.Equal(2, rs.Count)
         Assert.Equal(10.0, CDbl(rs(2)), 6)
         rs.Clear()
-        MathClass.LineArc(0, 0, 0, 100, -10, -10, 10, 10, 180, 360, rs, True)
+        MathClass.LineArc(0, 0, 0, 100, -10, -10, 10, 10, 0, 180, rs, True)
         Assert.Equal(0, rs.Count)
     End Sub
 

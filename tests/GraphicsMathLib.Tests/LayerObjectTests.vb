@@ -88,4 +88,12 @@ Public Class LayerObjectTests
         LayerObjectClass.PsTransToUnion2(cad, picks, union)
         Assert.Equal({1050.0, 1000.0}, {Math.Round(union.DblMbr.XMin, 3), Math.Round(union.DblMbr.YMin, 3)})
     End Sub
+
+    <Fact> Public Sub ArcOfAnOutlineCutIntoChordsStaysOnItsSideOfTheCentre()
+        ' A quarter disc about (1000, 1000), r 100, from 0 to 90 degrees: its chords run from
+        ' (1100, 1000) to (1000, 1100), meeting the two edges.
+        Dim disc As GraphicsBlock = LayerObjectClass.ConstructGraphy(New GraphicsBlock() {Seg(1000, 1000, 1100, 1000), LayerObjectClass.ConstructGraphy(P(1000, 1000), 100, 0, 90), Seg(1000, 1100, 1000, 1000)})
+        Dim ys = CType(LayerObjectClass.GetCutArcArea(disc), UnionBlock).data.OfType(Of PolyLineBlock)().SelectMany(Function(l) l.ps).Select(Function(pt) pt.Y)
+        Assert.Equal({1000.0, 1100.0}, {ys.Min(), ys.Max()})
+    End Sub
 End Class

@@ -298,12 +298,12 @@ Public Class DrawingRecognitionTests
         ' its circle and both ends go to the other side.
         Dim m = GetType(PolegjzsClass).GetMethod("GetJXObj", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         Dim quarter = Arc(1000, 1000, 100, 0, 90)
-        Assert.Equal("900,900,1100,1100,1000,900,1100,1000", ArcAt(quarter))
+        Assert.Equal("900,900,1100,1100,1000,1100,1100,1000", ArcAt(quarter))
         For Each obj In {quarter, GraphicsMathLib.LayerObjectClass.ConstructGraphy(New GraphicsBlock() {quarter, Cad(Line(1100, 1000, 1200, 1000))})}
             Dim args As Object() = {obj, New PointDouble(0, 0), New PointDouble(10000, 0), Nothing}
             m.Invoke(New PolegjzsClass, args)
             Dim got = If(TypeOf args(3) Is UnionBlock, CType(args(3), UnionBlock).data.OfType(Of ArcBlock)().Single(), CType(args(3), GraphicsBlock))
-            Assert.Equal("900,-1100,1100,-900,1100,-1000,1000,-900", ArcAt(got))
+            Assert.Equal("900,-1100,1100,-900,1100,-1000,1000,-1100", ArcAt(got))
         Next
     End Sub
 
