@@ -57,4 +57,10 @@ Public Class OverlayTests
         Assert.Equal(line.CalcLen(), lines.Single().CalcLen(), 3)
         Assert.Equal(arc.CalcLen(), arcs.Single().CalcLen(), 3)
     End Sub
+
+    <Fact> Public Sub SeparateArcRunsEachGiveTheirAnglesInUnionArcOriginal()
+        Dim angs() As Double = Nothing
+        OverlayClass.UnionArcOriginal({P(100, 0), P(0, 100), P(-100, 0), P(0, -100)}, P(0, 0), angs)
+        Assert.Equal(New Double() {0, 90, 180, 270}, angs)
+    End Sub
 End Class
