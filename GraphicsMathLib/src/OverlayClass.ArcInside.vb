@@ -368,7 +368,7 @@ Partial Public Class OverlayClass
                 End If
                 ArcObjs(ArcObjs.Length - 1) = LayerObjectClass.ConstructGraphy(ArcOrg, ArcRading, unionpts(i), unionpts(i + 1))
                 Dim bept(1) As PointDouble
-                ArcObjs(ArcObjs.Length - 1).GetBegEndPoint(bept(0), bept(1))
+                ComponentMath.GetBegEndPt(ArcObjs(ArcObjs.Length - 1), bept(0), bept(1))
                 For k = 0 To polypts.Length - 1
                     If ComponentMath.IsSamePoint(polypts(k), bept(0)) Then bpttypes(bpttypes.Length - 1) = polypts(k).flag
                     If ComponentMath.IsSamePoint(polypts(k), bept(1)) Then epttypes(epttypes.Length - 1) = polypts(k).flag

@@ -63,4 +63,18 @@ Public Class OverlayTests
         OverlayClass.UnionArcOriginal({P(100, 0), P(0, 100), P(-100, 0), P(0, -100)}, P(0, 0), angs)
         Assert.Equal(New Double() {0, 90, 180, 270}, angs)
     End Sub
+
+    <Fact> Public Sub AnArcCutByAUnionEdgeCarriesThatEdgesCodeAtTheCut()
+        Dim edges() As GraphicsBlock = {Seg(1050, 800, 1300, 800), Seg(1300, 800, 1300, 1200), Seg(1300, 1200, 1050, 1200), Seg(1050, 1200, 1050, 800)}
+        For k As Integer = 0 To 3
+            edges(k).ObjCode = 11 + k
+        Next
+        Dim arc As ArcBlock = LayerObjectClass.ConstructGraphy(P(1000, 1000), 100, 0, 180)
+        Dim objs() As GraphicsBlock = Nothing, bTypes() As Integer = Nothing, eTypes() As Integer = Nothing
+        OverlayClass.GetOverObj1GraphyInfo(Nothing, arc, LayerObjectClass.ConstructGraphy(edges), objs, bTypes, eTypes)
+        ' Only 0 to 60 degrees lies in the box: it begins at the arc's own end and ends on the left edge (code 14).
+        Assert.Equal(100 * Math.PI / 3, objs.Single().CalcLen(), 3)
+        Assert.Equal(0, bTypes.Single())
+        Assert.Equal(14, eTypes.Single())
+    End Sub
 End Class
