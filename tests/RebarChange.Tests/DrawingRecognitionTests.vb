@@ -210,13 +210,15 @@ Public Class DrawingRecognitionTests
         Return a
     End Function
 
-    <Fact> Public Sub CommaNamedColumnsEachGetTheirLevelAndTheStirrupsOnce()
-        ' "KZ1,KZ2" with levels "-0.050~3.600,3.600~7.200", a stirrup, a core stirrup and a stirrup-only annotation.
+    <Fact> Public Sub CommaNamedColumnsEachGetTheirLevelAndTheStirrupsAndCentralBarsOnce()
+        ' "KZ1,KZ2" with levels "-0.050~3.600,3.600~7.200", a stirrup, a core stirrup, a side bar, one
+        ' central bar text that the two columns share, and a stirrup-only annotation.
         Dim col As New PoleDataGroupClass
         Dim pos = col.ColumnDetailsData.ColumnDetailsPosText
         pos.NameTexts.Add(Entry("KZ1,KZ2"))
         pos.LevelTexts.Add(Entry("-0.050~3.600,3.600~7.200"))
         pos.HoopingTexts.AddRange({Entry("A8@200"), Entry("A10@100", DataTypeEnum.kernelHooping)})
+        pos.ZXSteelTexts.AddRange({Entry("4C25"), Entry("2C20", DataTypeEnum.CentralTendon)})
         Dim ann = StirrupAnnotation()
         col.ColumnDetailsData.ColumnDetailsConcentTextList.Add(ann)
         Dim res = SplitColumnByNames(col)
@@ -224,6 +226,7 @@ Public Class DrawingRecognitionTests
         Assert.Equal({"-0.050~3.600", "3.600~7.200"}, res.SelectMany(Function(g) Strs(g.ColumnDetailsData.ColumnDetailsPosText.LevelTexts)))
         For Each g In res
             Assert.Equal({"A8@200", "A10@100"}, Strs(g.ColumnDetailsData.ColumnDetailsPosText.HoopingTexts))
+            Assert.Equal({"4C25", "2C20"}, Strs(g.ColumnDetailsData.ColumnDetailsPosText.ZXSteelTexts))
             Dim a = g.ColumnDetailsData.ColumnDetailsConcentTextList.Single()
             Assert.Equal({"A8@100"}, Strs(a.ColumnDetailsText.HoopingTexts))
             Assert.Equal(DataTypeEnum.ConcentrateLine, a.type)
@@ -461,20 +464,6 @@ Public Class DrawingRecognitionTests
         Dim info = PitEdge(New BeamProfle With {.width = 300, .Profle = Cad(Line(5000, 2500, 7000, 2500))})
         Assert.Null(info.bjSize)
         Assert.Equal("4100,2000,8000,2000", BoxText(info.boardLine))
-    End Sub
-
-    <Fact> Public Sub CommaNamedColumnsEachGetTheirCentralBarsOnce()
-        ' "KZ1,KZ2" with a side bar and one central bar text, which the two columns share: each
-        ' column gets both, the central bar once.
-        Dim col As New PoleDataGroupClass
-        Dim pos = col.ColumnDetailsData.ColumnDetailsPosText
-        pos.NameTexts.Add(Entry("KZ1,KZ2"))
-        pos.ZXSteelTexts.AddRange({Entry("4C25"), Entry("2C20", DataTypeEnum.CentralTendon)})
-        Dim res = SplitColumnByNames(col)
-        Assert.Equal({"KZ1", "KZ2"}, res.SelectMany(Function(g) Strs(g.ColumnDetailsData.ColumnDetailsPosText.NameTexts)))
-        For Each g In res
-            Assert.Equal({"4C25", "2C20"}, Strs(g.ColumnDetailsData.ColumnDetailsPosText.ZXSteelTexts))
-        Next
     End Sub
 
     <Fact> Public Sub BarMarkedOnTwoLinesThatItNoLongerReachesIsLeftOutAndTheStirrupIsSaved()
