@@ -115,12 +115,13 @@ Partial Public Class frmFmMain
                     End Try
 
                 End If
+                Dim ClosedAnswer As MsgBoxResult
                 Try
                     ThreePointTilt.ClearRampLine()
                     CustomRebarFun.ClearBeamRebar(True)
                     ' Yes saves and No discards, and both clear the line coordinates. Cancel ends
-                    ' the pending command and keeps the form open.
-                    Dim ClosedAnswer As MsgBoxResult = MsgBox(DicKey(""), MsgBoxStyle.YesNoCancel, DicKey(""))
+                    ' the pending command and keeps the form open. A failed save keeps it open too.
+                    ClosedAnswer = MsgBox(DicKey(""), MsgBoxStyle.YesNoCancel, DicKey(""))
                     If ClosedAnswer = MsgBoxResult.Yes Then
                         CxDrawingManageDb.GetCxDrawingManageDb.deleteLineCoor()
                         ' A new work has no file yet, so it goes through SaveWork, which asks for
@@ -139,6 +140,10 @@ Partial Public Class frmFmMain
                     End If
                 Catch ex As Exception
                     MsgBox(ex.Message & ex.StackTrace)
+                    If ClosedAnswer = MsgBoxResult.Yes Then
+                        e.Cancel = True
+                        Exit Sub
+                    End If
                 End Try
 
                 Try

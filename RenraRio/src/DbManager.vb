@@ -517,9 +517,12 @@ Public Class DbManager
         ' This guards against re-entry. A nested call returns True without saving again.
         If isSaving Then Return True
         isSaving = True
-        SystemDb.Save()
-        FileManager.SaveProjectData(Me)
-        isSaving = False
+        Try
+            SystemDb.Save()
+            FileManager.SaveProjectData(Me)
+        Finally
+            isSaving = False
+        End Try
         Return True
     End Function
 

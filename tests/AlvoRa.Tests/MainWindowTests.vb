@@ -86,6 +86,33 @@ Public Class MainWindowTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ClosingWhenTheSaveFails_KeepsTheWindowAndTheWorkAndSavesOnTheNextClose()
+        Dim frm = OpenMainWindow()
+        Try
+            Dim projectFile = m_App.DbM.GetSrcProjectPath()
+            CxFmRevitLib.Init.SaveNewWork(projectFile)
+            File.Delete(projectFile)
+            File.WriteAllText(m_App.DbM.GetProjectBakFristPath(), "")
+            ' A folder stands where the project file goes, so the save asked for on closing fails.
+            Directory.CreateDirectory(projectFile)
+
+            AnswerDialogs(projectFile, AddressOf frm.Close)
+
+            Assert.False(frm.IsDisposed)
+            Assert.False(m_App.DbM.IsCloseForm)
+            Assert.True(File.Exists(m_App.DbM.GetProjectBakFristPath()))
+
+            Directory.Delete(projectFile)
+            AnswerDialogs(projectFile, AddressOf frm.Close)
+
+            Assert.True(File.Exists(projectFile))
+            Assert.True(m_App.DbM.IsCloseForm)
+        Finally
+            frm.Dispose()
+        End Try
+    End Sub
+
     ''' <summary>
     ''' Runs click while a timer of the window's thread answers each modal window it opens: a message
     ''' box with its default button, the file dialog (Mono's own window, which opens on a Desktop
