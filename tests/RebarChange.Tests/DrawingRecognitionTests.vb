@@ -91,22 +91,28 @@ Public Class DrawingRecognitionTests
         Assert.Equal(50.0, Math.Round(RebarCommClass.GetPtToObjbhcPLy(New PointDouble(1000, 550), edge), 6))
     End Sub
 
-    <Fact> Public Sub StirrupWithNoRecordedCrossingBarsIsSavedWithAnEmptyBarList()
-        ' A 500 square column outline and one stirrup whose crossing bars were never recorded.
-        Dim pole As New PolegjzsClass With {.CadObj = New CadCore}
+    ' A 500 square column outline (fid 1) added to pole's drawing and saved as KZ1 of floor 1F in
+    ' smart mode.
+    Private Shared Function SaveSquareColumn(pole As PolegjzsClass) As ColumnRebarManage
         Dim area As New PolyLineBlock With {.ps = {New PointDouble(0, 0), New PointDouble(500, 0), New PointDouble(500, 500), New PointDouble(0, 500), New PointDouble(0, 0)}, .PenCode = 3}
         pole.CadObj.AppendObject(pole.fno + 1, area, New GraphyRec With {.fid = 1})
-        Dim hoop As New PolyLineBlock With {.ps = {New PointDouble(50, 50), New PointDouble(450, 50), New PointDouble(450, 450)}}
-        pole.CadObj.AppendObject(pole.fno + 2, hoop, New GraphyRec With {.fid = 2, .caption = "c8@100"})
         Dim mode = GJPoleChange.changeType_enum
         GJPoleChange.changeType_enum = ChangeTypeEnum.smart
         Try
-            Dim saved = pole.SaveIns(area, CType(Cad(Text("KZ1", 0, 600)), TextObjectBlock), False, "1F", "500x500", False, New Dictionary(Of String, GraphicsBlock))
-            Dim gj = saved.ListGj.Single()
-            Assert.Equal({"", "C8@100"}, {gj.cjxy, gj.info})
+            Return pole.SaveIns(area, CType(Cad(Text("KZ1", 0, 600)), TextObjectBlock), False, "1F", "500x500", False, New Dictionary(Of String, GraphicsBlock))
         Finally
             GJPoleChange.changeType_enum = mode
         End Try
+    End Function
+
+    <Fact> Public Sub StirrupWithNoRecordedCrossingBarsIsSavedWithAnEmptyBarList()
+        ' A 500 square column outline and one stirrup whose crossing bars were never recorded.
+        Dim pole As New PolegjzsClass With {.CadObj = New CadCore}
+        Dim hoop As New PolyLineBlock With {.ps = {New PointDouble(50, 50), New PointDouble(450, 50), New PointDouble(450, 450)}}
+        pole.CadObj.AppendObject(pole.fno + 2, hoop, New GraphyRec With {.fid = 2, .caption = "c8@100"})
+        Dim saved = SaveSquareColumn(pole)
+        Dim gj = saved.ListGj.Single()
+        Assert.Equal({"", "C8@100"}, {gj.cjxy, gj.info})
     End Sub
 
     <Fact> Public Sub LevelTextGoesToTheNearCornerOfEachSlabItStandsBetween()
@@ -470,43 +476,27 @@ Public Class DrawingRecognitionTests
         ' The column of the stirrup case, with a bar at its middle marked on lines 1 and 2 and only
         ' one bar line, beside the left edge, that neither its rightward nor its upward ray meets.
         Dim pole As New PolegjzsClass With {.CadObj = New CadCore}
-        Dim area As New PolyLineBlock With {.ps = {New PointDouble(0, 0), New PointDouble(500, 0), New PointDouble(500, 500), New PointDouble(0, 500), New PointDouble(0, 0)}, .PenCode = 3}
-        pole.CadObj.AppendObject(pole.fno + 1, area, New GraphyRec With {.fid = 1})
         Dim barLine = Cad(Line(50, 0, 50, 500))
         barLine.PenCode = 1
         pole.CadObj.AppendObject(pole.fno + 1, barLine, New GraphyRec With {.fid = 2})
         pole.CadObj.AppendObject(pole.fno, Cad(Circle(250, 250, 10)), New GraphyRec With {.fid = 3, .caption = "1-0.5-2-0.5-C25"})
         Dim hoop As New PolyLineBlock With {.ps = {New PointDouble(50, 50), New PointDouble(450, 50), New PointDouble(450, 450)}}
         pole.CadObj.AppendObject(pole.fno + 2, hoop, New GraphyRec With {.fid = 4, .caption = "c8@100"})
-        Dim mode = GJPoleChange.changeType_enum
-        GJPoleChange.changeType_enum = ChangeTypeEnum.smart
-        Try
-            Dim saved = pole.SaveIns(area, CType(Cad(Text("KZ1", 0, 600)), TextObjectBlock), False, "1F", "500x500", False, New Dictionary(Of String, GraphicsBlock))
-            Assert.Empty(saved.ListCj)
-            Assert.Equal("C8@100", saved.ListGj.Single().info)
-        Finally
-            GJPoleChange.changeType_enum = mode
-        End Try
+        Dim saved = SaveSquareColumn(pole)
+        Assert.Empty(saved.ListCj)
+        Assert.Equal("C8@100", saved.ListGj.Single().info)
     End Sub
 
     <Fact> Public Sub BarSavedInLineOrderKeepsItsNumberLineAndLabel()
         ' The column of the stirrup case, saved in line order, with one bar line up its left side
         ' and a bar at its middle.
         Dim pole As New PolegjzsClass With {.CadObj = New CadCore, .IssPro = True}
-        Dim area As New PolyLineBlock With {.ps = {New PointDouble(0, 0), New PointDouble(500, 0), New PointDouble(500, 500), New PointDouble(0, 500), New PointDouble(0, 0)}, .PenCode = 3}
-        pole.CadObj.AppendObject(pole.fno + 1, area, New GraphyRec With {.fid = 1})
         Dim barLine = Cad(Line(50, 0, 50, 500))
         barLine.PenCode = 1
         pole.CadObj.AppendObject(pole.fno + 1, barLine, New GraphyRec With {.fid = 2})
         pole.CadObj.AppendObject(pole.fno, Cad(Circle(50, 250, 10)), New GraphyRec With {.fid = 3, .caption = "C25"})
-        Dim mode = GJPoleChange.changeType_enum
-        GJPoleChange.changeType_enum = ChangeTypeEnum.smart
-        Try
-            Dim saved = pole.SaveIns(area, CType(Cad(Text("KZ1", 0, 600)), TextObjectBlock), False, "1F", "500x500", False, New Dictionary(Of String, GraphicsBlock))
-            Dim cj = saved.ListCj.Single()
-            Assert.Equal({"1", "1", "C25"}, {CStr(cj.id), CStr(cj.linexh), CStr(cj.info)})
-        Finally
-            GJPoleChange.changeType_enum = mode
-        End Try
+        Dim saved = SaveSquareColumn(pole)
+        Dim cj = saved.ListCj.Single()
+        Assert.Equal({"1", "1", "C25"}, {CStr(cj.id), CStr(cj.linexh), CStr(cj.info)})
     End Sub
 End Class
